@@ -46,12 +46,12 @@ Module Common
 
         ' The log is written on its own thread and the caller does not wait. The lambda's return
         ' value is dropped.
-        Dim Thread1 As New Threading.Thread(
+        Dim Thread1 As New Threading.Thread(New Threading.ThreadStart(
        Function()
 
            WriteUserlog(StrRectype, StrRecno, InvType, gross, ProdWiseTax, ProdWiseDiscount, Freight, HSNCode, ProductsUserLog, EntryMode, RemarksStyle, CONNECTIONSTRING)
            Return Nothing
-       End Function)
+       End Function))
         Thread1.Start()
         Return
     End Sub

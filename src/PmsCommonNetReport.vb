@@ -96,18 +96,18 @@ Public Class PmsCommonNetReport
         ' Marked rows are those whose column 1 reads 1. irowheader collects their codes for the IN
         ' list, e.g. marking codes 7 and 30 gives "7,30".
         For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
-            If SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 1) = 1 Then
+            If SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 1) = 1 Then
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
                     ' Val keeps the list numeric: " 07" becomes 7, and text with no leading digits
                     ' becomes 0.
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
                 uii = uii + 1
@@ -118,14 +118,14 @@ Public Class PmsCommonNetReport
         If uii = 0 Then
             For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
             Next i
@@ -309,16 +309,16 @@ f:
         Dim uii As Integer = 0
         Dim i As Integer
         For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
-            If SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 1) = 1 Then
+            If SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 1) = 1 Then
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
                 uii = uii + 1
@@ -327,14 +327,14 @@ f:
         If uii = 0 Then
             For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
             Next i
@@ -488,16 +488,16 @@ f:
         Dim uii As Integer = 0
         Dim i As Integer
         For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
-            If SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 1) = 1 Then
+            If SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 1) = 1 Then
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
                 uii = uii + 1
@@ -506,14 +506,14 @@ f:
         If uii = 0 Then
             For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
             Next i
@@ -662,16 +662,16 @@ f:
         Dim uii As Integer = 0
         Dim i As Integer
         For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
-            If SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 1) = 1 Then
+            If SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 1) = 1 Then
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
                 uii = uii + 1
@@ -680,14 +680,14 @@ f:
         If uii = 0 Then
             For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
             Next i
@@ -837,16 +837,16 @@ f:
         Dim uii As Integer = 0
         Dim i As Integer
         For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
-            If SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 1) = 1 Then
+            If SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 1) = 1 Then
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
                 uii = uii + 1
@@ -855,14 +855,14 @@ f:
         If uii = 0 Then
             For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
             Next i
@@ -1014,16 +1014,16 @@ f:
         Dim uii As Integer = 0
         Dim i As Integer
         For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
-            If SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 1) = 1 Then
+            If SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 1) = 1 Then
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
                 uii = uii + 1
@@ -1032,14 +1032,14 @@ f:
         If uii = 0 Then
             For i = 1 To SK_FrmCusparty.MSHFlexGrid1.Rows - 1
                 If wsuppstr = "" Then
-                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = "'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 Else
-                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 2))) & "'"
+                    wsuppstr = wsuppstr + ",'" & LTrim(RTrim(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 2))) & "'"
                 End If
                 If irowheader = "" Then
-                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 Else
-                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.TextMatrix(i, 3)))
+                    irowheader = irowheader & "," & CStr(Val(SK_FrmCusparty.MSHFlexGrid1.get_TextMatrix(i, 3)))
                 End If
                 iii = iii + 1
             Next i

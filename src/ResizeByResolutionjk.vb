@@ -233,10 +233,10 @@ Module ResizeByResolutionjk
                                             Dim ctl As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
                                             ctl = CType(.Controls(J), AxMSHierarchicalFlexGridLib.AxMSHFlexGrid)
                                             For L = 0 To ctl.Cols - 1 Step 1
-                                                ctl.ColWidth(L) = ctl.ColWidth(L) * ScW
+                                                ctl.set_ColWidth(L, ctl.get_ColWidth(L) * ScW)
                                             Next L
                                             For L = 0 To ctl.Rows - 1 Step 1
-                                                ctl.RowHeight(L) = ctl.RowHeight(L) * ScH
+                                                ctl.set_RowHeight(L, ctl.get_RowHeight(L) * ScH)
                                             Next L
                                             .Controls(J).SetBounds(.Controls(J).Left * ScW, .Controls(J).Top * ScH, .Controls(J).Width * ScW, .Controls(J).Height * ScH)
                                             .Controls(J).Font = New Font(.Controls(J).Font.FontFamily, .Controls(J).Font.Size * SF, .Controls(J).Font.Style)
@@ -258,7 +258,7 @@ Module ResizeByResolutionjk
                                             Dim ctl As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
                                             ctl = CType(.Controls(J), AxMSHierarchicalFlexGridLib.AxMSHFlexGrid)
                                             For L = 0 To ctl.Cols - 1 Step 1
-                                                ctl.ColWidth(L) = ctl.ColWidth(L) * ScW
+                                                ctl.set_ColWidth(L, ctl.get_ColWidth(L) * ScW)
                                             Next L
                                         ElseIf TypeOf .Controls(J) Is DataGridView Then
                                         End If
@@ -282,10 +282,10 @@ x3:
                                     Dim ctl As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
                                     ctl = CType(.Controls(I), AxMSHierarchicalFlexGridLib.AxMSHFlexGrid)
                                     For L = 0 To ctl.Cols - 1 Step 1
-                                        ctl.ColWidth(L) = ctl.ColWidth(L) * ScW
+                                        ctl.set_ColWidth(L, ctl.get_ColWidth(L) * ScW)
                                     Next L
                                     For L = 0 To ctl.Rows - 1 Step 1
-                                        ctl.RowHeight(L) = ctl.RowHeight(L) * ScH
+                                        ctl.set_RowHeight(L, ctl.get_RowHeight(L) * ScH)
                                     Next L
                                     .Controls(I).Font = New Font(.Controls(I).Font.FontFamily, .Controls(I).Font.Size * SF, .Controls(I).Font.Style)
                                     .Controls(I).SetBounds(.Controls(I).Left * ScW, .Controls(I).Top * ScH, .Controls(I).Width * ScW, .Controls(I).Height * ScH)
@@ -306,7 +306,7 @@ x3:
                                     Dim ctl As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
                                     ctl = CType(.Controls(I), AxMSHierarchicalFlexGridLib.AxMSHFlexGrid)
                                     For L = 0 To ctl.Cols - 1 Step 1
-                                        ctl.ColWidth(L) = ctl.ColWidth(L) * ScW
+                                        ctl.set_ColWidth(L, ctl.get_ColWidth(L) * ScW)
                                     Next L
                                 ElseIf TypeOf .Controls(I) Is DataGridView Then
                                 End If
@@ -331,10 +331,10 @@ x1:
                         Dim ctl As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
                         ctl = CType(frm.Controls(K), AxMSHierarchicalFlexGridLib.AxMSHFlexGrid)
                         For L = 0 To ctl.Cols - 1 Step 1
-                            ctl.ColWidth(L) = ctl.ColWidth(L) * ScW
+                            ctl.set_ColWidth(L, ctl.get_ColWidth(L) * ScW)
                         Next L
                         For L = 0 To ctl.Rows - 1 Step 1
-                            ctl.RowHeight(L) = ctl.RowHeight(L) * ScH
+                            ctl.set_RowHeight(L, ctl.get_RowHeight(L) * ScH)
                         Next L
                         frm.Controls(K).Font = New Font(frm.Controls(K).Font.FontFamily, frm.Controls(K).Font.Size * SF, frm.Controls(K).Font.Style)
                         frm.Controls(K).SetBounds(frm.Controls(K).Left * ScW, frm.Controls(K).Top * ScH, frm.Controls(K).Width * ScW, frm.Controls(K).Height * ScH)
@@ -404,11 +404,11 @@ L2:
                                                 Dim ctl As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
                                                 ctl = CType(.Controls(J), AxMSHierarchicalFlexGridLib.AxMSHFlexGrid)
                                                 For L = 0 To ctl.Cols - 1 Step 1
-                                                    ctl.ColWidth(L) = ctl.ColWidth(L) * SFX
+                                                    ctl.set_ColWidth(L, ctl.get_ColWidth(L) * SFX)
 
                                                 Next L
                                                 For L = 0 To ctl.Rows - 1 Step 1
-                                                    ctl.RowHeight(L) = ctl.RowHeight(L) * SFY
+                                                    ctl.set_RowHeight(L, ctl.get_RowHeight(L) * SFY)
                                                 Next L
                                                 .Controls(J).SetBounds(.Controls(J).Left * SFX, .Controls(J).Top * SFY, .Controls(J).Width * SFX, .Controls(J).Height * SFY)
                                                 .Controls(J).Font = VB6.FontChangeSize(.Controls(J).Font, .Controls(J).Font.Size * SF)
@@ -445,8 +445,8 @@ L2:
                                                 Dim ctl As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
                                                 ctl = CType(.Controls(J), AxMSHierarchicalFlexGridLib.AxMSHFlexGrid)
                                                 For L = 0 To ctl.Cols - 1 Step 1
-                                                    Debug.Print(.Controls(J).Name & "- " & L & ": " & ctl.ColWidth(L))
-                                                    ctl.ColWidth(L) = ctl.ColWidth(L) * SFX
+                                                    Debug.Print(.Controls(J).Name & "- " & L & ": " & ctl.get_ColWidth(L))
+                                                    ctl.set_ColWidth(L, ctl.get_ColWidth(L) * SFX)
                                                 Next L
 
                                             ElseIf TypeOf .Controls(J) Is DataGridView Then
@@ -490,10 +490,10 @@ L2:
                                             Dim ctl As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
                                             ctl = CType(.Controls(I), AxMSHierarchicalFlexGridLib.AxMSHFlexGrid)
                                             For L = 0 To ctl.Cols - 1 Step 1
-                                                ctl.ColWidth(L) = ctl.ColWidth(L) * SFX
+                                                ctl.set_ColWidth(L, ctl.get_ColWidth(L) * SFX)
                                             Next L
                                             For L = 0 To ctl.Rows - 1 Step 1
-                                                ctl.RowHeight(L) = ctl.RowHeight(L) * SFY
+                                                ctl.set_RowHeight(L, ctl.get_RowHeight(L) * SFY)
                                             Next L
                                             .Controls(I).SetBounds(.Controls(I).Left * SFX, .Controls(I).Top * SFY, .Controls(I).Width * SFX, .Controls(I).Height * SFY)
                                             .Controls(I).Font = VB6.FontChangeSize(.Controls(I).Font, .Controls(I).Font.Size * SF)
@@ -525,8 +525,8 @@ L2:
                                             Dim ctl As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
                                             ctl = CType(.Controls(I), AxMSHierarchicalFlexGridLib.AxMSHFlexGrid)
                                             For L = 0 To ctl.Cols - 1 Step 1
-                                                Debug.Print(.Controls(I).Name & "- " & L & ": " & ctl.ColWidth(L))
-                                                ctl.ColWidth(L) = ctl.ColWidth(L) * SFX
+                                                Debug.Print(.Controls(I).Name & "- " & L & ": " & ctl.get_ColWidth(L))
+                                                ctl.set_ColWidth(L, ctl.get_ColWidth(L) * SFX)
                                             Next L
 
                                         ElseIf TypeOf .Controls(I) Is DataGridView Then
@@ -567,10 +567,10 @@ L2:
                                 Dim ctl As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid
                                 ctl = CType(frm.Controls(K), AxMSHierarchicalFlexGridLib.AxMSHFlexGrid)
                                 For L = 0 To ctl.Cols - 1 Step 1
-                                    ctl.ColWidth(L) = ctl.ColWidth(L) * SFX
+                                    ctl.set_ColWidth(L, ctl.get_ColWidth(L) * SFX)
                                 Next L
                                 For L = 0 To ctl.Rows - 1 Step 1
-                                    ctl.RowHeight(L) = ctl.RowHeight(L) * SFY
+                                    ctl.set_RowHeight(L, ctl.get_RowHeight(L) * SFY)
                                 Next L
                                 frm.Controls(K).SetBounds(frm.Controls(K).Left * SFX, frm.Controls(K).Top * SFY, frm.Controls(K).Width * SFX, frm.Controls(K).Height * SFY)
                                 frm.Controls(K).Font = VB6.FontChangeSize(frm.Controls(K).Font, frm.Controls(K).Font.Size * SF)

@@ -8,7 +8,6 @@ Imports System.ComponentModel
 Imports System.Drawing.Printing
 Imports System.Runtime.InteropServices.Marshal
 Imports Microsoft.VisualBasic.DateAndTime
-Imports System.Windows.Forms.ComboBox
 Namespace pmsCommonNet4
 Partial Public Class asMakeEMI
     Inherits System.Windows.Forms.Form

@@ -1,5 +1,5 @@
 Namespace pmsCommonNet4
-Public Class frmCreateLoan
+Partial Public Class frmCreateLoan
 
     Private Sub frmCreateLoan_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Any failure in Load, including a failed query, is skipped without a message and can

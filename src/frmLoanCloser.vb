@@ -101,7 +101,7 @@ Public Class frmLoanCloser
         daptr.Dispose()
         ' Under On Error Resume Next, this log call still runs if the insert above raised an
         ' error.
-        WriteUserlog("Loan Closer Entry", strloanno, "ACCOUNTS", "", "", "", "", "", Nothing, 1, 0, lblConStr.Text.Trim)
+        Common.WriteUserlog("Loan Closer Entry", strloanno, "ACCOUNTS", "", "", "", "", "", Nothing, 1, 0, lblConStr.Text.Trim)
 
     End Sub
 

@@ -217,7 +217,7 @@ Partial Public Class frmLoanClub
             sqlStr = "insert into LoanInterestClub (srno,clubDate,NoOfItems,ClubFrom) values (" & Val(txtSrNo.Text) & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#," & cnt & "," & clubfromopac & ")"
             cmd = New OleDbCommand(sqlStr, asCon)
             cmd.ExecuteNonQuery()
-            WriteUserlog("Club Interest Principal Entry", txtSrNo.Text.Trim(), "ACCOUNTS", "", "", "", "", "", Nothing, 1, 0, lblConStr.Text.Trim())
+            Common.WriteUserlog("Club Interest Principal Entry", txtSrNo.Text.Trim(), "ACCOUNTS", "", "", "", "", "", Nothing, 1, 0, lblConStr.Text.Trim())
 
         End If
         MessageBox.Show("Interest Added To Pricipal Amount Successfully.")

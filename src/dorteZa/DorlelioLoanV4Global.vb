@@ -1,7 +1,6 @@
 Imports Microsoft.VisualBasic.Strings
-Imports dorteZa
-Namespace dorteZa
-Module DorlelioLoanV4Global
+Namespace pmsCommonNet4
+Module PmsLoanV4Global
     Public G_con As New ADODB.Connection
     Public LoginOperator As String = "Entry"
 
@@ -10,7 +9,7 @@ Module DorlelioLoanV4Global
         If Asc(K.KeyChar) = 13 Then SendKeys.Send(vbTab)
     End Function
 
-    Public Function SK_Resetgridtext(ByVal Tgt As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid, ByRef TX) As Object
+    Public Function SK_Resetgridtext(ByVal Tgt As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid, ByRef TX As Object) As Object
         On Error Resume Next
         If TX.Trim <> "" Then
             Tgt.CellBackColor = Tgt.BackColor
@@ -156,7 +155,7 @@ Module DorlelioLoanV4Global
             TmS = TmS + 1
         Loop
     End Function
-    Public Function JK_DateWiseRights(P_Operator, P_Tbl, P_Dfd, P_Date, P_Frm, P_Con As ADODB.Connection) As Boolean
+    Public Function JK_DateWiseRights(P_Operator As Object, P_Tbl As Object, P_Dfd As Object, P_Date As Object, P_Frm As Object, P_Con As ADODB.Connection) As Boolean
         On Error Resume Next
 
         P_Date = Format(CDate(P_Date), "dd/MM/yyyy")
@@ -194,7 +193,7 @@ Module DorlelioLoanV4Global
             End If
         End If
     End Function
-    Public Function JK_NewMultiIntSNo(ByRef Fd As String, ByRef Tbl As String, ByRef P_Cnn As ADODB.Connection, Optional ByRef P_Date = Nothing, Optional ByRef DFd As String = "") As Object
+    Public Function JK_NewMultiIntSNo(ByRef Fd As String, ByRef Tbl As String, ByRef P_Cnn As ADODB.Connection, Optional ByRef P_Date As Object = Nothing, Optional ByRef DFd As String = "") As Object
         On Error Resume Next
 
         Dim NewSno As String
@@ -419,7 +418,7 @@ L1:     If Err.Number = Val("-2147217887") Then
             Resume Next
         End If
     End Function
-    Public Function JK_RightsKeyValidate(ByRef P_Frm As Form, ByRef KeyCode, Optional ByRef P_LastModify As Boolean = False, Optional ByRef Rk_right As String = "")
+    Public Function JK_RightsKeyValidate(ByRef P_Frm As Form, ByRef KeyCode As Object, Optional ByRef P_LastModify As Boolean = False, Optional ByRef Rk_right As String = "")
         On Error Resume Next
         Dim ctl As Control
         Dim ctrl As Control
@@ -620,7 +619,7 @@ L0:
                 P_Tgt.set_TextMatrix(0, cols, arColT(cols))
                 P_Tgt.set_ColWidth(cols, arSW(cols))
                 P_Tgt.set_ColAlignment(cols, arsa(cols))
-                P_Tgt.ColAlignmentFixed = arrow(cols)
+                P_Tgt.set_ColAlignmentFixed(cols, arrow(cols))
                 P_Tgt.set_ColData(cols, 0)
             Next
             P_Tgt.Col = slcol
@@ -673,8 +672,8 @@ L0:
             Next
         End If
 
-        SkFrmsel.MSHFlexGrid1.ColAlignmentFixed = 1
-        SkFrmsel.MSHFlexGrid1.ColAlignment = 1
+        SkFrmsel.MSHFlexGrid1.set_ColAlignmentFixed(-1, 1)
+        SkFrmsel.MSHFlexGrid1.set_ColAlignment(-1, 1)
         SkFrmsel.MSHFlexGrid1.set_TextMatrix(0, 0, P_Title)
         If Sk_FrmSelection.Label1.Text.Trim <> "" Then
             Call SK_Resetgridtext(Sk_FrmSelection.MSHFlexGrid1, Sk_FrmSelection.Label1.Text)

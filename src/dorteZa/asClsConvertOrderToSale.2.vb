@@ -1,6 +1,6 @@
-Imports dorlelioEssGbNet4
+Imports pmsEssGbNet4
 
-Namespace dorteZa
+Namespace pmsCommonNet4
 Partial Public Class asClsConvertOrderToSale
 
     ''' <summary>
@@ -50,7 +50,7 @@ Partial Public Class asClsConvertOrderToSale
         Dim asPartyCode_Ary() As String
 
         asPartyCode_Ary = Split(asPartyCode, ",")
-        Dim asMain As New dorlelioEssGbNet4.Main
+        Dim asMain As New pmsEssGbNet4.Main
         Dim i1 As Integer
         Dim asPartyTable As New DataTable
 
@@ -89,7 +89,7 @@ Partial Public Class asClsConvertOrderToSale
             Rtype = "saledetail"
             Dim Manulinvoiceno As Long = 0
 
-            asinv_no = asMain.dorlelioGenerateInvoiceNoString(asCon.ConnectionString, asCon2.ConnectionString, seriesName, CStr(asInvDate), "123456")
+            asinv_no = asMain.pmsGenerateInvoiceNoString(asCon.ConnectionString, asCon2.ConnectionString, seriesName, CStr(asInvDate), "123456")
             ' The text left after removing the series name must be numeric, because it is stored
             ' in a Long. Example: series "A" and "A105" give 105.
             Manulinvoiceno = asinv_no.Replace(seriesName, "")

@@ -7,7 +7,7 @@ Imports System.Web
 Imports Ionic.Zip
 Imports System.Collections.Generic
 
-Namespace dorteZa
+Namespace pmsCommonNet4
 
 Partial Public Class asClsConvertOrderToSale
     ''' <summary>
@@ -60,7 +60,7 @@ Partial Public Class asClsConvertOrderToSale
         ' Each item is an orderin.sno and goes through Val, so an item that is not numeric becomes
         ' 0 rather than raising.
         Dim asParty() As String = Split(asPartyCode, ",")
-        Dim dorlelioEss As New dorlelioEssGbNet4.Main
+        Dim dorlelioEss As New pmsEssGbNet4.Main
         Dim asDatatableParty As New DataTable
         ' vehicleno is in the DISTINCT list, so an order whose lines carry different vehicle
         ' numbers comes back once per number. Each such row gets its own pass and its own invoice
@@ -84,7 +84,7 @@ Partial Public Class asClsConvertOrderToSale
             Dim asTable As String = "sale"
             Dim asProductTable As String = "saledetail"
             Dim asInvseriescurrentno As Long = 0
-            asInvnovalue = dorlelioEss.dorlelioGenerateInvoiceNoString(asCon.ConnectionString, asCon2.ConnectionString, seriesName, asInvDate, "123456")
+            asInvnovalue = dorlelioEss.pmsGenerateInvoiceNoString(asCon.ConnectionString, asCon2.ConnectionString, seriesName, asInvDate, "123456")
             ' The series name is stripped from the generated number to leave the numeric counter.
             ' For example, series "A" and "A125" give 125. Any other leftover text makes the
             ' assignment to Long throw.

@@ -1,37 +1,10 @@
 Imports System.Data.OleDb
 
-Namespace dorteZa
+Namespace pmsCommonNet4
 Partial Public Class asMakeEMI
     Inherits System.Windows.Forms.Form
 
-    Public WithEvents TxtEmiNo As System.Windows.Forms.TextBox
-    Public WithEvents TxtEmiAmtGen As System.Windows.Forms.TextBox
-    Public WithEvents txtInterest As System.Windows.Forms.TextBox
-    Public WithEvents TxtLoanAmt As System.Windows.Forms.TextBox
-    Public WithEvents DtpEmiDate As System.Windows.Forms.DateTimePicker
-    ''' <summary>
-    ''' Schedule columns are 0 serial, 1 due date, 2 instalment, 3 interest, 4 principal, 5 balance
-    ''' after the row.
-    ''' </summary>
-    Public WithEvents Dg As System.Windows.Forms.DataGridView
-    Public WithEvents TxtEmiSno As System.Windows.Forms.TextBox
-    Public WithEvents lblNOItem As System.Windows.Forms.Label
-    ''' <summary>
-    ''' Holds the OLE DB connection string used here and passed to printing and the user log.
-    ''' </summary>
-    Public WithEvents lblConStr As System.Windows.Forms.Label
-    Public WithEvents BtnAccept As System.Windows.Forms.Button
     Public WithEvents txtDay As System.Windows.Forms.TextBox
-    Public WithEvents lblEMIAmount As System.Windows.Forms.Label
-    Public WithEvents lblInterest As System.Windows.Forms.Label
-    ''' <summary>
-    ''' With calling type "1" the form hides instead of closing, and lblStatus carries the result:
-    ''' the serial after accept, "0" after reject.
-    ''' </summary>
-    Public WithEvents lblCallingType As System.Windows.Forms.Label
-    Public WithEvents lblStatus As System.Windows.Forms.Label
-    Friend WithEvents cmbCalculationOn As System.Windows.Forms.ComboBox
-    Friend WithEvents rbMonthly As System.Windows.Forms.RadioButton
 
     Private Sub rkAddEmiAmtGenerateManual()
 

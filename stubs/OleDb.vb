@@ -1,0 +1,642 @@
+' Stand-in for System.Data.OleDb with the Microsoft ACE OLE DB provider (Access), which can't be
+' had here (Mono's own System.Data.OleDb throws NotImplementedException): the members this
+' library calls, over Mono.Data.Sqlite, with the SQL translated by AccessStandIn.AccessSql.
+' Parameters bind by position, as OLE DB binds them.
+Imports System.Collections
+Imports System.Data.Common
+Imports AccessStandIn
+Imports Mono.Data.Sqlite
+
+Namespace System.Data.OleDb
+
+    Public Enum OleDbType
+        [Integer] = 3
+        [Double] = 5
+        [Date] = 7
+        VarChar = 200
+    End Enum
+
+    Public NotInheritable Class OleDbSchemaGuid
+        Public Shared ReadOnly Columns As Guid = New Guid("c8b52214-5cf3-11ce-ade5-00aa0044773d")
+    End Class
+
+    Public Class OleDbConnection
+        Inherits DbConnection
+
+        Private conStr As String = ""
+        Friend Inner As SqliteConnection
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal connectionString As String)
+            conStr = connectionString
+        End Sub
+
+        Public Overrides Property ConnectionString As String
+            Get
+                Return conStr
+            End Get
+            Set(ByVal value As String)
+                conStr = value
+            End Set
+        End Property
+
+        Public Overrides ReadOnly Property Database As String
+            Get
+                Return ""
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property DataSource As String
+            Get
+                Return AccessSql.DataSourcePath(conStr)
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property ServerVersion As String
+            Get
+                Return "12.0"
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property State As ConnectionState
+            Get
+                Return If(Inner Is Nothing, ConnectionState.Closed, ConnectionState.Open)
+            End Get
+        End Property
+
+        Public Overrides Sub Open()
+            If Inner IsNot Nothing Then Throw New InvalidOperationException("The connection is already open.")
+            Inner = AccessSql.OpenDatabase(conStr)
+        End Sub
+
+        Public Overrides Sub Close()
+            If Inner IsNot Nothing Then Inner.Dispose()
+            Inner = Nothing
+        End Sub
+
+        Public Overrides Sub ChangeDatabase(ByVal databaseName As String)
+        End Sub
+
+        Public Shadows Function BeginTransaction() As OleDbTransaction
+            Return New OleDbTransaction(Me)
+        End Function
+
+        Public Shadows Function BeginTransaction(ByVal isolationLevel As IsolationLevel) As OleDbTransaction
+            Return New OleDbTransaction(Me)
+        End Function
+
+        Protected Overrides Function BeginDbTransaction(ByVal isolationLevel As IsolationLevel) As DbTransaction
+            Return New OleDbTransaction(Me)
+        End Function
+
+        Public Shadows Function CreateCommand() As OleDbCommand
+            Return New OleDbCommand("", Me)
+        End Function
+
+        Protected Overrides Function CreateDbCommand() As DbCommand
+            Return CreateCommand()
+        End Function
+
+        ''' <summary>The Columns schema: TABLE_CATALOG, TABLE_SCHEMA, TABLE_NAME, COLUMN_NAME, ORDINAL_POSITION, DATA_TYPE of a table.</summary>
+        Public Function GetOleDbSchemaTable(ByVal schema As Guid, ByVal restrictions As Object()) As DataTable
+            Dim dt As New DataTable("Columns")
+            For Each c As String In {"TABLE_CATALOG", "TABLE_SCHEMA", "TABLE_NAME", "COLUMN_NAME"}
+                dt.Columns.Add(c, GetType(String))
+            Next
+            dt.Columns.Add("ORDINAL_POSITION", GetType(Long))
+            dt.Columns.Add("DATA_TYPE", GetType(String))
+            Dim table As String = CStr(restrictions(2))
+            Using cmd As New SqliteCommand("PRAGMA table_info([" & table & "])", Inner)
+                Using r As SqliteDataReader = cmd.ExecuteReader()
+                    While r.Read()
+                        dt.Rows.Add(Nothing, Nothing, table, r("name"), CLng(r("cid")) + 1, r("type"))
+                    End While
+                End Using
+            End Using
+            Return dt
+        End Function
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            Close()
+            MyBase.Dispose(disposing)
+        End Sub
+    End Class
+
+    Public Class OleDbTransaction
+        Inherits DbTransaction
+
+        Private ReadOnly con As OleDbConnection
+        Friend Inner As SqliteTransaction
+
+        Friend Sub New(ByVal connection As OleDbConnection)
+            con = connection
+            Inner = connection.Inner.BeginTransaction()
+        End Sub
+
+        Public Shadows ReadOnly Property Connection As OleDbConnection
+            Get
+                Return If(Inner Is Nothing, Nothing, con)
+            End Get
+        End Property
+
+        Protected Overrides ReadOnly Property DbConnection As DbConnection
+            Get
+                Return Connection
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property IsolationLevel As IsolationLevel
+            Get
+                Return IsolationLevel.ReadCommitted
+            End Get
+        End Property
+
+        ' A finished transaction can't be committed or rolled back again, as with OLE DB.
+        Public Overrides Sub Commit()
+            If Inner Is Nothing Then Throw New InvalidOperationException("This OleDbTransaction has completed; it is no longer usable.")
+            Inner.Commit()
+            Inner = Nothing
+        End Sub
+
+        Public Overrides Sub Rollback()
+            If Inner Is Nothing Then Throw New InvalidOperationException("This OleDbTransaction has completed; it is no longer usable.")
+            Inner.Rollback()
+            Inner = Nothing
+        End Sub
+    End Class
+
+    Public Class OleDbParameter
+        Inherits DbParameter
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal name As String, ByVal value As Object)
+            ParameterName = name
+            Me.Value = value
+        End Sub
+
+        Public Sub New(ByVal name As String, ByVal type As OleDbType)
+            ParameterName = name
+            OleDbType = type
+        End Sub
+
+        Public Property OleDbType As OleDbType
+        Public Overrides Property DbType As DbType
+        Public Overrides Property Direction As ParameterDirection = ParameterDirection.Input
+        Public Overrides Property IsNullable As Boolean
+        Public Overrides Property ParameterName As String = ""
+        Public Overrides Property Size As Integer
+        Public Overrides Property SourceColumn As String = ""
+        Public Overrides Property SourceColumnNullMapping As Boolean
+        Public Overrides Property Value As Object
+
+        Public Overrides Sub ResetDbType()
+        End Sub
+
+        ' The value as the column type of the parameter wants it: text for a date parameter is read
+        ' in the regional order, as OLE DB converts it.
+        Friend Function DbValue() As Object
+            If OleDbType = OleDbType.Date AndAlso TypeOf Value Is String Then
+                Dim d As Date
+                If AccessSql.TextToDate(CStr(Value), d) Then Return AccessSql.ToDb(d)
+            End If
+            Return AccessSql.ToDb(Value)
+        End Function
+    End Class
+
+    Public Class OleDbParameterCollection
+        Inherits DbParameterCollection
+
+        Private ReadOnly items As New List(Of OleDbParameter)
+
+        Public Overloads Function Add(ByVal p As OleDbParameter) As OleDbParameter
+            items.Add(p)
+            Return p
+        End Function
+
+        Public Overrides Function Add(ByVal value As Object) As Integer
+            items.Add(CType(value, OleDbParameter))
+            Return items.Count - 1
+        End Function
+
+        Public Overloads Function Add(ByVal name As String, ByVal type As OleDbType) As OleDbParameter
+            Return Add(New OleDbParameter(name, type))
+        End Function
+
+        Public Overloads Function Add(ByVal name As String, ByVal type As OleDbType, ByVal size As Integer) As OleDbParameter
+            Return Add(New OleDbParameter(name, type) With {.Size = size})
+        End Function
+
+        Public Function AddWithValue(ByVal name As String, ByVal value As Object) As OleDbParameter
+            Return Add(New OleDbParameter(name, value))
+        End Function
+
+        Default Public Shadows Property Item(ByVal index As Integer) As OleDbParameter
+            Get
+                Return items(index)
+            End Get
+            Set(ByVal value As OleDbParameter)
+                items(index) = value
+            End Set
+        End Property
+
+        Default Public Shadows Property Item(ByVal name As String) As OleDbParameter
+            Get
+                Return items(IndexOf(name))
+            End Get
+            Set(ByVal value As OleDbParameter)
+                items(IndexOf(name)) = value
+            End Set
+        End Property
+
+        Public Overrides ReadOnly Property Count As Integer
+            Get
+                Return items.Count
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property SyncRoot As Object
+            Get
+                Return items
+            End Get
+        End Property
+
+        Public Overrides Sub AddRange(ByVal values As Array)
+            For Each v As Object In values
+                Add(v)
+            Next
+        End Sub
+
+        Public Overrides Sub Clear()
+            items.Clear()
+        End Sub
+
+        Public Overrides Function Contains(ByVal value As Object) As Boolean
+            Return items.Contains(TryCast(value, OleDbParameter))
+        End Function
+
+        Public Overrides Function Contains(ByVal value As String) As Boolean
+            Return IndexOf(value) >= 0
+        End Function
+
+        Public Overrides Sub CopyTo(ByVal array As Array, ByVal index As Integer)
+            CType(items, ICollection).CopyTo(array, index)
+        End Sub
+
+        Public Overrides Function GetEnumerator() As IEnumerator
+            Return items.GetEnumerator()
+        End Function
+
+        Protected Overrides Function GetParameter(ByVal index As Integer) As DbParameter
+            Return items(index)
+        End Function
+
+        Protected Overrides Function GetParameter(ByVal parameterName As String) As DbParameter
+            Return items(IndexOf(parameterName))
+        End Function
+
+        Public Overrides Function IndexOf(ByVal value As Object) As Integer
+            Return items.IndexOf(TryCast(value, OleDbParameter))
+        End Function
+
+        Public Overrides Function IndexOf(ByVal parameterName As String) As Integer
+            Return items.FindIndex(Function(p) String.Equals(p.ParameterName, parameterName, StringComparison.OrdinalIgnoreCase))
+        End Function
+
+        Public Overrides Sub Insert(ByVal index As Integer, ByVal value As Object)
+            items.Insert(index, CType(value, OleDbParameter))
+        End Sub
+
+        Public Overrides Sub Remove(ByVal value As Object)
+            items.Remove(CType(value, OleDbParameter))
+        End Sub
+
+        Public Overrides Sub RemoveAt(ByVal index As Integer)
+            items.RemoveAt(index)
+        End Sub
+
+        Public Overrides Sub RemoveAt(ByVal parameterName As String)
+            items.RemoveAt(IndexOf(parameterName))
+        End Sub
+
+        Protected Overrides Sub SetParameter(ByVal index As Integer, ByVal value As DbParameter)
+            items(index) = CType(value, OleDbParameter)
+        End Sub
+
+        Protected Overrides Sub SetParameter(ByVal parameterName As String, ByVal value As DbParameter)
+            items(IndexOf(parameterName)) = CType(value, OleDbParameter)
+        End Sub
+    End Class
+
+    Public Class OleDbCommand
+        Inherits DbCommand
+
+        Private ReadOnly params As New OleDbParameterCollection()
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal cmdText As String)
+            CommandText = cmdText
+        End Sub
+
+        Public Sub New(ByVal cmdText As String, ByVal connection As OleDbConnection)
+            CommandText = cmdText
+            Me.Connection = connection
+        End Sub
+
+        Public Sub New(ByVal cmdText As String, ByVal connection As OleDbConnection, ByVal transaction As OleDbTransaction)
+            Me.New(cmdText, connection)
+            Me.Transaction = transaction
+        End Sub
+
+        Public Overrides Property CommandText As String = ""
+        Public Overrides Property CommandTimeout As Integer = 30
+        Public Overrides Property CommandType As CommandType = CommandType.Text
+        Public Overrides Property DesignTimeVisible As Boolean
+        Public Overrides Property UpdatedRowSource As UpdateRowSource
+        Public Shadows Property Connection As OleDbConnection
+        Public Shadows Property Transaction As OleDbTransaction
+
+        Public Shadows ReadOnly Property Parameters As OleDbParameterCollection
+            Get
+                Return params
+            End Get
+        End Property
+
+        Protected Overrides ReadOnly Property DbParameterCollection As DbParameterCollection
+            Get
+                Return params
+            End Get
+        End Property
+
+        Protected Overrides Property DbConnection As DbConnection
+            Get
+                Return Connection
+            End Get
+            Set(ByVal value As DbConnection)
+                Connection = CType(value, OleDbConnection)
+            End Set
+        End Property
+
+        Protected Overrides Property DbTransaction As DbTransaction
+            Get
+                Return Transaction
+            End Get
+            Set(ByVal value As DbTransaction)
+                Transaction = CType(value, OleDbTransaction)
+            End Set
+        End Property
+
+        ' The SQLite command for this command's Access SQL and parameters.
+        Private Function Build() As SqliteCommand
+            If Connection Is Nothing OrElse Connection.Inner Is Nothing Then Throw New InvalidOperationException("ExecuteReader requires an open and available Connection.")
+            Dim markers As Integer
+            Dim cmd As New SqliteCommand(AccessSql.Translate(CommandText, markers), Connection.Inner)
+            If Transaction IsNot Nothing AndAlso Transaction.Inner IsNot Nothing Then cmd.Transaction = Transaction.Inner
+            For i As Integer = 1 To Math.Min(markers, params.Count)
+                cmd.Parameters.Add(New SqliteParameter("@p" & i, params(i - 1).DbValue()))
+            Next
+            Return cmd
+        End Function
+
+        Public Overrides Function ExecuteNonQuery() As Integer
+            Using cmd As SqliteCommand = Build()
+                Return cmd.ExecuteNonQuery()
+            End Using
+        End Function
+
+        Public Overrides Function ExecuteScalar() As Object
+            Using r As OleDbDataReader = ExecuteReader()
+                If r.Read() AndAlso r.FieldCount > 0 Then Return r.GetValue(0)
+                Return Nothing
+            End Using
+        End Function
+
+        Public Shadows Function ExecuteReader() As OleDbDataReader
+            Return New OleDbDataReader(Build().ExecuteReader())
+        End Function
+
+        Public Shadows Function ExecuteReader(ByVal behavior As CommandBehavior) As OleDbDataReader
+            Return New OleDbDataReader(Build().ExecuteReader(behavior))
+        End Function
+
+        Protected Overrides Function ExecuteDbDataReader(ByVal behavior As CommandBehavior) As DbDataReader
+            Return ExecuteReader(behavior)
+        End Function
+
+        Public Overrides Sub Cancel()
+        End Sub
+
+        Public Overrides Sub Prepare()
+        End Sub
+
+        Protected Overrides Function CreateDbParameter() As DbParameter
+            Return New OleDbParameter()
+        End Function
+    End Class
+
+    ''' <summary>A reader over SQLite rows; date columns holding text are read as Access reads them.</summary>
+    Public Class OleDbDataReader
+        Inherits DbDataReader
+
+        Private ReadOnly inner As SqliteDataReader
+
+        Friend Sub New(ByVal reader As SqliteDataReader)
+            inner = reader
+        End Sub
+
+        Public Overrides Function GetValue(ByVal ordinal As Integer) As Object
+            Try
+                Return inner.GetValue(ordinal)
+            Catch ex As FormatException
+                Dim d As Date
+                If AccessSql.TextToDate(Convert.ToString(inner.GetString(ordinal)), d) Then Return d
+                Return DBNull.Value
+            End Try
+        End Function
+
+        Public Overrides Function GetValues(ByVal values() As Object) As Integer
+            Dim n As Integer = Math.Min(values.Length, FieldCount)
+            For i As Integer = 0 To n - 1
+                values(i) = GetValue(i)
+            Next
+            Return n
+        End Function
+
+        Default Public Overrides ReadOnly Property Item(ByVal ordinal As Integer) As Object
+            Get
+                Return GetValue(ordinal)
+            End Get
+        End Property
+
+        Default Public Overrides ReadOnly Property Item(ByVal name As String) As Object
+            Get
+                Return GetValue(GetOrdinal(name))
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property Depth As Integer
+            Get
+                Return inner.Depth
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property FieldCount As Integer
+            Get
+                Return inner.FieldCount
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property HasRows As Boolean
+            Get
+                Return inner.HasRows
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property IsClosed As Boolean
+            Get
+                Return inner.IsClosed
+            End Get
+        End Property
+
+        Public Overrides ReadOnly Property RecordsAffected As Integer
+            Get
+                Return inner.RecordsAffected
+            End Get
+        End Property
+
+        Public Overrides Sub Close()
+            inner.Close()
+        End Sub
+
+        Public Overrides Function GetBoolean(ByVal ordinal As Integer) As Boolean
+            Return Convert.ToBoolean(GetValue(ordinal))
+        End Function
+
+        Public Overrides Function GetByte(ByVal ordinal As Integer) As Byte
+            Return Convert.ToByte(GetValue(ordinal))
+        End Function
+
+        Public Overrides Function GetBytes(ByVal ordinal As Integer, ByVal dataOffset As Long, ByVal buffer() As Byte, ByVal bufferOffset As Integer, ByVal length As Integer) As Long
+            Return inner.GetBytes(ordinal, dataOffset, buffer, bufferOffset, length)
+        End Function
+
+        Public Overrides Function GetChar(ByVal ordinal As Integer) As Char
+            Return Convert.ToChar(GetValue(ordinal))
+        End Function
+
+        Public Overrides Function GetChars(ByVal ordinal As Integer, ByVal dataOffset As Long, ByVal buffer() As Char, ByVal bufferOffset As Integer, ByVal length As Integer) As Long
+            Return inner.GetChars(ordinal, dataOffset, buffer, bufferOffset, length)
+        End Function
+
+        Public Overrides Function GetDataTypeName(ByVal ordinal As Integer) As String
+            Return inner.GetDataTypeName(ordinal)
+        End Function
+
+        Public Overrides Function GetDateTime(ByVal ordinal As Integer) As Date
+            Return Convert.ToDateTime(GetValue(ordinal))
+        End Function
+
+        Public Overrides Function GetDecimal(ByVal ordinal As Integer) As Decimal
+            Return Convert.ToDecimal(GetValue(ordinal))
+        End Function
+
+        Public Overrides Function GetDouble(ByVal ordinal As Integer) As Double
+            Return Convert.ToDouble(GetValue(ordinal))
+        End Function
+
+        Public Overrides Function GetEnumerator() As IEnumerator
+            Return New DbEnumerator(Me)
+        End Function
+
+        Public Overrides Function GetFieldType(ByVal ordinal As Integer) As Type
+            Return inner.GetFieldType(ordinal)
+        End Function
+
+        Public Overrides Function GetFloat(ByVal ordinal As Integer) As Single
+            Return Convert.ToSingle(GetValue(ordinal))
+        End Function
+
+        Public Overrides Function GetGuid(ByVal ordinal As Integer) As Guid
+            Return inner.GetGuid(ordinal)
+        End Function
+
+        Public Overrides Function GetInt16(ByVal ordinal As Integer) As Short
+            Return Convert.ToInt16(GetValue(ordinal))
+        End Function
+
+        Public Overrides Function GetInt32(ByVal ordinal As Integer) As Integer
+            Return Convert.ToInt32(GetValue(ordinal))
+        End Function
+
+        Public Overrides Function GetInt64(ByVal ordinal As Integer) As Long
+            Return Convert.ToInt64(GetValue(ordinal))
+        End Function
+
+        Public Overrides Function GetName(ByVal ordinal As Integer) As String
+            Return inner.GetName(ordinal)
+        End Function
+
+        Public Overrides Function GetOrdinal(ByVal name As String) As Integer
+            Return inner.GetOrdinal(name)
+        End Function
+
+        Public Overrides Function GetSchemaTable() As DataTable
+            Return inner.GetSchemaTable()
+        End Function
+
+        Public Overrides Function GetString(ByVal ordinal As Integer) As String
+            Return Convert.ToString(GetValue(ordinal))
+        End Function
+
+        Public Overrides Function IsDBNull(ByVal ordinal As Integer) As Boolean
+            Return inner.IsDBNull(ordinal)
+        End Function
+
+        Public Overrides Function NextResult() As Boolean
+            Return inner.NextResult()
+        End Function
+
+        Public Overrides Function Read() As Boolean
+            Return inner.Read()
+        End Function
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then inner.Dispose()
+            MyBase.Dispose(disposing)
+        End Sub
+    End Class
+
+    Public Class OleDbDataAdapter
+        Inherits DbDataAdapter
+
+        Public Sub New()
+        End Sub
+
+        Public Sub New(ByVal selectCommand As OleDbCommand)
+            Me.SelectCommand = selectCommand
+        End Sub
+
+        Public Sub New(ByVal selectCommandText As String, ByVal selectConnection As OleDbConnection)
+            SelectCommand = New OleDbCommand(selectCommandText, selectConnection)
+        End Sub
+
+        Public Sub New(ByVal selectCommandText As String, ByVal selectConnectionString As String)
+            SelectCommand = New OleDbCommand(selectCommandText, New OleDbConnection(selectConnectionString))
+        End Sub
+
+        Public Shadows Property SelectCommand As OleDbCommand
+            Get
+                Return CType(MyBase.SelectCommand, OleDbCommand)
+            End Get
+            Set(ByVal value As OleDbCommand)
+                MyBase.SelectCommand = value
+            End Set
+        End Property
+    End Class
+
+End Namespace
