@@ -1249,13 +1249,13 @@ L0:
     ''' </summary>
     Public Sub OpenGlobalCon(ByVal ADOStrcnn As String, ByVal ADOStrcnn3 As String)
         On Error Resume Next
-        If G_OleCon.State = ConnectionState.Open Then
+        If G_OleCon IsNot Nothing AndAlso G_OleCon.State = ConnectionState.Open Then
         Else
             G_OleCon = New OleDbConnection(ADOStrcnn)
             G_OleCon.Open()
         End If
 
-        If G_OleCon2.State = ConnectionState.Open Then
+        If G_OleCon2 IsNot Nothing AndAlso G_OleCon2.State = ConnectionState.Open Then
         Else
             G_OleCon2 = New OleDbConnection(ADOStrcnn3)
             G_OleCon2.Open()

@@ -97,7 +97,7 @@ Partial Public Class frmCreateLoan
     ' One two-line journal, Dr drAc and Cr crAc, numbered from the journal pool; its number.
     Private Function WriteLoanJournal(ByVal con As OleDbConnection, ByVal mdate As Date, ByVal narration As String, ByVal drAc As Long, ByVal crAc As Long, ByVal amount As Double) As String
         Dim txtno As New TextBox
-        pmsessgballJournal.JK_NewMultiSeriesNo_All(txtno, "", Format(mdate, "dd/MM/yyyy"), CType(0, String), "journal", "mno", "mdate", False, 0, "1111111", 1)
+        pmsessgballJournal.JK_NewMultiSeriesNo_All(txtno, "", Format(mdate, "dd\/MM\/yyyy"), CType(0, String), "journal", "mno", "mdate", False, 0, "1111111", 1)
         pmsessgballJournal.JK_AcceptAll(txtno.Text, "journal", "1111111")
         Dim jno As String = txtno.Text
         Using cmd As New OleDbCommand("INSERT INTO JOURNAL (MNO, MDATE, MOP, NARRATION, NOOFITEM, CSNO) VALUES (?, ?, 'C', ?, 2, ?)", con)

@@ -6,7 +6,7 @@ Imports AccessStandIn
 Public Class TestDb
     Implements IDisposable
 
-    Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "pmstest" & Guid.NewGuid().ToString("N"))
+    Public ReadOnly Folder As String = Path.Combine(Path.GetTempPath(), "erptest" & Guid.NewGuid().ToString("N"))
     Public ReadOnly ConStr As String
 
     Public Sub New()

@@ -127,6 +127,12 @@ CREATE TABLE [groupaccount] (
 CREATE TABLE [internalpara] (
   [sno] INTEGER DEFAULT 0
 );
+CREATE TABLE [invmaxno] (
+  [itype] TEXT COLLATE NOCASE,
+  [maxinvdate] DATETIME,
+  [seriesn] TEXT COLLATE NOCASE,
+  [sno] TEXT COLLATE NOCASE
+);
 CREATE TABLE [journal] (
   [cleardate] DATETIME,
   [csno] INTEGER DEFAULT 0,
@@ -590,7 +596,7 @@ CREATE TABLE [xxx] (
   [loggedinuser] DOUBLE DEFAULT 0,
   [name] TEXT COLLATE NOCASE,
   [no] INTEGER DEFAULT 0,
-  [sno] INTEGER DEFAULT 0,
+  [sno] TEXT COLLATE NOCASE,
   [time] TEXT COLLATE NOCASE,
   [windowid] TEXT COLLATE NOCASE
 );
