@@ -6,17 +6,19 @@ Imports pmsCommonNet4
 ''' The host ERP's part: a database file, created from the shipped schema when it is missing,
 ''' and one opener of the library called as the host calls it.
 ''' Usage: pmsHostExample.exe DATABASE.accdb OPENER, the file name starting with "pms" (the pool
-''' and user-log databases pmswt* and pmsur* are made beside it).
+''' user-log and tax databases pmswt*, pmsur* and PmsTax* are made beside it).
 ''' </summary>
 Public Module Host
 
     Public ReadOnly Openers As String() = {"createloan", "interestraiser", "loanclub", "penalty", "loancloser", "emi", "eminormal", "comfed", "ordertosale", "loanregister"}
 
+    ' The path is written with backslashes, as on the host's Windows: the library takes the
+    ' folder and file name apart at "\" (MONO_IOMAP=all lets such paths work here).
     Public Function ConnectionString(ByVal path As String) As String
-        Return "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & path & ";Persist Security Info=False;"
+        Return "Provider=Microsoft.ACE.OLEDB.12.0;Data Source=" & path.Replace("/", "\") & ";Persist Security Info=False;"
     End Function
 
-    ''' <summary>Creates the main, pool and user-log databases beside each other where missing; the main one's connection string.</summary>
+    ''' <summary>Creates the main, pool, user-log and tax databases beside each other where missing; the main one's connection string.</summary>
     Public Function CreateDatabases(ByVal path As String) As String
         Dim dir As String = IO.Path.GetDirectoryName(IO.Path.GetFullPath(path))
         Dim name As String = IO.Path.GetFileName(path)
@@ -24,6 +26,7 @@ Public Module Host
         CreateDatabase(IO.Path.Combine(dir, name), IO.Path.Combine(schemaDir, "pms.sql"))
         CreateDatabase(IO.Path.Combine(dir, name.Replace("pms", "pmswt")), IO.Path.Combine(schemaDir, "pmswt.sql"))
         CreateDatabase(IO.Path.Combine(dir, "pmsur" & name.Replace("pms", "")), IO.Path.Combine(schemaDir, "pmsur.sql"))
+        CreateDatabase(IO.Path.Combine(dir, name.Replace("pms", "PmsTax")), IO.Path.Combine(schemaDir, "PmsTax.sql"))
         Return ConnectionString(IO.Path.Combine(dir, name))
     End Function
 
