@@ -4,8 +4,9 @@ Namespace pmsCommonNet4
 ''' <summary>
 ''' Saving, reading and clearing a loan of frmCreateLoan. A loan is one LoanAllotment row and two
 ''' journals, whose numbers stand in LoanAllotment.JRLNo and in lblJrNo as "first,second": the
-''' first pays the loan out (Dr party, Cr cash, party 1, or the bank picked), the second moves
-''' it to the loan principal account (Dr principal account, Cr party). Journal numbers come from
+''' first books the loan to the party against the loan principal account (Dr party, Cr principal
+''' account), the second pays it out of that account (Dr principal account, Cr cash, party 1, or
+''' the bank picked), so the party owes the loan amount. Journal numbers come from
 ''' the journal pool of pmsEssGbNetAll, which the opener started.
 ''' </summary>
 Partial Public Class frmCreateLoan
@@ -54,8 +55,8 @@ Partial Public Class frmCreateLoan
             End If
 
             Dim narration As String = "LOAN " & loanId & " " & frm.TxtPartyName.Text.Trim
-            Dim jr1 As String = WriteLoanJournal(con, loanDate, narration, pcode, payAc, amount)
-            Dim jr2 As String = WriteLoanJournal(con, loanDate, narration, principalAc, pcode, amount)
+            Dim jr1 As String = WriteLoanJournal(con, loanDate, narration, pcode, principalAc, amount)
+            Dim jr2 As String = WriteLoanJournal(con, loanDate, narration, principalAc, payAc, amount)
             frm.lblJrNo.Text = jr1 & "," & jr2
 
             Using cmd As New OleDbCommand("INSERT INTO LoanAllotment (LoanID, LoanDate, pcode, LoanType, LoanStyle, LoanAmount, LoanTenure, InterestType, InterestRate, SalesManNo, Documents, Narration, PaymentMode, BankAc, PrincipalAc, InterestAc, PenaltyAc, FineCalcType, FinePerAmt, FineCalcOn, PenaltyDay, InterestDuesDate, LoanClosed, JRLNo) VALUES (?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, ?, 0, ?)", con)
@@ -97,7 +98,7 @@ Partial Public Class frmCreateLoan
     ' One two-line journal, Dr drAc and Cr crAc, numbered from the journal pool; its number.
     Private Function WriteLoanJournal(ByVal con As OleDbConnection, ByVal mdate As Date, ByVal narration As String, ByVal drAc As Long, ByVal crAc As Long, ByVal amount As Double) As String
         Dim txtno As New TextBox
-        pmsessgballJournal.JK_NewMultiSeriesNo_All(txtno, "", Format(mdate, "dd\/MM\/yyyy"), CType(0, String), "journal", "mno", "mdate", False, 0, "1111111", 1)
+        pmsessgballJournal.JK_NewMultiSeriesNo_All(txtno, "", Format(mdate, "dd/MM/yyyy"), CType(0, String), "journal", "mno", "mdate", False, 0, "1111111", 1)
         pmsessgballJournal.JK_AcceptAll(txtno.Text, "journal", "1111111")
         Dim jno As String = txtno.Text
         Using cmd As New OleDbCommand("INSERT INTO JOURNAL (MNO, MDATE, MOP, NARRATION, NOOFITEM, CSNO) VALUES (?, ?, 'C', ?, 2, ?)", con)

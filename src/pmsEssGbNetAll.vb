@@ -1230,9 +1230,9 @@ L3:
 
         Dim jkdfinal As Date
 
-        Dim arrsplitdate() As String = Split(P_Date, "/")
-        ' The three parts are rejoined and converted to Date by the current culture. P_Date needs
-        ' at least three slash-separated parts; fewer throws here, outside any Try.
+        Dim arrsplitdate() As String = Split(Replace(P_Date, Globalization.CultureInfo.CurrentCulture.DateTimeFormat.DateSeparator, "/"), "/")
+        ' The three parts, separated by "/" or the culture's date separator, are rejoined and converted
+        ' to Date by the current culture. Fewer than three parts throws here, outside any Try.
         jkdfinal = arrsplitdate(0) & "/" & arrsplitdate(1) & "/" & arrsplitdate(2)
 
         Dim lrw_jk As Integer = asNoOfRecord

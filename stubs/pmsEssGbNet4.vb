@@ -13,7 +13,7 @@ Namespace pmsEssGbNet4
             Me.windowId = windowId
             pool.Main(conStr, conStr2, pmsCommonNet4.PmsLoanV4Global.LoginOperator, Today, Now, False, 0)
             Dim box As New System.Windows.Forms.TextBox()
-            pool.JK_NewMultiSeriesNo_All(box, seriesName, Format(CDate(invDate), "dd\/MM\/yyyy"), "", "Sale", "invno", "invdate", True, 0, windowId, 1)
+            pool.JK_NewMultiSeriesNo_All(box, seriesName, Format(CDate(invDate), "dd/MM/yyyy"), "", "Sale", "invno", "invdate", True, 0, windowId, 1)
             Return box.Text
         End Function
 

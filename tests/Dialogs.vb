@@ -1,20 +1,22 @@
 ''' <summary>
-''' Answers the modal message boxes and dialogs that a job opens: a WinForms timer on the test's
-''' thread finds the open modal window and closes it with the answer given.
+''' Answers the modal windows that a job opens (message boxes, the date dialog, the pickers): a
+''' WinForms timer on the test's thread hands each newly shown modal form to the test's handler,
+''' or, without one, closes it with the answer given. Seen lists the modal forms' titles and texts.
 ''' </summary>
 Public Class Dialogs
     Implements IDisposable
 
-    Private ReadOnly timer As New Timer() With {.Interval = 150}
+    Private ReadOnly timer As New Timer() With {.Interval = 100}
+    Private ReadOnly handled As New HashSet(Of Form)
     Public ReadOnly Seen As New List(Of String)
 
-    Public Sub New(ByVal answer As DialogResult)
+    Public Sub New(ByVal answer As DialogResult, Optional ByVal handler As Func(Of Form, Boolean) = Nothing)
         AddHandler timer.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
-                                       If f.Modal Then
-                                           Seen.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
-                                           f.DialogResult = answer
-                                       End If
+                                       If Not f.Modal OrElse Not f.Visible OrElse handled.Contains(f) Then Continue For
+                                       handled.Add(f)
+                                       Seen.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
+                                       If handler Is Nothing OrElse Not handler(f) Then f.DialogResult = answer
                                    Next
                                End Sub
         timer.Start()
