@@ -34,7 +34,9 @@ Public Module Host
         If File.Exists(path) Then Exit Sub
         Using con As New SqliteConnection("Data Source=" & path & ";Version=3;")
             con.Open()
-            Using cmd As New SqliteCommand(File.ReadAllText(schema), con)
+            ' Write-ahead logging lets one connection read while another writes, as Access's
+            ' record locking does; the mode stays with the file.
+            Using cmd As New SqliteCommand("PRAGMA journal_mode=WAL;" & File.ReadAllText(schema), con)
                 cmd.ExecuteNonQuery()
             End Using
         End Using

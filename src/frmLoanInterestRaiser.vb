@@ -165,6 +165,7 @@ Partial Public Class frmLoanInterestRaiser
                 Continue For
             End If
             frm = Format(fromDate, "dd/MM/yyyy")
+            fd = fromDate
             If r.Item("LoanTenure") = 0 Then
                 r.Item("LoanTenure") = 1
                 toD = Format(r.Item("InterestDuesDate"), "dd/MM/yyyy")

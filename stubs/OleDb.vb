@@ -417,11 +417,11 @@ Namespace System.Data.OleDb
         End Function
 
         Public Shadows Function ExecuteReader() As OleDbDataReader
-            Return New OleDbDataReader(Build().ExecuteReader())
+            Return New OleDbDataReader(Build(), CommandBehavior.Default)
         End Function
 
         Public Shadows Function ExecuteReader(ByVal behavior As CommandBehavior) As OleDbDataReader
-            Return New OleDbDataReader(Build().ExecuteReader(behavior))
+            Return New OleDbDataReader(Build(), behavior)
         End Function
 
         Protected Overrides Function ExecuteDbDataReader(ByVal behavior As CommandBehavior) As DbDataReader
@@ -439,31 +439,76 @@ Namespace System.Data.OleDb
         End Function
     End Class
 
-    ''' <summary>A reader over SQLite rows; date columns holding text are read as Access reads them.</summary>
+    ''' <summary>
+    ''' The rows of a statement, read at once so that no SQLite statement outlives its command (a
+    ''' reader the code leaves open holds no lock). Date columns holding text are read as Access
+    ''' reads them; a column without a declared type takes the type of its values.
+    ''' </summary>
     Public Class OleDbDataReader
         Inherits DbDataReader
 
-        Private ReadOnly inner As SqliteDataReader
+        Private ReadOnly names As String()
+        Private ReadOnly types As Type()
+        Private ReadOnly typeNames As String()
+        Private ReadOnly rows As New List(Of Object())
+        Private ReadOnly affected As Integer
+        Private pos As Integer = -1
+        Private closed As Boolean
 
-        Friend Sub New(ByVal reader As SqliteDataReader)
-            inner = reader
+        Friend Sub New(ByVal cmd As SqliteCommand, ByVal behavior As CommandBehavior)
+            Using c As SqliteCommand = cmd, r As SqliteDataReader = c.ExecuteReader(behavior And Not CommandBehavior.CloseConnection)
+                Dim n As Integer = r.FieldCount
+                ReDim names(n - 1), types(n - 1), typeNames(n - 1)
+                For i As Integer = 0 To n - 1
+                    names(i) = r.GetName(i)
+                    typeNames(i) = r.GetDataTypeName(i)
+                Next
+                While r.Read()
+                    Dim values(n - 1) As Object
+                    For i As Integer = 0 To n - 1
+                        Try
+                            values(i) = r.GetValue(i)
+                        Catch ex As FormatException
+                            Dim d As Date
+                            values(i) = If(AccessSql.TextToDate(Convert.ToString(r.GetString(i)), d), CObj(d), DBNull.Value)
+                        End Try
+                    Next
+                    rows.Add(values)
+                End While
+                For i As Integer = 0 To n - 1
+                    Dim col As Integer = i
+                    Dim seen = rows.Select(Function(v) v(col)).Where(Function(v) Not Convert.IsDBNull(v)).Select(Function(v) v.GetType()).Distinct().ToList()
+                    If seen.Count = 1 Then
+                        types(i) = seen(0)
+                    ElseIf seen.Count > 1 AndAlso seen.All(Function(t) t Is GetType(Long) OrElse t Is GetType(Double) OrElse t Is GetType(Integer)) Then
+                        types(i) = GetType(Double)
+                    ElseIf seen.Count > 1 Then
+                        types(i) = GetType(String)
+                    Else
+                        types(i) = r.GetFieldType(i)
+                    End If
+                Next
+                For Each v In rows
+                    For i As Integer = 0 To n - 1
+                        If Not Convert.IsDBNull(v(i)) AndAlso v(i).GetType() IsNot types(i) Then v(i) = Convert.ChangeType(v(i), types(i), Globalization.CultureInfo.InvariantCulture)
+                    Next
+                Next
+                affected = r.RecordsAffected
+            End Using
         End Sub
 
+        Private Function Current() As Object()
+            If closed OrElse pos < 0 OrElse pos >= rows.Count Then Throw New InvalidOperationException("No data exists for the row/column.")
+            Return rows(pos)
+        End Function
+
         Public Overrides Function GetValue(ByVal ordinal As Integer) As Object
-            Try
-                Return inner.GetValue(ordinal)
-            Catch ex As FormatException
-                Dim d As Date
-                If AccessSql.TextToDate(Convert.ToString(inner.GetString(ordinal)), d) Then Return d
-                Return DBNull.Value
-            End Try
+            Return Current()(ordinal)
         End Function
 
         Public Overrides Function GetValues(ByVal values() As Object) As Integer
             Dim n As Integer = Math.Min(values.Length, FieldCount)
-            For i As Integer = 0 To n - 1
-                values(i) = GetValue(i)
-            Next
+            Array.Copy(Current(), values, n)
             Return n
         End Function
 
@@ -481,36 +526,36 @@ Namespace System.Data.OleDb
 
         Public Overrides ReadOnly Property Depth As Integer
             Get
-                Return inner.Depth
+                Return 0
             End Get
         End Property
 
         Public Overrides ReadOnly Property FieldCount As Integer
             Get
-                Return inner.FieldCount
+                Return names.Length
             End Get
         End Property
 
         Public Overrides ReadOnly Property HasRows As Boolean
             Get
-                Return inner.HasRows
+                Return rows.Count > 0
             End Get
         End Property
 
         Public Overrides ReadOnly Property IsClosed As Boolean
             Get
-                Return inner.IsClosed
+                Return closed
             End Get
         End Property
 
         Public Overrides ReadOnly Property RecordsAffected As Integer
             Get
-                Return inner.RecordsAffected
+                Return affected
             End Get
         End Property
 
         Public Overrides Sub Close()
-            inner.Close()
+            closed = True
         End Sub
 
         Public Overrides Function GetBoolean(ByVal ordinal As Integer) As Boolean
@@ -522,7 +567,11 @@ Namespace System.Data.OleDb
         End Function
 
         Public Overrides Function GetBytes(ByVal ordinal As Integer, ByVal dataOffset As Long, ByVal buffer() As Byte, ByVal bufferOffset As Integer, ByVal length As Integer) As Long
-            Return inner.GetBytes(ordinal, dataOffset, buffer, bufferOffset, length)
+            Dim b() As Byte = CType(GetValue(ordinal), Byte())
+            If buffer Is Nothing Then Return b.Length
+            Dim n As Integer = CInt(Math.Min(length, b.Length - dataOffset))
+            Array.Copy(b, dataOffset, buffer, bufferOffset, n)
+            Return n
         End Function
 
         Public Overrides Function GetChar(ByVal ordinal As Integer) As Char
@@ -530,11 +579,15 @@ Namespace System.Data.OleDb
         End Function
 
         Public Overrides Function GetChars(ByVal ordinal As Integer, ByVal dataOffset As Long, ByVal buffer() As Char, ByVal bufferOffset As Integer, ByVal length As Integer) As Long
-            Return inner.GetChars(ordinal, dataOffset, buffer, bufferOffset, length)
+            Dim s As String = GetString(ordinal)
+            If buffer Is Nothing Then Return s.Length
+            Dim n As Integer = CInt(Math.Min(length, s.Length - dataOffset))
+            s.CopyTo(CInt(dataOffset), buffer, bufferOffset, n)
+            Return n
         End Function
 
         Public Overrides Function GetDataTypeName(ByVal ordinal As Integer) As String
-            Return inner.GetDataTypeName(ordinal)
+            Return typeNames(ordinal)
         End Function
 
         Public Overrides Function GetDateTime(ByVal ordinal As Integer) As Date
@@ -554,7 +607,7 @@ Namespace System.Data.OleDb
         End Function
 
         Public Overrides Function GetFieldType(ByVal ordinal As Integer) As Type
-            Return inner.GetFieldType(ordinal)
+            Return types(ordinal)
         End Function
 
         Public Overrides Function GetFloat(ByVal ordinal As Integer) As Single
@@ -562,7 +615,7 @@ Namespace System.Data.OleDb
         End Function
 
         Public Overrides Function GetGuid(ByVal ordinal As Integer) As Guid
-            Return inner.GetGuid(ordinal)
+            Return CType(GetValue(ordinal), Guid)
         End Function
 
         Public Overrides Function GetInt16(ByVal ordinal As Integer) As Short
@@ -578,15 +631,25 @@ Namespace System.Data.OleDb
         End Function
 
         Public Overrides Function GetName(ByVal ordinal As Integer) As String
-            Return inner.GetName(ordinal)
+            Return names(ordinal)
         End Function
 
         Public Overrides Function GetOrdinal(ByVal name As String) As Integer
-            Return inner.GetOrdinal(name)
+            For i As Integer = 0 To names.Length - 1
+                If String.Equals(names(i), name, StringComparison.OrdinalIgnoreCase) Then Return i
+            Next
+            Throw New IndexOutOfRangeException(name)
         End Function
 
         Public Overrides Function GetSchemaTable() As DataTable
-            Return inner.GetSchemaTable()
+            Dim t As New DataTable("SchemaTable")
+            t.Columns.Add("ColumnName", GetType(String))
+            t.Columns.Add("ColumnOrdinal", GetType(Integer))
+            t.Columns.Add("DataType", GetType(Type))
+            For i As Integer = 0 To names.Length - 1
+                t.Rows.Add(names(i), i, types(i))
+            Next
+            Return t
         End Function
 
         Public Overrides Function GetString(ByVal ordinal As Integer) As String
@@ -594,21 +657,19 @@ Namespace System.Data.OleDb
         End Function
 
         Public Overrides Function IsDBNull(ByVal ordinal As Integer) As Boolean
-            Return inner.IsDBNull(ordinal)
+            Return Convert.IsDBNull(GetValue(ordinal))
         End Function
 
         Public Overrides Function NextResult() As Boolean
-            Return inner.NextResult()
+            pos = rows.Count
+            Return False
         End Function
 
         Public Overrides Function Read() As Boolean
-            Return inner.Read()
+            If closed Then Return False
+            pos += 1
+            Return pos < rows.Count
         End Function
-
-        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-            If disposing Then inner.Dispose()
-            MyBase.Dispose(disposing)
-        End Sub
     End Class
 
     Public Class OleDbDataAdapter

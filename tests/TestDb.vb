@@ -38,7 +38,14 @@ Public Class TestDb
         Return dt
     End Function
 
+    ' The library keeps its pool connections for the life of the host process; each test is a
+    ' new host, so they are closed here.
     Public Sub Dispose() Implements IDisposable.Dispose
+        For Each con In {pmsCommonNet4.Common.G_OleCon, pmsCommonNet4.Common.G_OleCon2}
+            If con IsNot Nothing Then con.Close()
+        Next
+        pmsCommonNet4.Common.G_OleCon = Nothing
+        pmsCommonNet4.Common.G_OleCon2 = Nothing
         Try
             Directory.Delete(Folder, True)
         Catch

@@ -14,20 +14,29 @@ CREATE TABLE [area] (
   [stateno] INTEGER DEFAULT 0
 );
 CREATE TABLE [challan] (
+  [gross] DOUBLE DEFAULT 0,
   [invdate] DATETIME,
   [invno] TEXT COLLATE NOCASE,
-  [pcode] INTEGER DEFAULT 0
+  [lrdate] DATETIME,
+  [lrno] TEXT COLLATE NOCASE,
+  [pcode] INTEGER DEFAULT 0,
+  [sdate] DATETIME,
+  [sno] INTEGER DEFAULT 0,
+  [transport] TEXT COLLATE NOCASE
 );
 CREATE TABLE [challandetail] (
   [invno] TEXT COLLATE NOCASE,
   [pno1] INTEGER DEFAULT 0,
-  [quantity] DOUBLE DEFAULT 0
+  [qtybilled] DOUBLE DEFAULT 0,
+  [quantity] DOUBLE DEFAULT 0,
+  [sno] INTEGER DEFAULT 0
 );
 CREATE TABLE [company] (
   [address1] TEXT COLLATE NOCASE,
   [cname] TEXT COLLATE NOCASE,
   [phone1] TEXT COLLATE NOCASE,
   [prefix] TEXT COLLATE NOCASE,
+  [statecode] DOUBLE DEFAULT 0,
   [yearfrom] DATETIME,
   [yearto] DATETIME
 );
@@ -37,7 +46,10 @@ CREATE TABLE [credit] (
   [creditno] TEXT COLLATE NOCASE,
   [gross] DOUBLE DEFAULT 0,
   [lessdiscount] DOUBLE DEFAULT 0,
-  [pcode] INTEGER DEFAULT 0
+  [paid] INTEGER DEFAULT 0,
+  [pcode] INTEGER DEFAULT 0,
+  [postinginaccount] TEXT COLLATE NOCASE,
+  [remarks] TEXT COLLATE NOCASE
 );
 CREATE TABLE [creditdetail] (
   [amount] DOUBLE DEFAULT 0,
@@ -58,8 +70,11 @@ CREATE TABLE [cusparty] (
 );
 CREATE TABLE [debit] (
   [amount] DOUBLE DEFAULT 0,
+  [creditdate] DATETIME,
   [gross] DOUBLE DEFAULT 0,
-  [lessdiscount] DOUBLE DEFAULT 0
+  [lessdiscount] DOUBLE DEFAULT 0,
+  [pcode] INTEGER DEFAULT 0,
+  [postinginaccount] TEXT COLLATE NOCASE
 );
 CREATE TABLE [district] (
   [areano] INTEGER DEFAULT 0,
@@ -101,7 +116,10 @@ CREATE TABLE [emidetail] (
   [jrlno] TEXT COLLATE NOCASE,
   [monthno] INTEGER DEFAULT 0,
   [ostprincipal] DOUBLE DEFAULT 0,
-  [principalemiamount] DOUBLE DEFAULT 0
+  [paid] INTEGER DEFAULT 0,
+  [principal] DOUBLE DEFAULT 0,
+  [principalemiamount] DOUBLE DEFAULT 0,
+  [repayment] DOUBLE DEFAULT 0
 );
 CREATE TABLE [factorymaster] (
   [factoryname] TEXT COLLATE NOCASE,
@@ -118,6 +136,7 @@ CREATE TABLE [factoryvehicledetail] (
 CREATE TABLE [footerdetail] (
   [cramount] DOUBLE DEFAULT 0,
   [dramount] DOUBLE DEFAULT 0,
+  [mdate] DATETIME,
   [pcode] INTEGER DEFAULT 0
 );
 CREATE TABLE [groupaccount] (
@@ -125,32 +144,44 @@ CREATE TABLE [groupaccount] (
   [groupname] TEXT COLLATE NOCASE
 );
 CREATE TABLE [internalpara] (
+  [fieldname1] TEXT COLLATE NOCASE,
   [sno] INTEGER DEFAULT 0
 );
 CREATE TABLE [invmaxno] (
   [itype] TEXT COLLATE NOCASE,
   [maxinvdate] DATETIME,
+  [sale] DOUBLE DEFAULT 0,
   [seriesn] TEXT COLLATE NOCASE,
   [sno] TEXT COLLATE NOCASE
 );
 CREATE TABLE [journal] (
   [cleardate] DATETIME,
   [csno] INTEGER DEFAULT 0,
+  [emi] DOUBLE DEFAULT 0,
+  [emidetail] DOUBLE DEFAULT 0,
+  [emino] INTEGER DEFAULT 0,
+  [jrlno] TEXT COLLATE NOCASE,
   [mdate] DATETIME,
   [mno] TEXT COLLATE NOCASE,
   [mop] TEXT COLLATE NOCASE,
   [narration] TEXT COLLATE NOCASE,
-  [noofitem] INTEGER DEFAULT 0
+  [noofitem] INTEGER DEFAULT 0,
+  [procfeejrl] DOUBLE DEFAULT 0
 );
 CREATE TABLE [journaldetail] (
   [acctype] TEXT COLLATE NOCASE,
   [cramount] DOUBLE DEFAULT 0,
   [dramount] DOUBLE DEFAULT 0,
+  [emi] DOUBLE DEFAULT 0,
+  [emidetail] DOUBLE DEFAULT 0,
+  [emino] INTEGER DEFAULT 0,
+  [jrlno] TEXT COLLATE NOCASE,
   [mdate] DATETIME,
   [mno] TEXT COLLATE NOCASE,
   [mno2] INTEGER DEFAULT 0,
   [paid] INTEGER DEFAULT 0,
-  [pcode] INTEGER DEFAULT 0
+  [pcode] INTEGER DEFAULT 0,
+  [procfeejrl] DOUBLE DEFAULT 0
 );
 CREATE TABLE [loanallotment] (
   [bankac] DOUBLE DEFAULT 0,
@@ -194,7 +225,9 @@ CREATE TABLE [loaninterest] (
 CREATE TABLE [loaninterestclub] (
   [clubdate] DATETIME,
   [clubfrom] DOUBLE DEFAULT 0,
+  [items] DOUBLE DEFAULT 0,
   [noofitems] INTEGER DEFAULT 0,
+  [of] DOUBLE DEFAULT 0,
   [srno] INTEGER DEFAULT 0
 );
 CREATE TABLE [loaninterestclubdetail] (
@@ -216,10 +249,16 @@ CREATE TABLE [loaninterestdetail] (
   [finalinterest] DOUBLE DEFAULT 0,
   [interestamount] DOUBLE DEFAULT 0,
   [jrlno] TEXT COLLATE NOCASE,
+  [loanamount] DOUBLE DEFAULT 0,
   [loanid] INTEGER DEFAULT 0,
+  [principalamount] DOUBLE DEFAULT 0,
+  [remarks] TEXT COLLATE NOCASE,
   [srno] INTEGER DEFAULT 0
 );
 CREATE TABLE [mailsmssetting] (
+  [smsformname] TEXT COLLATE NOCASE,
+  [smsmessagetext] DOUBLE DEFAULT 0,
+  [smssentoption] DOUBLE DEFAULT 0,
   [sno] INTEGER DEFAULT 0
 );
 CREATE TABLE [mjournal] (
@@ -234,6 +273,8 @@ CREATE TABLE [mjournaldetail] (
 );
 CREATE TABLE [money] (
   [csno] INTEGER DEFAULT 0,
+  [emi] DOUBLE DEFAULT 0,
+  [emino] INTEGER DEFAULT 0,
   [fromwhere] TEXT COLLATE NOCASE,
   [mdate] DATETIME,
   [mno] TEXT COLLATE NOCASE,
@@ -241,25 +282,35 @@ CREATE TABLE [money] (
   [narration] TEXT COLLATE NOCASE,
   [noofitem] INTEGER DEFAULT 0,
   [numberd] DOUBLE DEFAULT 0,
+  [procfeemno] TEXT COLLATE NOCASE,
   [salespersonno] DOUBLE DEFAULT 0
 );
 CREATE TABLE [moneydetail] (
   [acctype] TEXT COLLATE NOCASE,
   [cramount] DOUBLE DEFAULT 0,
   [dramount] DOUBLE DEFAULT 0,
+  [emi] DOUBLE DEFAULT 0,
+  [emino] INTEGER DEFAULT 0,
   [mdate] DATETIME,
   [mno] TEXT COLLATE NOCASE,
   [padjustment] DOUBLE DEFAULT 0,
   [paid] INTEGER DEFAULT 0,
-  [pcode] INTEGER DEFAULT 0
+  [pcode] INTEGER DEFAULT 0,
+  [procfeemno] TEXT COLLATE NOCASE
 );
 CREATE TABLE [openingbalance] (
   [cramount] DOUBLE DEFAULT 0,
+  [date] DATETIME,
   [dramount] DOUBLE DEFAULT 0,
-  [pcode] INTEGER DEFAULT 0
+  [narration] TEXT COLLATE NOCASE,
+  [no1] DOUBLE DEFAULT 0,
+  [paid] INTEGER DEFAULT 0,
+  [pcode] INTEGER DEFAULT 0,
+  [type] TEXT COLLATE NOCASE
 );
 CREATE TABLE [operator] (
   [password] TEXT COLLATE NOCASE,
+  [pcode] INTEGER DEFAULT 0,
   [sno] INTEGER DEFAULT 0,
   [username] TEXT COLLATE NOCASE
 );
@@ -270,8 +321,10 @@ CREATE TABLE [operatorrightsdetail] (
 CREATE TABLE [orderin] (
   [calculationon] TEXT COLLATE NOCASE,
   [date] DATETIME,
+  [dd] DOUBLE DEFAULT 0,
   [footer] TEXT COLLATE NOCASE,
   [gross] DOUBLE DEFAULT 0,
+  [mm] DOUBLE DEFAULT 0,
   [narration] TEXT COLLATE NOCASE,
   [noofitem] INTEGER DEFAULT 0,
   [ordershift] DOUBLE DEFAULT 0,
@@ -281,16 +334,31 @@ CREATE TABLE [orderin] (
   [sno] INTEGER DEFAULT 0,
   [total] DOUBLE DEFAULT 0,
   [webordercounter] INTEGER DEFAULT 0,
-  [webtosale] TEXT COLLATE NOCASE
+  [webtosale] TEXT COLLATE NOCASE,
+  [yyyy] DOUBLE DEFAULT 0
 );
 CREATE TABLE [orderindetail] (
   [amount] DOUBLE DEFAULT 0,
+  [autoinc] DOUBLE DEFAULT 0,
   [batchno] TEXT COLLATE NOCASE,
+  [dd] DOUBLE DEFAULT 0,
+  [discount1] DOUBLE DEFAULT 0,
+  [discount1amt] DOUBLE DEFAULT 0,
+  [discount2] DOUBLE DEFAULT 0,
+  [discount2amt] DOUBLE DEFAULT 0,
+  [discount3] DOUBLE DEFAULT 0,
+  [discount3amt] DOUBLE DEFAULT 0,
+  [discount4] DOUBLE DEFAULT 0,
+  [discount4amt] DOUBLE DEFAULT 0,
   [factoryno] INTEGER DEFAULT 0,
+  [mm] DOUBLE DEFAULT 0,
   [mrp] DOUBLE DEFAULT 0,
   [netamount] DOUBLE DEFAULT 0,
   [netrate] DOUBLE DEFAULT 0,
+  [orderin] DOUBLE DEFAULT 0,
+  [orderindetail] DOUBLE DEFAULT 0,
   [packing] TEXT COLLATE NOCASE,
+  [pcode] INTEGER DEFAULT 0,
   [pno1] INTEGER DEFAULT 0,
   [quantity] DOUBLE DEFAULT 0,
   [rate] DOUBLE DEFAULT 0,
@@ -298,11 +366,21 @@ CREATE TABLE [orderindetail] (
   [sno] INTEGER DEFAULT 0,
   [tax] DOUBLE DEFAULT 0,
   [taxper] DOUBLE DEFAULT 0,
-  [vehicleno] INTEGER DEFAULT 0
+  [vehicleno] INTEGER DEFAULT 0,
+  [yyyy] DOUBLE DEFAULT 0
 );
 CREATE TABLE [pack] (
+  [convert] DOUBLE DEFAULT 0,
+  [gross] DOUBLE DEFAULT 0,
   [invdate] DATETIME,
-  [invno] TEXT COLLATE NOCASE
+  [invno] TEXT COLLATE NOCASE,
+  [invtime] TEXT COLLATE NOCASE,
+  [lrdate] DATETIME,
+  [lrno] TEXT COLLATE NOCASE,
+  [paid] INTEGER DEFAULT 0,
+  [pcode] INTEGER DEFAULT 0,
+  [remarks] TEXT COLLATE NOCASE,
+  [transport] TEXT COLLATE NOCASE
 );
 CREATE TABLE [packdetail] (
   [convqty] DOUBLE DEFAULT 0,
@@ -313,7 +391,10 @@ CREATE TABLE [packdetail] (
   [repqty] DOUBLE DEFAULT 0
 );
 CREATE TABLE [parameter] (
-  [decimalupto] DOUBLE DEFAULT 0
+  [decimalupto] DOUBLE DEFAULT 0,
+  [defaultcashcredit] DOUBLE DEFAULT 0,
+  [salereportword] TEXT COLLATE NOCASE,
+  [toutreportword] TEXT COLLATE NOCASE
 );
 CREATE TABLE [parameter2] (
   [fieldname1] TEXT COLLATE NOCASE,
@@ -349,6 +430,8 @@ CREATE TABLE [party] (
   [groupaccno] INTEGER DEFAULT 0,
   [gstintype] TEXT COLLATE NOCASE,
   [less] DOUBLE DEFAULT 0,
+  [loanallotment] DOUBLE DEFAULT 0,
+  [loanclosed] INTEGER DEFAULT 0,
   [mobileno] TEXT COLLATE NOCASE,
   [msrno] INTEGER DEFAULT 0,
   [partydistrict] INTEGER DEFAULT 0,
@@ -394,29 +477,46 @@ CREATE TABLE [penaltydetail] (
 );
 CREATE TABLE [prodstockopening] (
   [pno1] INTEGER DEFAULT 0,
-  [quantity] DOUBLE DEFAULT 0
+  [purchaserate] DOUBLE DEFAULT 0,
+  [quantity] DOUBLE DEFAULT 0,
+  [quantityfree] DOUBLE DEFAULT 0
 );
 CREATE TABLE [product] (
   [groupname] TEXT COLLATE NOCASE,
   [gstprodcategory] TEXT COLLATE NOCASE,
   [pname] TEXT COLLATE NOCASE,
   [pno1] INTEGER DEFAULT 0,
-  [productprintname] TEXT COLLATE NOCASE
+  [productprintname] TEXT COLLATE NOCASE,
+  [saleableno] DOUBLE DEFAULT 0,
+  [saletax] DOUBLE DEFAULT 0
 );
 CREATE TABLE [purchase] (
+  [company] DOUBLE DEFAULT 0,
+  [csno] INTEGER DEFAULT 0,
   [exciseamt] DOUBLE DEFAULT 0,
+  [gross] DOUBLE DEFAULT 0,
   [invamt] DOUBLE DEFAULT 0,
   [kotamt] DOUBLE DEFAULT 0,
   [otheradj] DOUBLE DEFAULT 0,
+  [pcode] INTEGER DEFAULT 0,
   [proddis] DOUBLE DEFAULT 0,
-  [total] DOUBLE DEFAULT 0
+  [sdate] DATETIME,
+  [seriesname] TEXT COLLATE NOCASE,
+  [sno] INTEGER DEFAULT 0,
+  [total] DOUBLE DEFAULT 0,
+  [yearfrom] DATETIME,
+  [yearto] DATETIME
 );
 CREATE TABLE [purchasedetail] (
   [invno] TEXT COLLATE NOCASE,
   [pno1] INTEGER DEFAULT 0,
-  [quantity] DOUBLE DEFAULT 0
+  [qtybilled] DOUBLE DEFAULT 0,
+  [qtyfree] DOUBLE DEFAULT 0,
+  [quantity] DOUBLE DEFAULT 0,
+  [sno] INTEGER DEFAULT 0
 );
 CREATE TABLE [quotation] (
+  [convertedinvno] DOUBLE DEFAULT 0,
   [invdate] DATETIME,
   [invno] TEXT COLLATE NOCASE,
   [pcode] INTEGER DEFAULT 0
@@ -434,17 +534,32 @@ CREATE TABLE [replaceindetail] (
   [status] INTEGER DEFAULT 0
 );
 CREATE TABLE [sale] (
+  [company] DOUBLE DEFAULT 0,
+  [csno] INTEGER DEFAULT 0,
   [gross] DOUBLE DEFAULT 0,
   [invdate] DATETIME,
   [invno] TEXT COLLATE NOCASE,
+  [invtime] TEXT COLLATE NOCASE,
+  [paid] INTEGER DEFAULT 0,
   [pcode] INTEGER DEFAULT 0,
+  [phone1] TEXT COLLATE NOCASE,
   [prodwisediscount] DOUBLE DEFAULT 0,
-  [total] DOUBLE DEFAULT 0
+  [remarks] TEXT COLLATE NOCASE,
+  [seriesname] TEXT COLLATE NOCASE,
+  [total] DOUBLE DEFAULT 0,
+  [yearfrom] DATETIME,
+  [yearto] DATETIME
 );
 CREATE TABLE [saledetail] (
+  [batchno] TEXT COLLATE NOCASE,
+  [discount] DOUBLE DEFAULT 0,
+  [freequantity] DOUBLE DEFAULT 0,
   [godownname] TEXT COLLATE NOCASE,
   [invno] TEXT COLLATE NOCASE,
-  [pno1] INTEGER DEFAULT 0
+  [pno1] INTEGER DEFAULT 0,
+  [productpos] INTEGER DEFAULT 0,
+  [quantity] DOUBLE DEFAULT 0,
+  [rate] DOUBLE DEFAULT 0
 );
 CREATE TABLE [salesreturndetail] (
   [amount] DOUBLE DEFAULT 0,
@@ -454,7 +569,11 @@ CREATE TABLE [salesreturndetail] (
   [status] INTEGER DEFAULT 0
 );
 CREATE TABLE [scheme] (
-  [pno1] INTEGER DEFAULT 0
+  [pcode] INTEGER DEFAULT 0,
+  [pno1] INTEGER DEFAULT 0,
+  [pnoon] DOUBLE DEFAULT 0,
+  [scheme1] DOUBLE DEFAULT 0,
+  [to] DOUBLE DEFAULT 0
 );
 CREATE TABLE [statemaster] (
   [statecode] DOUBLE DEFAULT 0,
@@ -462,14 +581,26 @@ CREATE TABLE [statemaster] (
 );
 CREATE TABLE [stock] (
   [batchno] TEXT COLLATE NOCASE,
+  [dd] DOUBLE DEFAULT 0,
+  [entdate] DATETIME,
+  [expdate] DATETIME,
   [fquantity] DOUBLE DEFAULT 0,
+  [mm] DOUBLE DEFAULT 0,
+  [pno1] INTEGER DEFAULT 0,
+  [quantity] DOUBLE DEFAULT 0,
+  [stock] DOUBLE DEFAULT 0,
+  [yyyy] DOUBLE DEFAULT 0
+);
+CREATE TABLE [stockgodown] (
+  [batchno] TEXT COLLATE NOCASE,
+  [godownname] TEXT COLLATE NOCASE,
   [pno1] INTEGER DEFAULT 0,
   [quantity] DOUBLE DEFAULT 0
 );
-CREATE TABLE [stockgodown] (
-  [quantity] DOUBLE DEFAULT 0
-);
 CREATE TABLE [taxplan] (
+  [orderby] DOUBLE DEFAULT 0,
+  [taxname] TEXT COLLATE NOCASE,
+  [taxplan] DOUBLE DEFAULT 0,
   [taxplanname] TEXT COLLATE NOCASE,
   [taxplanno] INTEGER DEFAULT 0
 );
@@ -501,17 +632,27 @@ CREATE TABLE [temp1] (
 );
 CREATE TABLE [transferin] (
   [exciseamt] DOUBLE DEFAULT 0,
+  [gross] DOUBLE DEFAULT 0,
   [invamt] DOUBLE DEFAULT 0,
   [invno] TEXT COLLATE NOCASE,
   [kotamt] DOUBLE DEFAULT 0,
+  [pcode] INTEGER DEFAULT 0,
   [postinginaccount] TEXT COLLATE NOCASE,
   [proddis] DOUBLE DEFAULT 0,
+  [sdate] DATETIME,
+  [sno] INTEGER DEFAULT 0,
   [total] DOUBLE DEFAULT 0
 );
 CREATE TABLE [transferout] (
   [gross] DOUBLE DEFAULT 0,
+  [invdate] DATETIME,
   [invno] TEXT COLLATE NOCASE,
+  [invtime] TEXT COLLATE NOCASE,
+  [paid] INTEGER DEFAULT 0,
+  [pcode] INTEGER DEFAULT 0,
   [postinginaccount] TEXT COLLATE NOCASE,
+  [prodwisediscount] DOUBLE DEFAULT 0,
+  [remarks] TEXT COLLATE NOCASE,
   [total] DOUBLE DEFAULT 0
 );
 CREATE TABLE [userlog] (
@@ -555,12 +696,15 @@ CREATE TABLE [voucherdetail] (
 );
 CREATE TABLE [weborder] (
   [custordid] TEXT COLLATE NOCASE,
+  [dd] DOUBLE DEFAULT 0,
   [fordate] DATETIME,
+  [mm] DOUBLE DEFAULT 0,
   [orderinno] TEXT COLLATE NOCASE,
   [ordershift] DOUBLE DEFAULT 0,
   [pcode] INTEGER DEFAULT 0,
   [sno] INTEGER DEFAULT 0,
-  [webordercounter] INTEGER DEFAULT 0
+  [webordercounter] INTEGER DEFAULT 0,
+  [yyyy] DOUBLE DEFAULT 0
 );
 CREATE TABLE [webordercount] (
   [sname] TEXT COLLATE NOCASE,
@@ -573,10 +717,12 @@ CREATE TABLE [weborderdetail] (
 );
 CREATE TABLE [webordersaved] (
   [custordid] TEXT COLLATE NOCASE,
+  [dd] DOUBLE DEFAULT 0,
   [factorycode] DOUBLE DEFAULT 0,
   [fordate] DATETIME,
   [headname] TEXT COLLATE NOCASE,
   [headtext] TEXT COLLATE NOCASE,
+  [mm] DOUBLE DEFAULT 0,
   [ordershift] DOUBLE DEFAULT 0,
   [partycode] DOUBLE DEFAULT 0,
   [partypos] INTEGER DEFAULT 0,
@@ -587,7 +733,8 @@ CREATE TABLE [webordersaved] (
   [sno] INTEGER DEFAULT 0,
   [totalqty] DOUBLE DEFAULT 0,
   [vehiclecode] DOUBLE DEFAULT 0,
-  [webordercounter] INTEGER DEFAULT 0
+  [webordercounter] INTEGER DEFAULT 0,
+  [yyyy] DOUBLE DEFAULT 0
 );
 CREATE TABLE [xxx] (
   [cl] TEXT COLLATE NOCASE,
