@@ -24,6 +24,7 @@ Public Class xmlUtility
         On Error Resume Next
         G_con = G_conx
         Dim Obj As New frmCreateLoan
+        Obj.lblConStr.Text = G_conx.ConnectionString
         If Not IsNothing(mdiparent) Then
             ' Owner keeps the form floating above the caller. The connection-string overloads use
             ' MdiParent instead, which requires an MDI container.
@@ -36,6 +37,7 @@ Public Class xmlUtility
         On Error Resume Next
         G_con = G_conx
         Dim Obj As New frmLoanCloser
+        Obj.lblConStr.Text = G_conx.ConnectionString
 
         If Not IsNothing(mdiparent) Then
             Obj.Owner = mdiparent
@@ -128,6 +130,7 @@ Public Class xmlUtility
         On Error Resume Next
         G_con = G_conx
         Dim Obj As New frmLoanClub
+        Obj.lblConStr.Text = G_conx.ConnectionString
         If Not IsNothing(mdiparent) Then
             Obj.Owner = mdiparent
         End If
@@ -137,6 +140,7 @@ Public Class xmlUtility
         On Error Resume Next
         G_con = G_conx
         Dim Obj As New frmLoanInterestRaiser
+        Obj.lblConStr.Text = G_conx.ConnectionString
 
         If Not IsNothing(mdiparent) Then
             Obj.Owner = mdiparent

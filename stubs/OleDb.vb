@@ -395,12 +395,82 @@ Namespace System.Data.OleDb
         Private Function Build() As SqliteCommand
             If Connection Is Nothing OrElse Connection.Inner Is Nothing Then Throw New InvalidOperationException("ExecuteReader requires an open and available Connection.")
             Dim markers As Integer
-            Dim cmd As New SqliteCommand(AccessSql.Translate(CommandText, markers), Connection.Inner)
+            Dim cmd As New SqliteCommand(AccessSql.Translate(DateLiterals(CommandText), markers), Connection.Inner)
             If Transaction IsNot Nothing AndAlso Transaction.Inner IsNot Nothing Then cmd.Transaction = Transaction.Inner
+            Dim dateParams As HashSet(Of Integer) = DateColumnMarkers(CommandText)
             For i As Integer = 1 To Math.Min(markers, params.Count)
-                cmd.Parameters.Add(New SqliteParameter("@p" & i, params(i - 1).DbValue()))
+                Dim v As Object = params(i - 1).DbValue()
+                Dim d As Date
+                If dateParams.Contains(i) AndAlso TypeOf v Is String AndAlso AccessSql.TextToDate(CStr(v), d) Then v = AccessSql.ToDb(d)
+                cmd.Parameters.Add(New SqliteParameter("@p" & i, v))
             Next
             Return cmd
+        End Function
+
+        ' The markers (1-based) of "INSERT INTO t (cols) VALUES (...)" or "UPDATE t SET c = ?"
+        ' that stand for a date column: Access converts text written there to a date.
+        Private Function DateColumnMarkers(ByVal sql As String) As HashSet(Of Integer)
+            Dim result As New HashSet(Of Integer)
+            Dim marker As Integer = 0
+            For Each p In DateColumnValues(sql)
+                If p.Key Then marker += 1
+                If p.Key AndAlso p.Value IsNot Nothing Then result.Add(marker)
+            Next
+            Return result
+        End Function
+
+        ' Text literals written to a date column, as in "VALUES (..., '20-03-2026')", become
+        ' #date# literals, read in the regional order as Access reads them.
+        Private Function DateLiterals(ByVal sql As String) As String
+            For Each p In DateColumnValues(sql)
+                Dim d As Date
+                If Not p.Key AndAlso p.Value IsNot Nothing AndAlso p.Value.StartsWith("'") AndAlso p.Value.EndsWith("'") AndAlso p.Value.Length > 2 AndAlso AccessSql.TextToDate(p.Value.Trim("'"c), d) Then
+                    sql = sql.Replace(p.Value, "#" & d.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#")
+                End If
+            Next
+            Return sql
+        End Function
+
+        ' For each value of an INSERT or UPDATE: whether it is a parameter marker, and its text
+        ' when its column is a date column (else Nothing).
+        Private Function DateColumnValues(ByVal sql As String) As List(Of KeyValuePair(Of Boolean, String))
+            Dim result As New List(Of KeyValuePair(Of Boolean, String))
+            Dim m As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(sql, "^\s*INSERT\s+INTO\s+\[?(\w+)\]?\s*\(([^)]*)\)\s*VALUES\s*\((.*)\)\s*;?\s*$", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.Singleline)
+            Dim pairs As New List(Of KeyValuePair(Of String, String))
+            If m.Success Then
+                Dim cols() As String = m.Groups(2).Value.Split(","c)
+                Dim vals() As String = m.Groups(3).Value.Split(","c)
+                If cols.Length = vals.Length Then
+                    For k As Integer = 0 To cols.Length - 1
+                        pairs.Add(New KeyValuePair(Of String, String)(cols(k), vals(k)))
+                    Next
+                End If
+            Else
+                m = Text.RegularExpressions.Regex.Match(sql, "^\s*UPDATE\s+\[?(\w+)\]?\s+SET\s+(.*?)(\bWHERE\b.*)?$", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.Singleline)
+                If Not m.Success Then Return result
+                For Each part As String In m.Groups(2).Value.Split(","c)
+                    Dim eq As Integer = part.IndexOf("="c)
+                    If eq > 0 Then pairs.Add(New KeyValuePair(Of String, String)(part.Substring(0, eq), part.Substring(eq + 1)))
+                Next
+            End If
+            Dim types As Dictionary(Of String, String) = ColumnTypes(m.Groups(1).Value)
+            For Each p In pairs
+                Dim v As String = p.Value.Trim()
+                Dim t As String = Nothing
+                Dim isDate As Boolean = types.TryGetValue(p.Key.Trim().Trim("["c, "]"c), t) AndAlso t.ToUpperInvariant().Contains("DATE")
+                result.Add(New KeyValuePair(Of Boolean, String)(v = "?" OrElse v.StartsWith("@") OrElse v.StartsWith("[@"), If(isDate, v, Nothing)))
+            Next
+            Return result
+        End Function
+
+        Private Function ColumnTypes(ByVal table As String) As Dictionary(Of String, String)
+            Dim types As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+            Using c As New SqliteCommand("PRAGMA table_info([" & table & "])", Connection.Inner), r As SqliteDataReader = c.ExecuteReader()
+                While r.Read()
+                    types(CStr(r("name"))) = Convert.ToString(r("type"))
+                End While
+            End Using
+            Return types
         End Function
 
         Public Overrides Function ExecuteNonQuery() As Integer

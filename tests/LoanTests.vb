@@ -74,4 +74,117 @@ Public Class LoanTests
             End Try
         End Using
     End Sub
+
+    ' L3: a party's unpaid interest journal is posted to principal as one journal and a
+    ' LoanInterestClub batch, which reloads by its number.
+    <Fact>
+    Public Sub AddInterestToPrincipal()
+        Using db As New TestDb()
+            AddCompanyAndParties(db)
+            AddLoan(db, 1, 11, 2, 1, "Percent", 12, 10000, #1/1/2026#)
+            db.Exec("INSERT INTO JOURNALDETAIL (MNO, MDATE, ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT, MNO2, PAID) VALUES ('950', ?, 'Dr', 11, 100, 0, 1, 0)", #2/1/2026#)
+            db.Exec("INSERT INTO JOURNALDETAIL (MNO, MDATE, ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT, MNO2, PAID) VALUES ('950', ?, 'Cr', 21, 0, 100, 2, 0)", #2/1/2026#)
+            db.Exec("INSERT INTO JOURNAL (MNO, MDATE, NARRATION) VALUES ('950', ?, 'INTEREST')", #2/1/2026#)
+            Call New xmlUtility().pmsLoanClub(db.ConStr)
+            Dim f As frmLoanClub = Application.OpenForms.OfType(Of frmLoanClub)().Single()
+            Try
+                f.txtPcode.Text = "11"
+                f.rbinterest.Checked = True
+                f.btnfind.PerformClick()
+                Assert.Equal(1, f.dg.Rows.Count)
+                Assert.Equal("100.00", CStr(f.dg.Rows(0).Cells("Column1").Value))
+                f.dg.Rows(0).Cells("Column7").Value = True
+                Using New Dialogs(DialogResult.No)
+                    f.btnClunLoan.PerformClick()
+                End Using
+                Assert.Equal(100.0, CDbl(db.Table("SELECT paid FROM JOURNALDETAIL WHERE MNO = '950' AND PCODE = 11").Rows(0)(0)))
+                Assert.Equal(1, db.Table("SELECT * FROM LoanInterestClub WHERE srno = 1 AND NoOfItems = 1 AND ClubFrom = 1").Rows.Count)
+                Dim club As DataTable = db.Table("SELECT MNO, ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT FROM JOURNALDETAIL WHERE MNO NOT IN ('950', '901') ORDER BY MNO2")
+                Assert.Equal(2, club.Rows.Count)
+                Assert.Equal(100.0, CDbl(club.Rows(1)("DRAMOUNT")))
+                Assert.Equal(11L, CLng(club.Rows(1)("PCODE")))
+                f.txtSrNo.Text = "1"
+                Assert.Equal(1, f.dg.Rows.Count)
+                Assert.Equal("950", CStr(f.dg(1, 0).Value))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    ' L4: overdue interest added to principal draws a penalty (Rs 2 a day after 5 grace days);
+    ' Accept posts its journal and Penalty/PenaltyDetail, which Delete removes.
+    <Fact>
+    Public Sub PenaltyOnOverdueInterest()
+        Using db As New TestDb()
+            AddCompanyAndParties(db)
+            AddLoan(db, 1, 11, 2, 1, "Percent", 12, 10000, #1/1/2026#)
+            db.Exec("UPDATE LoanAllotment SET PenaltyDay = 5, FineCalcType = 2, FineCalcOn = 1, FinePerAmt = 2 WHERE LoanID = 1")
+            db.Exec("INSERT INTO LoanInterest (srno, IntDate, FromDate, ToDate, NoOfItems) VALUES (1, ?, ?, ?, 1)", #3/1/2026#, #2/1/2026#, #3/1/2026#)
+            db.Exec("INSERT INTO LoanInterestDetail (srno, LoanID, CreateDate, InterestAmount, FinalInterest, JRLNo) VALUES (1, 1, ?, 100, 100, '950')", #3/1/2026#)
+            db.Exec("INSERT INTO JOURNALDETAIL (MNO, MDATE, ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT, MNO2) VALUES ('950', ?, 'Cr', 21, 0, 100, 2)", #3/1/2026#)
+            db.Exec("INSERT INTO LoanInterestClubDetail (srno, JRLNo, DuesAmt) VALUES (1, '950', 100)")
+            Call New xmlUtility().pmsOpenLoanPanaltity(db.ConStr)
+            Dim f As frmLoanPenalty = Application.OpenForms.OfType(Of frmLoanPenalty)().Single()
+            Try
+                f.TxtPartyName.Text = "RAMESH"
+                f.TextBox2.Text = "11"
+                f.txtpenaltydate.Text = "20/03/2026"
+                f.btnok.PerformClick()
+                Assert.Equal(1, f.dg.Rows.Count)
+                ' 1 March + 5 days = 6 March; to 20 March inclusive is 15 days at Rs 2.
+                Assert.Equal(30.0, CDbl(f.dg.Rows(0).Cells("Column5").Value))
+                f.dg.Rows(0).Cells(0).Value = True
+                Using New Dialogs(DialogResult.Yes)
+                    f.btnaccept.PerformClick()
+                End Using
+                Dim pen As DataTable = db.Table("SELECT * FROM Penalty")
+                Assert.Equal(1, pen.Rows.Count)
+                Assert.Equal(30.0, CDbl(pen.Rows(0)("TotalAmount")))
+                Assert.Equal(1, db.Table("SELECT * FROM PenaltyDetail WHERE Sno = 1 AND PenaltyAmount = 30").Rows.Count)
+                Assert.Equal(30.0, CDbl(db.Table("SELECT DRAMOUNT FROM JOURNALDETAIL WHERE MNO = ? AND PCODE = 11", CStr(pen.Rows(0)("JRLNo"))).Rows(0)(0)))
+                f.TxtSno.Text = "1"
+                Using New Dialogs(DialogResult.Yes)
+                    f.btndelete.PerformClick()
+                End Using
+                Assert.Equal(0, db.Table("SELECT * FROM Penalty").Rows.Count)
+                Assert.Equal(0, db.Table("SELECT * FROM PenaltyDetail").Rows.Count)
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    ' L5: a loan found by id is closed with its remarks (LoanCloser row).
+    <Fact>
+    Public Sub CloseLoan()
+        Using db As New TestDb()
+            AddCompanyAndParties(db)
+            AddLoan(db, 1, 11, 2, 1, "Percent", 12, 10000, #1/1/2026#)
+            Call New xmlUtility().pmsOpenLoanCloser(db.ConStr)
+            Dim f As frmLoanCloser = Application.OpenForms.OfType(Of frmLoanCloser)().Single()
+            Try
+                f.txtloanidcloser.Text = "1"
+                f.btnFind.PerformClick()
+                Assert.Equal("RAMESH", f.LblPartyName.Text)
+                Assert.Equal("10000.00", f.lblloanamout.Text)
+                f.txtdocumentRelatedRemarks.Text = "PAPERS RETURNED"
+                f.DateTimePicker1.Value = #6/30/2026#
+                Using New Dialogs(DialogResult.Yes, Function(d) d.Text = "Close Loan" AndAlso d.Controls.Cast(Of Control)().Any(Function(c) c.Text.Contains("Print")) AndAlso CloseWith(d, DialogResult.No))
+                    f.btncloseLoan.PerformClick()
+                End Using
+                Dim closed As DataTable = db.Table("SELECT * FROM LoanCloser")
+                Assert.Equal(1, closed.Rows.Count)
+                Assert.Equal("PAPERS RETURNED", CStr(closed.Rows(0)("DocumentRemarks")))
+                Assert.Equal(#6/30/2026#, CDate(closed.Rows(0)("CloseDate")))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    Private Shared Function CloseWith(ByVal d As Form, ByVal answer As DialogResult) As Boolean
+        d.DialogResult = answer
+        Return True
+    End Function
 End Class

@@ -1,6 +1,4 @@
 Imports System.IO
-Imports Mono.Data.Sqlite
-Imports AccessStandIn
 
 ''' <summary>A fresh set of databases in a temp folder, made from the shipped schema, and SQL helpers for the tests' own rows.</summary>
 Public Class TestDb
@@ -14,26 +12,32 @@ Public Class TestDb
         ConStr = Host.CreateDatabases(Path.Combine(Folder, "pmsTest.accdb"))
     End Sub
 
-    ' Access SQL with positional parameters, run on the database file (the library's OleDb
-    ' stand-in can't be named from here: System.Data holds types of the same names).
-    Private Function Command(ByVal con As SqliteConnection, ByVal sql As String, ByVal values As Object()) As SqliteCommand
-        Dim cmd As New SqliteCommand(AccessSql.Translate(sql), con)
-        For i As Integer = 0 To values.Length - 1
-            cmd.Parameters.Add(New SqliteParameter("@p" & (i + 1), AccessSql.ToDb(values(i))))
+    ' Access SQL with positional parameters, run through the library's OleDb stand-in (it can't
+    ' be named from here: System.Data holds types of the same names).
+    Private Function Command(ByVal con As Object, ByVal sql As String, ByVal values As Object()) As Object
+        Dim cmd As Object = Activator.CreateInstance(OleDbType("OleDbCommand"), sql, con)
+        For Each v In values
+            cmd.Parameters.AddWithValue("?", v)
         Next
         Return cmd
     End Function
 
+    Private Shared Function OleDbType(ByVal name As String) As Type
+        Return GetType(pmsCommonNet4.xmlUtility).Assembly.GetType("System.Data.OleDb." & name)
+    End Function
+
     Public Sub Exec(ByVal sql As String, ParamArray values As Object())
-        Using con As SqliteConnection = AccessSql.OpenDatabase(ConStr), cmd As SqliteCommand = Command(con, sql, values)
-            cmd.ExecuteNonQuery()
+        Using con As IDisposable = CType(Activator.CreateInstance(OleDbType("OleDbConnection"), ConStr), IDisposable)
+            CObj(con).Open()
+            Command(con, sql, values).ExecuteNonQuery()
         End Using
     End Sub
 
     Public Function Table(ByVal sql As String, ParamArray values As Object()) As DataTable
         Dim dt As New DataTable
-        Using con As SqliteConnection = AccessSql.OpenDatabase(ConStr), cmd As SqliteCommand = Command(con, sql, values), r As SqliteDataReader = cmd.ExecuteReader()
-            dt.Load(r)
+        Using con As IDisposable = CType(Activator.CreateInstance(OleDbType("OleDbConnection"), ConStr), IDisposable)
+            Dim da As Object = Activator.CreateInstance(OleDbType("OleDbDataAdapter"), Command(con, sql, values))
+            da.Fill(dt)
         End Using
         Return dt
     End Function

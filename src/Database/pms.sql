@@ -238,7 +238,7 @@ CREATE TABLE [loaninterestclubdetail] (
   [interest] DOUBLE DEFAULT 0,
   [interestamt] DOUBLE DEFAULT 0,
   [interestsrno] INTEGER DEFAULT 0,
-  [jrlno] TEXT COLLATE NOCASE,
+  [jrlno] DOUBLE DEFAULT 0,
   [loanid] INTEGER DEFAULT 0,
   [paidamt] DOUBLE DEFAULT 0,
   [srno] INTEGER DEFAULT 0,
@@ -460,7 +460,7 @@ CREATE TABLE [partydetailrate] (
   [rate] DOUBLE DEFAULT 0
 );
 CREATE TABLE [penalty] (
-  [jrlno] TEXT COLLATE NOCASE,
+  [jrlno] DOUBLE DEFAULT 0,
   [loanid] INTEGER DEFAULT 0,
   [pcode] INTEGER DEFAULT 0,
   [sdate] DATETIME,
