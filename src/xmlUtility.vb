@@ -25,6 +25,7 @@ Public Class xmlUtility
         G_con = G_conx
         Dim Obj As New frmCreateLoan
         Obj.lblConStr.Text = G_conx.ConnectionString
+        Obj.lblConStrWt.Text = New pmsEssGbNetAll().Main(G_conx.ConnectionString, "", "Programmer", Date.Now.Date, Date.Now, False, 0)
         If Not IsNothing(mdiparent) Then
             ' Owner keeps the form floating above the caller. The connection-string overloads use
             ' MdiParent instead, which requires an MDI container.
@@ -38,6 +39,7 @@ Public Class xmlUtility
         G_con = G_conx
         Dim Obj As New frmLoanCloser
         Obj.lblConStr.Text = G_conx.ConnectionString
+        Obj.lblConStrWt.Text = New pmsEssGbNetAll().Main(G_conx.ConnectionString, "", "Programmer", Date.Now.Date, Date.Now, False, 0)
 
         If Not IsNothing(mdiparent) Then
             Obj.Owner = mdiparent
@@ -131,6 +133,7 @@ Public Class xmlUtility
         G_con = G_conx
         Dim Obj As New frmLoanClub
         Obj.lblConStr.Text = G_conx.ConnectionString
+        Obj.lblConStrWt.Text = New pmsEssGbNetAll().Main(G_conx.ConnectionString, "", "Programmer", Date.Now.Date, Date.Now, False, 0)
         If Not IsNothing(mdiparent) Then
             Obj.Owner = mdiparent
         End If
@@ -141,6 +144,7 @@ Public Class xmlUtility
         G_con = G_conx
         Dim Obj As New frmLoanInterestRaiser
         Obj.lblConStr.Text = G_conx.ConnectionString
+        Obj.lblConStrWt.Text = New pmsEssGbNetAll().Main(G_conx.ConnectionString, "", "Programmer", Date.Now.Date, Date.Now, False, 0)
 
         If Not IsNothing(mdiparent) Then
             Obj.Owner = mdiparent

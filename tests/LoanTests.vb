@@ -187,4 +187,75 @@ Public Class LoanTests
         d.DialogResult = answer
         Return True
     End Function
+
+    ' L6: the ADODB opener, handed an open connection, runs the loan form as the string opener does.
+    <Fact>
+    Public Sub AdodbOpenerCreatesLoan()
+        Using db As New TestDb()
+            AddCompanyAndParties(db)
+            Dim con As New ADODB.Connection()
+            con.Open(db.ConStr)
+            Call New xmlUtility().PmsGenerateLoan(con)
+            Dim f As frmCreateLoan = Application.OpenForms.OfType(Of frmCreateLoan)().Single()
+            Try
+                f.TxtPartyName.Text = "SURESH"
+                f.TextBox1.Text = "12"
+                f.TxtLoanAmt.Text = "5000"
+                Using New Dialogs(DialogResult.OK)
+                    f.BtnAccept.PerformClick()
+                End Using
+                Dim loan As DataTable = db.Table("SELECT LoanAmount, JRLNo FROM LoanAllotment WHERE LoanID = 1 AND pcode = 12")
+                Assert.Equal(5000.0, CDbl(loan.Rows(0)("LoanAmount")))
+                Assert.Equal(4, db.Table("SELECT * FROM JOURNALDETAIL WHERE MNO IN (?, ?) AND MNO <> ''", Split(CStr(loan.Rows(0)("JRLNo")), ",")(0), Split(CStr(loan.Rows(0)("JRLNo")), ",")(1)).Rows.Count)
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    ' L7: a register asks the date range and the parties, fills temp1 with the loans of the
+    ' ticked party in that range and returns the range; a cancelled date dialog returns Nothing.
+    <Fact>
+    Public Sub LoanRegisterFillsTemp1()
+        Using db As New TestDb()
+            AddCompanyAndParties(db)
+            AddLoan(db, 1, 11, 2, 1, "Percent", 12, 10000, #2/1/2026#)
+            AddLoan(db, 2, 12, 2, 1, "Percent", 12, 20000, #2/1/2026#)
+            AddLoan(db, 3, 11, 2, 1, "Percent", 12, 30000, #2/1/2025#)
+            Dim result As Object
+            Using New Dialogs(DialogResult.OK, AddressOf PickRangeAndRamesh)
+                result = New PmsCommonNetReport().pmsLoanAllotmentRegister(db.ConStr)
+            End Using
+            Dim temp As DataTable = db.Table("SELECT dinteger, dinteger1, ddouble FROM temp1")
+            Assert.Equal(1, temp.Rows.Count)
+            Assert.Equal(1L, CLng(temp.Rows(0)("dinteger")))
+            Assert.Equal(10000.0, CDbl(temp.Rows(0)("ddouble")))
+            Assert.Equal(#1/1/2026#, CDate(result("1")))
+            Using New Dialogs(DialogResult.Cancel, Function(d) TypeOf d Is SK_FrmDateDialog AndAlso Click(CType(d, SK_FrmDateDialog).BtnCancel))
+                Assert.Null(New PmsCommonNetReport().pmsLoanAllotmentRegister(db.ConStr))
+            End Using
+        End Using
+    End Sub
+
+    Private Shared Function PickRangeAndRamesh(ByVal d As Form) As Boolean
+        If TypeOf d Is SK_FrmDateDialog Then
+            Dim dd As SK_FrmDateDialog = CType(d, SK_FrmDateDialog)
+            dd.MaskedTextBox1.Text = "01/01/2026"
+            dd.MaskedTextBox2.Text = "31/12/2026"
+            Return Click(dd.BtnOk)
+        ElseIf TypeOf d Is pmsCommonNet4.Criteria.SK_FrmCusparty Then
+            Dim p As pmsCommonNet4.Criteria.SK_FrmCusparty = CType(d, pmsCommonNet4.Criteria.SK_FrmCusparty)
+            For r As Integer = 1 To p.MSHFlexGrid1.Rows - 1
+                If p.MSHFlexGrid1.get_TextMatrix(r, 3) = "11" Then p.MSHFlexGrid1.Row = r
+            Next
+            Sk_ModCusparty.SK_CuspartyMultiSelection(p, 32, p.MSHFlexGrid1, 0)
+            Return Click(p.BtnOk)
+        End If
+        Return False
+    End Function
+
+    Private Shared Function Click(ByVal b As Button) As Boolean
+        b.PerformClick()
+        Return True
+    End Function
 End Class
