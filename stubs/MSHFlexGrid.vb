@@ -386,19 +386,21 @@ Namespace AxMSHierarchicalFlexGridLib
                         Dim rect As New System.Drawing.Rectangle(x, y, w, h)
                         Dim back As System.Drawing.Color = BackColor
                         If r < FixedRows OrElse c < FixedCols Then back = BackColorFixed
-                        backColors.TryGetValue(Key(r, c), back)
+                        Dim setColor As System.Drawing.Color
+                        If backColors.TryGetValue(Key(r, c), setColor) Then back = setColor
                         If r >= FixedRows AndAlso c >= FixedCols AndAlso r >= Math.Min(mRow, mRowSel) AndAlso r <= Math.Max(mRow, mRowSel) AndAlso c >= Math.Min(mCol, mColSel) AndAlso c <= Math.Max(mCol, mColSel) AndAlso Not (r = mRow AndAlso c = mCol) Then back = System.Drawing.SystemColors.Highlight
                         Using b As New System.Drawing.SolidBrush(back)
                             g.FillRectangle(b, rect)
                         End Using
                         g.DrawRectangle(System.Drawing.Pens.Gray, rect)
                         Dim fore As System.Drawing.Color = ForeColor
-                        foreColors.TryGetValue(Key(r, c), fore)
-                        Using f As New System.Drawing.Font(Font, If(bolds.Contains(Key(r, c)), System.Drawing.FontStyle.Bold, System.Drawing.FontStyle.Regular))
-                            Dim flags As TextFormatFlags = TextFormatFlags.VerticalCenter Or TextFormatFlags.EndEllipsis
+                        If foreColors.TryGetValue(Key(r, c), setColor) Then fore = setColor
+                        Using f As New System.Drawing.Font(Font, If(bolds.Contains(Key(r, c)), System.Drawing.FontStyle.Bold, System.Drawing.FontStyle.Regular)),
+                              b As New System.Drawing.SolidBrush(fore),
+                              sf As New System.Drawing.StringFormat() With {.LineAlignment = System.Drawing.StringAlignment.Center, .Trimming = System.Drawing.StringTrimming.EllipsisCharacter, .FormatFlags = System.Drawing.StringFormatFlags.NoWrap}
                             Dim al As Integer = If(r < FixedRows, fixedAligns(c), aligns(c))
-                            If al >= 6 Then flags = flags Or TextFormatFlags.Right Else If al >= 3 Then flags = flags Or TextFormatFlags.HorizontalCenter
-                            TextRenderer.DrawText(g, cells(r)(c), f, rect, fore, flags)
+                            sf.Alignment = If(al >= 6, System.Drawing.StringAlignment.Far, If(al >= 3, System.Drawing.StringAlignment.Center, System.Drawing.StringAlignment.Near))
+                            g.DrawString(cells(r)(c), f, b, New System.Drawing.RectangleF(rect.X + 2, rect.Y, rect.Width - 4, rect.Height), sf)
                         End Using
                     End If
                     x += w
