@@ -68,7 +68,12 @@ Namespace AccessStandIn
                         End If
                         lit.Append(sql(j)) : j += 1
                     End While
-                    sb.Append("'").Append(lit.ToString().Replace("'", "''")).Append("'")
+                    ' Jet compares a number with a numeric text as numbers, as in "Val(x) = '12'".
+                    If Regex.IsMatch(lit.ToString(), "^-?\d+(\.\d+)?$") AndAlso Regex.IsMatch(sb.ToString(), "\)\s*(=|<>|<=|>=|<|>)\s*$") Then
+                        sb.Append(lit.ToString())
+                    Else
+                        sb.Append("'").Append(lit.ToString().Replace("'", "''")).Append("'")
+                    End If
                     i = j + 1
                 ElseIf c = "#"c Then
                     Dim j As Integer = sql.IndexOf("#"c, i + 1)

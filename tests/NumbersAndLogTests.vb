@@ -48,4 +48,27 @@ Public Class NumbersAndLogTests
             Assert.Equal(1L, CLng(products.Rows(0)("UserLogNumber")))
         End Using
     End Sub
+
+    ' N2: a new serial number fills the first gap of the table, and a number another window holds
+    ' in XXX is passed over.
+    <Fact>
+    Public Sub SerialNumbersFillGapsAndSkipLocks()
+        Using db As New TestDb()
+            db.Exec("INSERT INTO LoanAllotment (LoanID, pcode) VALUES (1, 11)")
+            db.Exec("INSERT INTO LoanAllotment (LoanID, pcode) VALUES (4, 11)")
+            Dim con As New ADODB.Connection()
+            con.Open(db.ConStr)
+            Try
+                Assert.Equal("2", CStr(PmsLoanV4Global.SK_NewMultiIntSNo("LoanID", "LoanAllotment", con, "", "")))
+                Assert.Equal(1, db.Table("SELECT * FROM XXX WHERE Sno = 'LoanAllotment2'").Rows.Count)
+                Assert.Equal("3", CStr(PmsLoanV4Global.SK_NewMultiIntSNo("LoanID", "LoanAllotment", con, "", "")))
+                db.Exec("DELETE FROM XXX")
+                db.Exec("INSERT INTO LoanAllotment (LoanID, pcode) VALUES (2, 11)")
+                db.Exec("INSERT INTO LoanAllotment (LoanID, pcode) VALUES (3, 11)")
+                Assert.Equal("5", CStr(PmsLoanV4Global.SK_NewMultiIntSNo("LoanID", "LoanAllotment", con, "", "")))
+            Finally
+                con.Close()
+            End Try
+        End Using
+    End Sub
 End Class
