@@ -234,6 +234,20 @@ Public Class LoanTests
             Using New Dialogs(DialogResult.Cancel, Function(d) TypeOf d Is SK_FrmDateDialog AndAlso Click(CType(d, SK_FrmDateDialog).BtnCancel))
                 Assert.Null(New PmsCommonNetReport().pmsLoanAllotmentRegister(db.ConStr))
             End Using
+            ' The other five registers, each on its own rows of the year.
+            db.Exec("INSERT INTO LoanInterest (srno, IntDate, FromDate, ToDate, NoOfItems) VALUES (1, ?, ?, ?, 1)", #3/1/2026#, #2/1/2026#, #3/1/2026#)
+            db.Exec("INSERT INTO LoanInterestDetail (srno, LoanID, InterestAmount, FinalInterest, JRLNo) VALUES (1, 1, 100, 100, '950')")
+            db.Exec("INSERT INTO LoanInterestClub (srno, clubDate, NoOfItems, ClubFrom) VALUES (1, ?, 1, 1)", #3/5/2026#)
+            db.Exec("INSERT INTO LoanInterestClubDetail (srno, LoanID, Interest, FinalInterest, JRLNo) VALUES (1, 1, 100, 100, 950)")
+            db.Exec("INSERT INTO LoanCloser (CloseID, DocumentRemarks, Remarks, CloseDate) VALUES (1, 'RETURNED', '', ?)", #6/30/2026#)
+            Dim report As New PmsCommonNetReport()
+            For Each register As Func(Of String, Object) In New Func(Of String, Object)() {AddressOf report.pmsLoanInterestGenerateRegister, AddressOf report.pmsLoanaDDInterestToPrincipalRegister, AddressOf report.pmsLoanPenalty, AddressOf report.pmsLoanCloseRegister, AddressOf report.pmsLoanProfitReport}
+                db.Exec("DELETE FROM temp1")
+                Using New Dialogs(DialogResult.OK, AddressOf PickRangeAndRamesh)
+                    Assert.NotNull(register(db.ConStr))
+                End Using
+                Assert.Equal(1L, CLng(db.Table("SELECT COUNT(*) FROM temp1").Rows(0)(0)))
+            Next
         End Using
     End Sub
 
