@@ -238,7 +238,7 @@ Partial Public Class asMakeEMI
         End If
     End Sub
 
-    Private Sub asMakeEMI_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub asMakeEMI_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         GC.Collect()
     End Sub
     ''' <summary>

@@ -52,12 +52,12 @@ Partial Public Class asMakeEMI
     Friend WithEvents rbMonthly As System.Windows.Forms.RadioButton
 
 #Region "Form/Window Specific Functions"
-    Private Sub asMakeEMI_KeyDown(sender As Object, e As KeyEventArgs)
+    Private Sub asMakeEMI_KeyDown(sender As Object, e As KeyEventArgs) Handles Me.KeyDown
         On Error Resume Next
         ' Enter moves focus to the next control, like Tab.
         If e.KeyCode = Keys.Return Then SendKeys.Send("{TAB}")
     End Sub
-    Private Sub asMakeEMI_Load(sender As Object, e As EventArgs)
+    Private Sub asMakeEMI_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Errors are skipped, so a failed open or query still leaves the form usable with an empty
         ' serial number.
         On Error Resume Next

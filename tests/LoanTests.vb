@@ -1,7 +1,8 @@
 Imports pmsCommonNet4
 
 Public Class LoanTests
-    ' L1: a loan entered on frmCreateLoan is saved with its two journals and reads back by id.
+    ' L1: a loan entered on frmCreateLoan is saved with its two journals, reads back by id and is
+    ' deleted with its journals.
     <Fact>
     Public Sub CreateLoanSavesLoanAndJournals()
         Using db As New TestDb()
@@ -30,6 +31,11 @@ Public Class LoanTests
                 f.TxtLoanId.Text = "1"
                 Assert.Equal("RAMESH", f.TxtPartyName.Text)
                 Assert.Equal(CStr(loan.Rows(0)("JRLNo")), f.lblJrNo.Text)
+                Using New Dialogs(DialogResult.Yes)
+                    f.btnDetele.PerformClick()
+                End Using
+                Assert.Equal(0, db.Table("SELECT * FROM LoanAllotment").Rows.Count)
+                Assert.Equal(0, db.Table("SELECT * FROM JOURNALDETAIL WHERE MNO IN (?, ?)", jrl(0), jrl(1)).Rows.Count)
             Finally
                 f.Close()
             End Try
