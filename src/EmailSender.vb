@@ -149,7 +149,7 @@ Public Class EmailSender
                 End If
 
                 obj.LogMessage("SEND MAIL START", "SendEmailAsync", "EmailSender")
-                Dim response = Await client.PostAsync("https://mailservice.example/api/mail/sendmail", formContent)
+                Dim response = Await client.PostAsync(My.Settings.MailServiceUrl, formContent)
                 obj.LogMessage("SEND MAIL END", "SendEmailAsync", "EmailSender")
 
                 If response.IsSuccessStatusCode Then

@@ -10,7 +10,7 @@ Public Class clsPMSCloud
         Dim strReturn As String
         Dim dirString As String = ""
 
-        dirString = "http://cloud.pms-files.example/DB/PMSCLOUD/" & asRegNo & "/" & asZipFileName
+        dirString = My.Settings.CloudFileServerUrl & "DB/PMSCLOUD/" & asRegNo & "/" & asZipFileName
 
         Dim request As HttpWebRequest
         Dim wr As HttpWebResponse

@@ -1277,8 +1277,7 @@ Public Class xmlUtility
             MsgBox("GSTService File Not Found!", MsgBoxStyle.Information, "PMS")
             Return -1
         End If
-        aspmsApllicaitonData = Application.StartupPath & "\pmsGSTNet4.exe >>" & pmsConnectionString & "|PMS|" & pmsRegNo & "|PMS|" & pmsOperator
-        Process.Start(aspmsApllicaitonData)
+        Process.Start(aspmsApllicaitonData, ">>" & pmsConnectionString & "|PMS|" & pmsRegNo & "|PMS|" & pmsOperator)
         Return 1
     End Function
 End Class

@@ -15,4 +15,28 @@ Public Class ProgramsTests
         Dim line As String = File.ReadAllText(log)
         Assert.StartsWith("FORM_PREVIEW@LOANCLOSER@|PMS||PMS|5|PMS|0|PMS|0|PMS|0|PMS||PMS||PMS|PMS1|PMS|Entry|PMS|Data Source=x.accdb", line)
     End Sub
+
+    ' X7: the GST helper is started with the connection, registration and operator; without the
+    ' program the call says so and returns -1.
+    <Fact>
+    Public Sub GstServicesStartTheGstProgram()
+        Dim exe As String = Path.Combine(Application.StartupPath, "pmsGSTNet4.exe")
+        Dim log As String = Path.Combine(Application.StartupPath, "pmsGSTNet4.log")
+        File.Delete(log)
+        Assert.Equal(1, CInt(New xmlUtility().pmsCallGSTServices("Data Source=x.accdb", "REG1", "Entry")))
+        Dim deadline As Date = Now.AddSeconds(20)
+        While Not File.Exists(log) AndAlso Now < deadline
+            Threading.Thread.Sleep(100)
+        End While
+        Assert.Equal(">>Data Source=x.accdb|PMS|REG1|PMS|Entry", File.ReadAllText(log).Trim())
+        File.Move(exe, exe & ".away")
+        Try
+            Using d As New Dialogs(DialogResult.OK)
+                Assert.Equal(-1, CInt(New xmlUtility().pmsCallGSTServices("Data Source=x.accdb", "REG1", "Entry")))
+                Assert.StartsWith("PMS:", d.Seen.Single())
+            End Using
+        Finally
+            File.Move(exe & ".away", exe)
+        End Try
+    End Sub
 End Class
