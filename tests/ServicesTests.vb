@@ -29,7 +29,7 @@ End Class
 
 Public Class ServicesTests
     ' M1: a mail with an attachment reaches the mail service (message and file in its outbox);
-    ' without an address the service refuses it and the call returns False.
+    ' without an address the service refuses it, and a missing attachment stops it before posting.
     <Fact>
     Public Sub SendEmailPostsMessageAndFile()
         Using srv As New ServiceServer()
@@ -39,6 +39,8 @@ Public Class ServicesTests
             Assert.Equal("licno: LIC1|email: a@b.in|Subject: Bill 12|Content: Please find the bill|File: bill.pdf", String.Join("|", File.ReadAllLines(Path.Combine(srv.Outbox, "mail-1.txt"))))
             Assert.Equal("PDF-BYTES", File.ReadAllText(Path.Combine(srv.Outbox, "bill.pdf")))
             Assert.False(New EmailSender().SendEmailAsync("LIC1", "", "Bill 12", "x", "").Result)
+            Assert.False(New EmailSender().SendEmailAsync("LIC1", "a@b.in", "Bill 13", "x", Path.Combine(srv.Folder, "none.pdf")).Result)
+            Assert.False(File.Exists(Path.Combine(srv.Outbox, "mail-3.txt")))
         End Using
     End Sub
 
@@ -69,5 +71,48 @@ Public Class ServicesTests
             Assert.NotEqual("", progress.Text)
             Assert.Equal("FAIL", New clsPMSCloud().asDownLoadFiles("none.zip", dest, "REG1", progress))
         End Using
+    End Sub
+
+    ' X5: a fresh OTP is six digits in the code's range, and its password is built from it.
+    <Fact>
+    Public Sub OtpCodeAndPassword()
+        Dim code As Integer = CInt(New xmlUtility().asReturnOTP("LIC1"))
+        Assert.InRange(code, 123456, 654320)
+        Assert.Equal("LIC124669104", New xmlUtility().asDecryptOTP("LIC1", "123456"))
+    End Sub
+
+    ' M2: a queued SMS file is read into one row per SMSMAIL node, typed by its file name; the
+    ' optional mail children fill the mail columns.
+    <Fact>
+    Public Sub QueuedSmsAndMailAreRead()
+        Dim dir As String = Path.Combine(Application.StartupPath, "OPERATION", "SMSMAIL")
+        Directory.CreateDirectory(dir)
+        Try
+            File.WriteAllText(Path.Combine(dir, "SMS1.xml"), "<PMSSMS><SMSMAIL><M>9876543210</M><T>EMI due</T><D>15/12/2026</D></SMSMAIL>" &
+                              "<SMSMAIL><M>a@b.in</M><T>x</T><D>15/12/2026</D><S>Bill</S><B>Body</B><F>Thanks</F><A>bill.pdf</A></SMSMAIL></PMSSMS>")
+            Dim t As DataTable = New EmailSender().asReadXMLFileForSMS()
+            Assert.Equal(2, t.Rows.Count)
+            Assert.Equal("SMS|9876543210|EMI due|", String.Join("|", t.Rows(0)("Type"), t.Rows(0)("MobileNo"), t.Rows(0)("SMSText"), t.Rows(0)("MailSubject")))
+            Assert.Equal("SMS|a@b.in|Bill|bill.pdf", String.Join("|", t.Rows(1)("Type"), t.Rows(1)("MobileNo"), t.Rows(1)("MailSubject"), t.Rows(1)("AttAddress")))
+        Finally
+            Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    ' U1: the update-reminder values come from the registry, and the refresh age counts days.
+    <Fact>
+    Public Sub UpdateInfoFromRegistry()
+        Using k = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\DSTAT")
+            k.SetValue("DSTAT", "1")
+            k.SetValue("DSTATDT", Format(Today.AddDays(-10), "dd/MM/yyyy"))
+        End Using
+        Using k = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("SOFTWARE\SHOWUPDATEALERT")
+            k.SetValue("SHOWUPDATEALERT", "Y")
+            k.SetValue("RMDCURDATE", "15/12/2026")
+        End Using
+        Dim info As New clsOnlineUpdateInfo()
+        Assert.Equal("1," & Format(Today.AddDays(-10), "dd/MM/yyyy"), info.mpReturnDSTATValueFromRegistry())
+        Assert.Equal("Y,15/12/2026", info.mpReturnShowUpdateAlertValueFromRegistry())
+        Assert.Equal(10, info.asGetRefreshDays())
     End Sub
 End Class
