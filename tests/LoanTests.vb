@@ -44,7 +44,7 @@ Public Class LoanTests
 
     ' L2: interest generated for a range over two monthly loans and a daily one, raised as one
     ' journal per loan period with LoanInterest/LoanInterestDetail, dues dates moved, then
-    ' reloaded by its number.
+    ' reloaded by its number and modified (an unticked period loses its journal).
     <Fact>
     Public Sub GenerateAndRaiseInterest()
         Using db As New TestDb()
@@ -75,6 +75,13 @@ Public Class LoanTests
                 f.txtSrNo.Text = "1"
                 Assert.Equal(10, f.dg.Rows.Count)
                 Assert.Equal("Modfy Interest", f.btnRaiseInterest.Text)
+                Dim dropped As String = CStr(f.dg.Rows(0).Cells("journal").Value)
+                f.dg.Rows(0).Cells(0).Value = False
+                Using New Dialogs(DialogResult.No)
+                    f.btnRaiseInterest.PerformClick()
+                End Using
+                Assert.Equal(9, db.Table("SELECT * FROM LoanInterestDetail WHERE srno = 1").Rows.Count)
+                Assert.Equal(0, db.Table("SELECT * FROM JOURNALDETAIL WHERE MNO = ?", dropped).Rows.Count)
             Finally
                 f.Close()
             End Try
@@ -119,7 +126,7 @@ Public Class LoanTests
     End Sub
 
     ' L4: overdue interest added to principal draws a penalty (Rs 2 a day after 5 grace days);
-    ' Accept posts its journal and Penalty/PenaltyDetail, which Delete removes.
+    ' Accept posts its journal and Penalty/PenaltyDetail, which reload by number and Delete removes.
     <Fact>
     Public Sub PenaltyOnOverdueInterest()
         Using db As New TestDb()
@@ -150,6 +157,8 @@ Public Class LoanTests
                 Assert.Equal(1, db.Table("SELECT * FROM PenaltyDetail WHERE Sno = 1 AND PenaltyAmount = 30").Rows.Count)
                 Assert.Equal(30.0, CDbl(db.Table("SELECT DRAMOUNT FROM JOURNALDETAIL WHERE MNO = ? AND PCODE = 11", CStr(pen.Rows(0)("JRLNo"))).Rows(0)(0)))
                 f.TxtSno.Text = "1"
+                Assert.Equal("RAMESH", f.TxtPartyName.Text)
+                Assert.Equal(30.0, Val(f.txttotalpenaltyamt.Text))
                 Using New Dialogs(DialogResult.Yes)
                     f.btndelete.PerformClick()
                 End Using
@@ -161,7 +170,7 @@ Public Class LoanTests
         End Using
     End Sub
 
-    ' L5: a loan found by id is closed with its remarks (LoanCloser row).
+    ' L5: a loan found by id is closed with its remarks (LoanCloser row) and printed.
     <Fact>
     Public Sub CloseLoan()
         Using db As New TestDb()
@@ -176,23 +185,25 @@ Public Class LoanTests
                 Assert.Equal("10000.00", f.lblloanamout.Text)
                 f.txtdocumentRelatedRemarks.Text = "PAPERS RETURNED"
                 f.DateTimePicker1.Value = #6/30/2026#
-                Using New Dialogs(DialogResult.Yes, Function(d) d.Text = "Close Loan" AndAlso d.Controls.Cast(Of Control)().Any(Function(c) c.Text.Contains("Print")) AndAlso CloseWith(d, DialogResult.No))
+                Dim printLog As String = IO.Path.Combine(Application.StartupPath, "PmsPrtwnNet4v2.log")
+                IO.File.Delete(printLog)
+                Using New Dialogs(DialogResult.Yes)
                     f.btncloseLoan.PerformClick()
                 End Using
                 Dim closed As DataTable = db.Table("SELECT * FROM LoanCloser")
                 Assert.Equal(1, closed.Rows.Count)
                 Assert.Equal("PAPERS RETURNED", CStr(closed.Rows(0)("DocumentRemarks")))
                 Assert.Equal(#6/30/2026#, CDate(closed.Rows(0)("CloseDate")))
+                Dim deadline As Date = Now.AddSeconds(20)
+                While Not IO.File.Exists(printLog) AndAlso Now < deadline
+                    Threading.Thread.Sleep(100)
+                End While
+                Assert.StartsWith("FORM_PREVIEW@LOANCLOSER@|PMS||PMS|1|PMS|", IO.File.ReadAllText(printLog))
             Finally
                 f.Close()
             End Try
         End Using
     End Sub
-
-    Private Shared Function CloseWith(ByVal d As Form, ByVal answer As DialogResult) As Boolean
-        d.DialogResult = answer
-        Return True
-    End Function
 
     ' L6: the ADODB opener, handed an open connection, runs the loan form as the string opener does.
     <Fact>
