@@ -289,4 +289,22 @@ Public Class LoanTests
         b.PerformClick()
         Return True
     End Function
+
+    ' The penalty rules: percent a year on the interest or on principal plus interest, an amount a
+    ' day, a lump sum.
+    <Fact>
+    Public Sub PenaltyCalculationTypes()
+        Using f As New frmLoanPenalty()
+            f.lblvalue.Text = "18"
+            f.lblPenaltyCriteria.Text = "1"
+            f.PenaltyCalculateOn.Text = "1"
+            Assert.Equal(147.95, Math.Round(f.CalculatePenalty(10000, 50000, 30), 2))
+            f.PenaltyCalculateOn.Text = "2"
+            Assert.Equal(887.67, Math.Round(f.CalculatePenalty(10000, 50000, 30), 2))
+            f.lblPenaltyCriteria.Text = "2"
+            Assert.Equal(540.0, f.CalculatePenalty(10000, 50000, 30))
+            f.lblPenaltyCriteria.Text = "3"
+            Assert.Equal(18.0, f.CalculatePenalty(10000, 50000, 30))
+        End Using
+    End Sub
 End Class
