@@ -395,9 +395,10 @@ Namespace System.Data.OleDb
         Private Function Build() As SqliteCommand
             If Connection Is Nothing OrElse Connection.Inner Is Nothing Then Throw New InvalidOperationException("ExecuteReader requires an open and available Connection.")
             Dim markers As Integer
-            Dim cmd As New SqliteCommand(AccessSql.Translate(DateLiterals(CommandText), markers), Connection.Inner)
+            Dim values As List(Of KeyValuePair(Of Boolean, String)) = DateColumnValues(CommandText)
+            Dim cmd As New SqliteCommand(AccessSql.Translate(DateLiterals(CommandText, values), markers), Connection.Inner)
             If Transaction IsNot Nothing AndAlso Transaction.Inner IsNot Nothing Then cmd.Transaction = Transaction.Inner
-            Dim dateParams As HashSet(Of Integer) = DateColumnMarkers(CommandText)
+            Dim dateParams As HashSet(Of Integer) = DateColumnMarkers(values)
             For i As Integer = 1 To Math.Min(markers, params.Count)
                 Dim v As Object = params(i - 1).DbValue()
                 Dim d As Date
@@ -409,10 +410,10 @@ Namespace System.Data.OleDb
 
         ' The markers (1-based) of "INSERT INTO t (cols) VALUES (...)" or "UPDATE t SET c = ?"
         ' that stand for a date column: Access converts text written there to a date.
-        Private Function DateColumnMarkers(ByVal sql As String) As HashSet(Of Integer)
+        Private Function DateColumnMarkers(ByVal values As List(Of KeyValuePair(Of Boolean, String))) As HashSet(Of Integer)
             Dim result As New HashSet(Of Integer)
             Dim marker As Integer = 0
-            For Each p In DateColumnValues(sql)
+            For Each p In values
                 If p.Key Then marker += 1
                 If p.Key AndAlso p.Value IsNot Nothing Then result.Add(marker)
             Next
@@ -421,8 +422,8 @@ Namespace System.Data.OleDb
 
         ' Text literals written to a date column, as in "VALUES (..., '20-03-2026')", become
         ' #date# literals, read in the regional order as Access reads them.
-        Private Function DateLiterals(ByVal sql As String) As String
-            For Each p In DateColumnValues(sql)
+        Private Function DateLiterals(ByVal sql As String, ByVal values As List(Of KeyValuePair(Of Boolean, String))) As String
+            For Each p In values
                 Dim d As Date
                 If Not p.Key AndAlso p.Value IsNot Nothing AndAlso p.Value.StartsWith("'") AndAlso p.Value.EndsWith("'") AndAlso p.Value.Length > 2 AndAlso AccessSql.TextToDate(p.Value.Trim("'"c), d) Then
                     sql = sql.Replace(p.Value, "#" & d.ToString("MM/dd/yyyy HH:mm:ss", Globalization.CultureInfo.InvariantCulture) & "#")
