@@ -194,11 +194,7 @@ Public Class LoanTests
                 Assert.Equal(1, closed.Rows.Count)
                 Assert.Equal("PAPERS RETURNED", CStr(closed.Rows(0)("DocumentRemarks")))
                 Assert.Equal(#6/30/2026#, CDate(closed.Rows(0)("CloseDate")))
-                Dim deadline As Date = Now.AddSeconds(20)
-                While Not IO.File.Exists(printLog) AndAlso Now < deadline
-                    Threading.Thread.Sleep(100)
-                End While
-                Assert.StartsWith("FORM_PREVIEW@LOANCLOSER@|PMS||PMS|1|PMS|", IO.File.ReadAllText(printLog))
+                Assert.StartsWith("FORM_PREVIEW@LOANCLOSER@|PMS||PMS|1|PMS|", ProgramsTests.WaitForLog(printLog))
             Finally
                 f.Close()
             End Try

@@ -2,17 +2,24 @@ Imports System.IO
 Imports pmsCommonNet4
 
 Public Class ProgramsTests
+    ' The line a stand-in program wrote to its log, once it is there (20 s at most).
+    Public Shared Function WaitForLog(ByVal log As String) As String
+        Dim deadline As Date = Now.AddSeconds(20)
+        Dim text As String = ""
+        While text = "" AndAlso Now < deadline
+            Threading.Thread.Sleep(100)
+            If File.Exists(log) Then text = File.ReadAllText(log)
+        End While
+        Return text
+    End Function
+
     ' A4: printing starts the print program with the form, the record and the connection string.
     <Fact>
     Public Sub PrintStartsThePrintProgram()
         Dim log As String = Path.Combine(Application.StartupPath, "PmsPrtwnNet4v2.log")
         File.Delete(log)
         Common.WindowsPrintingCustomDLL("LOANCLOSER", "5", "", 0, 0, 0, "", "", "Data Source=x.accdb")
-        Dim deadline As Date = Now.AddSeconds(20)
-        While Not File.Exists(log) AndAlso Now < deadline
-            Threading.Thread.Sleep(100)
-        End While
-        Dim line As String = File.ReadAllText(log)
+        Dim line As String = WaitForLog(log)
         Assert.StartsWith("FORM_PREVIEW@LOANCLOSER@|PMS||PMS|5|PMS|0|PMS|0|PMS|0|PMS||PMS||PMS|PMS1|PMS|Entry|PMS|Data Source=x.accdb", line)
     End Sub
 
@@ -24,11 +31,7 @@ Public Class ProgramsTests
         Dim log As String = Path.Combine(Application.StartupPath, "pmsGSTNet4.log")
         File.Delete(log)
         Assert.Equal(1, CInt(New xmlUtility().pmsCallGSTServices("Data Source=x.accdb", "REG1", "Entry")))
-        Dim deadline As Date = Now.AddSeconds(20)
-        While Not File.Exists(log) AndAlso Now < deadline
-            Threading.Thread.Sleep(100)
-        End While
-        Assert.Equal(">>Data Source=x.accdb|PMS|REG1|PMS|Entry", File.ReadAllText(log).Trim())
+        Assert.Equal(">>Data Source=x.accdb|PMS|REG1|PMS|Entry", WaitForLog(log).Trim())
         File.Move(exe, exe & ".away")
         Try
             Using d As New Dialogs(DialogResult.OK)
