@@ -36,13 +36,13 @@ Namespace AxMSHierarchicalFlexGridLib
         Public Sub New()
             SetStyle(ControlStyles.Selectable Or ControlStyles.OptimizedDoubleBuffer Or ControlStyles.AllPaintingInWmPaint Or ControlStyles.UserPaint, True)
             BackColor = System.Drawing.Color.White
-            Resize(2, 2)
+            SetDimensions(2, 2)
             FixedRows = 1
             FixedCols = 1
             mRow = 1 : mCol = 1 : mRowSel = 1 : mColSel = 1 : mTopRow = 1
         End Sub
 
-        Private Overloads Sub Resize(ByVal r As Integer, ByVal c As Integer)
+        Private Sub SetDimensions(ByVal r As Integer, ByVal c As Integer)
             While cells.Count > r
                 cells.RemoveAt(cells.Count - 1)
                 heights.RemoveAt(heights.Count - 1)
@@ -83,7 +83,7 @@ Namespace AxMSHierarchicalFlexGridLib
                 Return cells.Count
             End Get
             Set(ByVal value As Integer)
-                Resize(value, Cols)
+                SetDimensions(value, Cols)
             End Set
         End Property
 
@@ -92,7 +92,7 @@ Namespace AxMSHierarchicalFlexGridLib
                 Return widths.Count
             End Get
             Set(ByVal value As Integer)
-                Resize(Rows, value)
+                SetDimensions(Rows, value)
             End Set
         End Property
 
@@ -336,8 +336,8 @@ Namespace AxMSHierarchicalFlexGridLib
                     value.MoveNext()
                 End While
                 If records.Count > 0 Then value.MoveFirst()
-                Resize(0, 0)
-                Resize(Math.Max(2, records.Count + 1), n + FixedCols)
+                SetDimensions(0, 0)
+                SetDimensions(Math.Max(2, records.Count + 1), n + FixedCols)
                 For c As Integer = 0 To n - 1
                     fields(c + FixedCols) = value.Fields(c).Name
                     cells(0)(c + FixedCols) = value.Fields(c).Name
