@@ -207,6 +207,8 @@ Partial Public Class asMakeEMI
                 Label27.Visible = True
                 cmbAc.Visible = True
                 cmbAc.SelectedIndex = cmbAc.FindStringExact(dT.Rows(0).Item("PARTYEMINAME"))
+            Else
+                CheckBox1.Checked = False
             End If
 
             BtnAccept.Text = "&Modify"
@@ -541,7 +543,7 @@ Partial Public Class asMakeEMI
         Dim asReader As OleDb.OleDbDataReader = cmd.ExecuteReader
         If asReader.HasRows Then
             asReader.Read()
-            asNewNumber1 = Val(asReader.Item(0)) + 1
+            asNewNumber1 = Val(If(IsDBNull(asReader.Item(0)), 0, asReader.Item(0))) + 1
         Else
             asNewNumber1 = 1
         End If

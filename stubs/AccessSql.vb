@@ -72,7 +72,12 @@ Namespace AccessStandIn
                     If Regex.IsMatch(lit.ToString(), "^-?\d+(\.\d+)?$") AndAlso Regex.IsMatch(sb.ToString(), "\)\s*(=|<>|<=|>=|<|>)\s*$") Then
                         sb.Append(lit.ToString())
                     Else
+                        ' Access joins text with + as with &: a + beside a text literal joins.
+                        Dim plus As Match = Regex.Match(sb.ToString(), "\+\s*$")
+                        If plus.Success Then sb.Length = plus.Index : sb.Append("||")
                         sb.Append("'").Append(lit.ToString().Replace("'", "''")).Append("'")
+                        plus = Regex.Match(sql.Substring(j + 1), "^\s*\+")
+                        If plus.Success Then sb.Append("||") : j += plus.Length
                     End If
                     i = j + 1
                 ElseIf c = "#"c Then

@@ -33,11 +33,7 @@ Public Class NumbersAndLogTests
             Dim lines As New List(Of UserLogModel) From {New UserLogModel(7, "B1", 12.5, 2, "N", 1)}
             Common.WriteUserlog("Sale Entry", "A12", "SALE", "250", "", "", "", "", lines, 1, 0, db.ConStr)
             Common.WriteUserlog_Thread("Sale Edit", "A12", "SALE", "260", "", "", "", "", Nothing, 2, 0, db.ConStr)
-            Dim deadline As Date = Now.AddSeconds(10)
-            While db.Table("SELECT * FROM USERLOG").Rows.Count < 2 AndAlso Now < deadline
-                Threading.Thread.Sleep(100)
-            End While
-            Dim log As DataTable = db.Table("SELECT Rtype, Recno, UserLogNumber, EntryMode, ValueText FROM USERLOG ORDER BY UserLogNumber")
+            Dim log As DataTable = db.WaitForRows(2, "SELECT Rtype, Recno, UserLogNumber, EntryMode, ValueText FROM USERLOG ORDER BY UserLogNumber")
             Assert.Equal(2, log.Rows.Count)
             Assert.Equal("Sale Entry", CStr(log.Rows(0)("Rtype")))
             Assert.Equal("SALE:250::::", CStr(log.Rows(0)("ValueText")))

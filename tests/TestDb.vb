@@ -42,6 +42,18 @@ Public Class TestDb
         Return dt
     End Function
 
+    ' Rows that another thread writes (the user log): the query's rows once there are count of
+    ' them, or after ten seconds.
+    Public Function WaitForRows(ByVal count As Integer, ByVal sql As String, ParamArray values As Object()) As DataTable
+        Dim deadline As Date = Now.AddSeconds(10)
+        Dim dt As DataTable = Table(sql, values)
+        While dt.Rows.Count < count AndAlso Now < deadline
+            Threading.Thread.Sleep(100)
+            dt = Table(sql, values)
+        End While
+        Return dt
+    End Function
+
     ' The library keeps its pool connections for the life of the host process; each test is a
     ' new host, so they are closed here.
     Public Sub Dispose() Implements IDisposable.Dispose

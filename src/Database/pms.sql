@@ -84,7 +84,7 @@ CREATE TABLE [district] (
 CREATE TABLE [emi] (
   [calculationon] TEXT COLLATE NOCASE,
   [createdate] DATETIME,
-  [emiaccount] TEXT COLLATE NOCASE,
+  [emiaccount] INTEGER DEFAULT 0,
   [emiamountmonthly] DOUBLE DEFAULT 0,
   [emiduedateday] INTEGER DEFAULT 0,
   [emino] INTEGER DEFAULT 0,
@@ -101,7 +101,7 @@ CREATE TABLE [emi] (
   [partyname] TEXT COLLATE NOCASE,
   [pcode] INTEGER DEFAULT 0,
   [processingfee] DOUBLE DEFAULT 0,
-  [procfeejrl] DOUBLE DEFAULT 0,
+  [procfeejrl] TEXT COLLATE NOCASE,
   [procfeemno] TEXT COLLATE NOCASE,
   [procfreeac] DOUBLE DEFAULT 0,
   [rateofinterest] DOUBLE DEFAULT 0,
@@ -110,7 +110,7 @@ CREATE TABLE [emi] (
 );
 CREATE TABLE [emidetail] (
   [emiamount] DOUBLE DEFAULT 0,
-  [emimonth] DOUBLE DEFAULT 0,
+  [emimonth] DATETIME,
   [emino] INTEGER DEFAULT 0,
   [interestamount] DOUBLE DEFAULT 0,
   [jrlno] TEXT COLLATE NOCASE,
@@ -257,7 +257,8 @@ CREATE TABLE [loaninterestdetail] (
 );
 CREATE TABLE [mailsmssetting] (
   [smsformname] TEXT COLLATE NOCASE,
-  [smsmessagetext] DOUBLE DEFAULT 0,
+  [smsmessagetext] TEXT COLLATE NOCASE,
+  [smsoption] TEXT COLLATE NOCASE,
   [smssentoption] DOUBLE DEFAULT 0,
   [sno] INTEGER DEFAULT 0
 );
