@@ -3,7 +3,7 @@ Namespace pmsCommonNet4
 Partial Public Class pmsCalvotix
     Inherits System.Windows.Forms.Form
 
-    Dim asCon As OleDbConnection
+    Dim asCon As New OleDbConnection
     Dim MouseX, MouseY As Integer
 
     Friend WithEvents cmsFactory As System.Windows.Forms.ContextMenuStrip

@@ -175,8 +175,8 @@ SHOWSaveRecord:
                 Exit Sub
             End If
         End If
-        ' Only columns past index 3 trigger a recount when the cell is left.
-        If e.ColumnIndex > 3 Then
+        ' The order columns, from index 3, trigger a recount when the cell is left.
+        If e.ColumnIndex > 2 Then
             asSumTotal()
         End If
         Dim fi As Font

@@ -422,7 +422,7 @@ Partial Public Class pmsCalvotix
         ' The grid is emptied and all columns from index 3 on are removed only when at least one
         ' order was saved. The first three columns stay.
         If alRowIndex.Count > 0 Then
-            JK_saveOrdeManipulation(1)
+            asSaveOrdeManipulation_PartyWise(1)
             dg.Rows.Clear()
 
             For i As Integer = dg.ColumnCount - 1 To 3 Step -1

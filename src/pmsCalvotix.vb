@@ -27,9 +27,9 @@ Partial Public Class pmsCalvotix
     Friend WithEvents Column6 As DataGridViewTextBoxColumn
     Friend WithEvents DataGridViewTextBoxColumn6 As DataGridViewTextBoxColumn
 
-    Dim dtF, dtFV, dtFP, dtV, dtVParty, dtP, dtPRate As DataTable
+    Dim dtF, dtFV, dtFP, dtV, dtVParty, dtP, dtPRate As New DataTable
     Dim asConStr As String
-    Dim dtWBOrder, dtWBOrderDetail, dtParty As DataTable
+    Dim dtWBOrder, dtWBOrderDetail, dtParty As New DataTable
 
     ''' <summary>
     ''' Expects row 0 to exist and the columns to follow the 3 + 3-per-order layout. The checkbox

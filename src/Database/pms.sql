@@ -123,14 +123,19 @@ CREATE TABLE [emidetail] (
 );
 CREATE TABLE [factorymaster] (
   [factoryname] TEXT COLLATE NOCASE,
-  [factoryno] INTEGER DEFAULT 0
+  [factoryno] INTEGER DEFAULT 0,
+  [sname] TEXT COLLATE NOCASE,
+  [sno] INTEGER DEFAULT 0
 );
 CREATE TABLE [factoryproductdetails] (
   [factoryno] INTEGER DEFAULT 0,
-  [pno1] INTEGER DEFAULT 0
+  [pno1] INTEGER DEFAULT 0,
+  [sno] INTEGER DEFAULT 0
 );
 CREATE TABLE [factoryvehicledetail] (
   [factoryno] INTEGER DEFAULT 0,
+  [sno] INTEGER DEFAULT 0,
+  [vehiclename] TEXT COLLATE NOCASE,
   [vehicleno] INTEGER DEFAULT 0
 );
 CREATE TABLE [footerdetail] (
@@ -330,7 +335,7 @@ CREATE TABLE [orderin] (
   [noofitem] INTEGER DEFAULT 0,
   [ordershift] DOUBLE DEFAULT 0,
   [pcode] INTEGER DEFAULT 0,
-  [prodwisetax] TEXT COLLATE NOCASE,
+  [prodwisetax] DOUBLE DEFAULT 0,
   [roundedoff] DOUBLE DEFAULT 0,
   [sno] INTEGER DEFAULT 0,
   [total] DOUBLE DEFAULT 0,
@@ -366,7 +371,7 @@ CREATE TABLE [orderindetail] (
   [releaseqty] DOUBLE DEFAULT 0,
   [sno] INTEGER DEFAULT 0,
   [tax] DOUBLE DEFAULT 0,
-  [taxper] DOUBLE DEFAULT 0,
+  [taxper] TEXT COLLATE NOCASE,
   [vehicleno] INTEGER DEFAULT 0,
   [yyyy] DOUBLE DEFAULT 0
 );
@@ -458,6 +463,7 @@ CREATE TABLE [party] (
 CREATE TABLE [partydetailrate] (
   [pcode] INTEGER DEFAULT 0,
   [pno1] INTEGER DEFAULT 0,
+  [product] INTEGER DEFAULT 0,
   [rate] DOUBLE DEFAULT 0
 );
 CREATE TABLE [penalty] (
@@ -485,11 +491,18 @@ CREATE TABLE [prodstockopening] (
 CREATE TABLE [product] (
   [groupname] TEXT COLLATE NOCASE,
   [gstprodcategory] TEXT COLLATE NOCASE,
+  [instrate] DOUBLE DEFAULT 0,
+  [mrp] DOUBLE DEFAULT 0,
+  [noofcase] DOUBLE DEFAULT 0,
+  [pack1] INTEGER DEFAULT 0,
+  [pack2] INTEGER DEFAULT 0,
   [pname] TEXT COLLATE NOCASE,
   [pno1] INTEGER DEFAULT 0,
   [productprintname] TEXT COLLATE NOCASE,
   [saleableno] DOUBLE DEFAULT 0,
-  [saletax] DOUBLE DEFAULT 0
+  [salerate] DOUBLE DEFAULT 0,
+  [saletax] TEXT COLLATE NOCASE,
+  [traderate] DOUBLE DEFAULT 0
 );
 CREATE TABLE [purchase] (
   [company] DOUBLE DEFAULT 0,
@@ -599,11 +612,21 @@ CREATE TABLE [stockgodown] (
   [quantity] DOUBLE DEFAULT 0
 );
 CREATE TABLE [taxplan] (
+  [account] INTEGER DEFAULT 0,
+  [afterbefore] DOUBLE DEFAULT 0,
+  [calculateon] DOUBLE DEFAULT 0,
+  [gsttype] TEXT COLLATE NOCASE,
+  [inclusiveinsalerate] DOUBLE DEFAULT 0,
+  [lessperonamt] DOUBLE DEFAULT 0,
   [orderby] DOUBLE DEFAULT 0,
+  [percent] DOUBLE DEFAULT 0,
   [taxname] TEXT COLLATE NOCASE,
+  [taxonfree] BIT,
+  [taxonrate] DOUBLE DEFAULT 0,
   [taxplan] DOUBLE DEFAULT 0,
   [taxplanname] TEXT COLLATE NOCASE,
-  [taxplanno] INTEGER DEFAULT 0
+  [taxplanno] INTEGER DEFAULT 0,
+  [taxsur] DOUBLE DEFAULT 0
 );
 CREATE TABLE [temp1] (
   [ddate1] DOUBLE DEFAULT 0,
@@ -678,11 +701,13 @@ CREATE TABLE [userlogproduct] (
   [userlognumber] INTEGER DEFAULT 0
 );
 CREATE TABLE [vehiclemaster] (
+  [sno] INTEGER DEFAULT 0,
   [vehiclename] TEXT COLLATE NOCASE,
   [vehicleno] INTEGER DEFAULT 0
 );
 CREATE TABLE [vehiclepartydetails] (
   [pcode] INTEGER DEFAULT 0,
+  [sno] INTEGER DEFAULT 0,
   [vehicleno] INTEGER DEFAULT 0
 );
 CREATE TABLE [voucher] (
@@ -714,7 +739,8 @@ CREATE TABLE [webordercount] (
 CREATE TABLE [weborderdetail] (
   [custordid] TEXT COLLATE NOCASE,
   [pno1] INTEGER DEFAULT 0,
-  [qty] DOUBLE DEFAULT 0
+  [qty] DOUBLE DEFAULT 0,
+  [salerate] DOUBLE DEFAULT 0
 );
 CREATE TABLE [webordersaved] (
   [custordid] TEXT COLLATE NOCASE,
