@@ -717,8 +717,18 @@ Namespace System.Data.OleDb
             t.Columns.Add("ColumnName", GetType(String))
             t.Columns.Add("ColumnOrdinal", GetType(Integer))
             t.Columns.Add("DataType", GetType(Type))
+            ' The other columns a schema table has (DataTable.Load reads them): nullable, no keys.
+            For Each c In {"ColumnSize", "NumericPrecision", "NumericScale", "ProviderType", "IsLong", "AllowDBNull", "IsReadOnly", "IsRowVersion", "IsUnique", "IsKey", "IsAutoIncrement", "IsHidden", "IsExpression", "BaseSchemaName", "BaseCatalogName", "BaseTableName", "BaseColumnName", "BaseServerName"}
+                If c.StartsWith("Is") OrElse c = "AllowDBNull" Then
+                    t.Columns.Add(c, GetType(Boolean)).DefaultValue = (c = "AllowDBNull")
+                Else
+                    t.Columns.Add(c, If(c.StartsWith("Base"), GetType(String), GetType(Integer))).DefaultValue = If(c.StartsWith("Base"), CObj(DBNull.Value), -1)
+                End If
+            Next
             For i As Integer = 0 To names.Length - 1
-                t.Rows.Add(names(i), i, types(i))
+                Dim r As DataRow = t.NewRow()
+                r("ColumnName") = names(i) : r("ColumnOrdinal") = i : r("DataType") = types(i)
+                t.Rows.Add(r)
             Next
             Return t
         End Function

@@ -15,7 +15,9 @@ Public Class Dialogs
                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
                                        If Not f.Modal OrElse Not f.Visible OrElse handled.Contains(f) Then Continue For
                                        handled.Add(f)
-                                       Seen.Add(f.Text & ": " & String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)))
+                                       ' Mono's message box draws its text itself; it is in a field.
+                                       Dim boxText = f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+                                       Seen.Add(f.Text & ": " & If(boxText Is Nothing, String.Join(" ", f.Controls.Cast(Of Control)().Select(Function(c) c.Text)), CStr(boxText.GetValue(f))))
                                        If handler Is Nothing OrElse Not handler(f) Then f.DialogResult = answer
                                    Next
                                End Sub

@@ -26,6 +26,11 @@ Public Class TestDb
         Return GetType(pmsCommonNet4.xmlUtility).Assembly.GetType("System.Data.OleDb." & name)
     End Function
 
+    ' A closed connection of the library's OleDb stand-in to the main database, as a host hands one in.
+    Public Function Connection() As Object
+        Return Activator.CreateInstance(OleDbType("OleDbConnection"), ConStr)
+    End Function
+
     Public Sub Exec(ByVal sql As String, ParamArray values As Object())
         Using con As IDisposable = CType(Activator.CreateInstance(OleDbType("OleDbConnection"), ConStr), IDisposable)
             CObj(con).Open()
@@ -34,8 +39,24 @@ Public Class TestDb
     End Sub
 
     Public Function Table(ByVal sql As String, ParamArray values As Object()) As DataTable
+        Return TableIn(ConStr, sql, values)
+    End Function
+
+    ' The tax database beside the main one (PmsTax*).
+    Public Function TaxTable(ByVal sql As String) As DataTable
+        Return TableIn(ConStr.Replace("pmsTest", "PmsTaxTest"), sql, {})
+    End Function
+
+    Public Sub TaxExec(ByVal sql As String)
+        Using con As IDisposable = CType(Activator.CreateInstance(OleDbType("OleDbConnection"), ConStr.Replace("pmsTest", "PmsTaxTest")), IDisposable)
+            CObj(con).Open()
+            Command(con, sql, {}).ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Private Function TableIn(ByVal conStr As String, ByVal sql As String, ByVal values As Object()) As DataTable
         Dim dt As New DataTable
-        Using con As IDisposable = CType(Activator.CreateInstance(OleDbType("OleDbConnection"), ConStr), IDisposable)
+        Using con As IDisposable = CType(Activator.CreateInstance(OleDbType("OleDbConnection"), conStr), IDisposable)
             Dim da As Object = Activator.CreateInstance(OleDbType("OleDbDataAdapter"), Command(con, sql, values))
             da.Fill(dt)
         End Using

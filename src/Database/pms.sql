@@ -337,6 +337,7 @@ CREATE TABLE [orderin] (
   [pcode] INTEGER DEFAULT 0,
   [prodwisetax] DOUBLE DEFAULT 0,
   [roundedoff] DOUBLE DEFAULT 0,
+  [salespersonno] DOUBLE DEFAULT 0,
   [sno] INTEGER DEFAULT 0,
   [total] DOUBLE DEFAULT 0,
   [webordercounter] INTEGER DEFAULT 0,
@@ -345,6 +346,7 @@ CREATE TABLE [orderin] (
 );
 CREATE TABLE [orderindetail] (
   [amount] DOUBLE DEFAULT 0,
+  [apporderno] TEXT COLLATE NOCASE,
   [autoinc] DOUBLE DEFAULT 0,
   [batchno] TEXT COLLATE NOCASE,
   [dd] DOUBLE DEFAULT 0,
@@ -356,7 +358,9 @@ CREATE TABLE [orderindetail] (
   [discount3amt] DOUBLE DEFAULT 0,
   [discount4] DOUBLE DEFAULT 0,
   [discount4amt] DOUBLE DEFAULT 0,
+  [discountper] DOUBLE DEFAULT 0,
   [factoryno] INTEGER DEFAULT 0,
+  [godownname] TEXT COLLATE NOCASE,
   [mm] DOUBLE DEFAULT 0,
   [mrp] DOUBLE DEFAULT 0,
   [netamount] DOUBLE DEFAULT 0,
@@ -366,6 +370,7 @@ CREATE TABLE [orderindetail] (
   [packing] TEXT COLLATE NOCASE,
   [pcode] INTEGER DEFAULT 0,
   [pno1] INTEGER DEFAULT 0,
+  [productpos] INTEGER DEFAULT 0,
   [quantity] DOUBLE DEFAULT 0,
   [rate] DOUBLE DEFAULT 0,
   [releaseqty] DOUBLE DEFAULT 0,
@@ -397,8 +402,12 @@ CREATE TABLE [packdetail] (
   [repqty] DOUBLE DEFAULT 0
 );
 CREATE TABLE [parameter] (
+  [autoschemesalefrom] DOUBLE DEFAULT 0,
   [decimalupto] DOUBLE DEFAULT 0,
-  [defaultcashcredit] DOUBLE DEFAULT 0,
+  [defaultcashcredit] BIT,
+  [multidiscount] DOUBLE DEFAULT 0,
+  [nearexpirydays] DOUBLE DEFAULT 0,
+  [negativebilling] BIT,
   [salereportword] TEXT COLLATE NOCASE,
   [toutreportword] TEXT COLLATE NOCASE
 );
@@ -455,7 +464,8 @@ CREATE TABLE [party] (
   [state] DOUBLE DEFAULT 0,
   [statecode] DOUBLE DEFAULT 0,
   [stateno] INTEGER DEFAULT 0,
-  [status] INTEGER DEFAULT 0,
+  [status] TEXT COLLATE NOCASE,
+  [supplier] BIT,
   [transport] TEXT COLLATE NOCASE,
   [validupto1] TEXT COLLATE NOCASE,
   [validupto2] TEXT COLLATE NOCASE
@@ -548,32 +558,68 @@ CREATE TABLE [replaceindetail] (
   [status] INTEGER DEFAULT 0
 );
 CREATE TABLE [sale] (
+  [address1] TEXT COLLATE NOCASE,
+  [address2] TEXT COLLATE NOCASE,
+  [billingon] TEXT COLLATE NOCASE,
+  [bstno] TEXT COLLATE NOCASE,
   [company] DOUBLE DEFAULT 0,
   [csno] INTEGER DEFAULT 0,
   [gross] DOUBLE DEFAULT 0,
+  [gstintype] TEXT COLLATE NOCASE,
   [invdate] DATETIME,
+  [invmode] TEXT COLLATE NOCASE,
   [invno] TEXT COLLATE NOCASE,
+  [invoicetype] TEXT COLLATE NOCASE,
   [invtime] TEXT COLLATE NOCASE,
-  [paid] INTEGER DEFAULT 0,
+  [invtype] TEXT COLLATE NOCASE,
+  [noitem] INTEGER DEFAULT 0,
+  [orderno] TEXT COLLATE NOCASE,
+  [paid] DOUBLE DEFAULT 0,
   [pcode] INTEGER DEFAULT 0,
   [phone1] TEXT COLLATE NOCASE,
   [prodwisediscount] DOUBLE DEFAULT 0,
+  [prodwisetax] DOUBLE DEFAULT 0,
   [remarks] TEXT COLLATE NOCASE,
+  [roundedoff] DOUBLE DEFAULT 0,
+  [salespersonno] DOUBLE DEFAULT 0,
   [seriesname] TEXT COLLATE NOCASE,
+  [statecode] DOUBLE DEFAULT 0,
   [total] DOUBLE DEFAULT 0,
   [yearfrom] DATETIME,
   [yearto] DATETIME
 );
 CREATE TABLE [saledetail] (
+  [amount] DOUBLE DEFAULT 0,
   [batchno] TEXT COLLATE NOCASE,
   [discount] DOUBLE DEFAULT 0,
+  [discount1] DOUBLE DEFAULT 0,
+  [discount1amt] DOUBLE DEFAULT 0,
+  [discount2] DOUBLE DEFAULT 0,
+  [discount2amt] DOUBLE DEFAULT 0,
+  [discount3] DOUBLE DEFAULT 0,
+  [discount3amt] DOUBLE DEFAULT 0,
+  [discount4] DOUBLE DEFAULT 0,
+  [discount4amt] DOUBLE DEFAULT 0,
+  [discountper] DOUBLE DEFAULT 0,
+  [discountrs] DOUBLE DEFAULT 0,
+  [excise] DOUBLE DEFAULT 0,
   [freequantity] DOUBLE DEFAULT 0,
   [godownname] TEXT COLLATE NOCASE,
   [invno] TEXT COLLATE NOCASE,
+  [mrp] DOUBLE DEFAULT 0,
+  [netamount] DOUBLE DEFAULT 0,
+  [netrate] DOUBLE DEFAULT 0,
+  [orderno] TEXT COLLATE NOCASE,
   [pno1] INTEGER DEFAULT 0,
   [productpos] INTEGER DEFAULT 0,
   [quantity] DOUBLE DEFAULT 0,
-  [rate] DOUBLE DEFAULT 0
+  [rate] DOUBLE DEFAULT 0,
+  [rscalamt] DOUBLE DEFAULT 0,
+  [rscalamtdis] DOUBLE DEFAULT 0,
+  [scheme] TEXT COLLATE NOCASE,
+  [tax] DOUBLE DEFAULT 0,
+  [taxper] TEXT COLLATE NOCASE,
+  [type] TEXT COLLATE NOCASE
 );
 CREATE TABLE [salesreturndetail] (
   [amount] DOUBLE DEFAULT 0,
@@ -600,8 +646,11 @@ CREATE TABLE [stock] (
   [expdate] DATETIME,
   [fquantity] DOUBLE DEFAULT 0,
   [mm] DOUBLE DEFAULT 0,
+  [mrp] DOUBLE DEFAULT 0,
   [pno1] INTEGER DEFAULT 0,
   [quantity] DOUBLE DEFAULT 0,
+  [salerate] DOUBLE DEFAULT 0,
+  [scheme] TEXT COLLATE NOCASE,
   [stock] DOUBLE DEFAULT 0,
   [yyyy] DOUBLE DEFAULT 0
 );
