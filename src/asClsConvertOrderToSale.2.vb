@@ -349,6 +349,7 @@ Partial Public Class asClsConvertOrderToSale
                                 asnominalaccno = asnominalaccno + 1
                                 asQueryString = "UPDATE STOCK SET QUANTITY=QUANTITY- " & AsQty1 + AsQty2 & " WHERE BATCHNO='" & Replace(aspno1, "'", "''") & "' AND PNO1=" & asPNO
                                 asRunInsertUpdateQuery(asQueryString, asCon)
+                                asApplyGodownForConvertedSale(asCon, asOrderInTable.Rows(asDetRow), invno, asPNO, aspno1, AsQty1 + AsQty2, asI3)
 
                                 asQueryString = "update orderindetail set releaseqty=releaseqty+" & (AsQty1 + AsQty2).ToString & " where sno=" & asTable.Rows(asI1).Item("sno") & " and pno1=" & asPNO
                                 asRunInsertUpdateQuery(asQueryString, asCon)

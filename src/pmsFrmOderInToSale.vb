@@ -109,8 +109,8 @@ Namespace pmsCommonNet4
             End If
             Dim converter As New asClsConvertOrderToSale
             Dim invoices As String = converter.asConvertOrderToSale_New_Normal(orders, New OleDbConnection(lblConnectionString.Text), dtpDate.Value.Date, dtpInvDate.Value.Date, txtSeries.Text.Trim, -1, New OleDbConnection(lblConnectionString2.Text))
-            lblStatus.Text = If(invoices = "", "No invoice was made", "Invoices: " & invoices)
             btnShow_Click(sender, e)
+            lblStatus.Text = If(invoices = "", "No invoice was made", "Invoices: " & invoices)
         End Sub
     End Class
 End Namespace

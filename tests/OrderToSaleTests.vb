@@ -42,4 +42,114 @@ Public Class OrderToSaleTests
             Assert.Equal(2, db.WaitForRows(2, "SELECT * FROM USERLOG WHERE Rtype = 'Convert Sale Order To Sale Invoice'").Rows.Count)
         End Using
     End Sub
+
+    ' What every converter leaves: its invoices (number, party, gross), their lines (product,
+    ' quantity, rate, godown), every order line released, one user-log row per invoice.
+    Private Shared Sub AssertConverted(ByVal db As TestDb, ByVal invoices As String(), ByVal lines As String())
+        Assert.Equal(invoices, db.Table("SELECT invno, pcode, gross FROM sale ORDER BY invno").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
+        Assert.Equal(lines, db.Table("SELECT invno, pno1, quantity, rate, godownname FROM saledetail ORDER BY invno, pno1").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
+        Assert.Equal(0, db.Table("SELECT * FROM orderindetail WHERE releaseqty <> quantity").Rows.Count)
+        Assert.Equal(invoices.Length, db.WaitForRows(invoices.Length, "SELECT * FROM USERLOG WHERE Rtype = 'Convert Sale Order To Sale Invoice'").Rows.Count)
+    End Sub
+
+    ' O3 party-wise: the party's orders of the day become one invoice at the order rates.
+    <Fact>
+    Public Sub PartyWiseConverterMakesOneInvoice()
+        Using db As New TestDb()
+            AddOrders(db)
+            AddTaxPartyAndGodown(db)
+            db.Exec("DELETE FROM orderindetail WHERE sno = 2")
+            Assert.Equal("1", New asClsConvertOrderToSale().asConvertOrderToSale("11", db.Connection(), #1/10/2026#))
+            AssertConverted(db, {"1 11 399"}, {"1 101 12 20 MAIN", "1 102 5 28 MAIN"})
+        End Using
+    End Sub
+
+    ' O3 order-wise: each order becomes an invoice of series B.
+    <Fact>
+    Public Sub OrderWiseConverterMakesAnInvoicePerOrder()
+        Using db As New TestDb()
+            AddOrders(db)
+            AddTaxPartyAndGodown(db)
+            Assert.Equal("B1,B2", New asClsConvertOrderToSale().asConvertOrderToSale_PartyOrdWise("1,2", db.Connection(), #1/10/2026#, "B"))
+            AssertConverted(db, {"B1 11 399", "B2 12 399"}, {"B1 101 12 20 MAIN", "B1 102 5 28 MAIN", "B2 101 20 19 MAIN"})
+        End Using
+    End Sub
+
+    ' O3 from the number pool: each order becomes an invoice numbered by pmsEssGbNet4.Main (N1),
+    ' and the pool moves on once they are accepted.
+    <Fact>
+    Public Sub PoolConverterTakesAndAcceptsInvoiceNumbers()
+        Using db As New TestDb()
+            AddOrders(db)
+            AddTaxPartyAndGodown(db)
+            Assert.Equal("Order No: 1 --> C1, Order No: 2 --> C2", New asClsConvertOrderToSale().asConvertOrderToSale_New("1,2", db.Connection(), #1/10/2026#, #1/10/2026#, "C", -1, db.Connection()))
+            AssertConverted(db, {"C1 11 399", "C2 12 399"}, {"C1 101 12 20 MAIN", "C1 102 5 28 MAIN", "C2 101 20 19 MAIN"})
+            Assert.Equal("C3", New pmsEssGbNet4.Main().pmsGenerateInvoiceNoString(db.ConStr, db.ConStr, "C", #1/10/2026#, "123456"))
+        End Using
+    End Sub
+
+    ' O3 vehicle-wise: one invoice per party and vehicle.
+    <Fact>
+    Public Sub VehicleConverterMakesAnInvoicePerPartyAndVehicle()
+        Using db As New TestDb()
+            AddOrders(db)
+            AddTaxPartyAndGodown(db)
+            Assert.Equal("V1, V2, V3", New asClsConvertOrderToSale().asConvertOrderToSale_New_VehicleWise_280218("1,2", db.Connection(), #1/10/2026#, #1/10/2026#, "V", -1, db.Connection()))
+            AssertConverted(db, {"V1 11 147", "V2 11 252", "V3 12 399"}, {"V1 102 5 28 MAIN", "V2 101 12 20 MAIN", "V3 101 20 19 MAIN"})
+        End Using
+    End Sub
+
+    ' O2: the host's order-to-sale screen lists the day's orders and converts the ticked ones.
+    <Fact>
+    Public Sub OrderToSaleScreenConvertsTickedOrders()
+        Using db As New TestDb()
+            AddOrders(db)
+            Call New xmlUtility().pmsShowComfed(db.ConStr, 1, db.ConStr)
+            Dim f As pmsFrmOderInToSale = Application.OpenForms.OfType(Of pmsFrmOderInToSale)().Single()
+            Try
+                f.dtpDate.Value = #1/10/2026#
+                f.dtpInvDate.Value = #1/10/2026#
+                f.txtSeries.Text = "A"
+                f.btnShow.PerformClick()
+                Assert.Equal(2, f.dg.Rows.Count)
+                f.dg.Rows(1).Cells("Convert").Value = False
+                f.btnConvert.PerformClick()
+                Assert.Equal("Invoices: A1", f.lblStatus.Text)
+                Assert.Equal({"A1 11"}, db.Table("SELECT invno, pcode FROM sale").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
+                Assert.Equal(1, f.dg.Rows.Count)
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
+    ' O4: ShowData lays out the orders for a host and reports Convert or Skip.
+    <Fact>
+    Public Sub ShowDataReportsConvertAndSkip()
+        Dim orders As New DataTable
+        For i As Integer = 0 To 7
+            orders.Columns.Add("C" & i)
+        Next
+        orders.Rows.Add("1", "RAMESH", "", "", "", "", "", "")
+        For Each button In {"btnConvert", "btnSkip"}
+            Dim f As New ShowData With {.formType = "CONVERTORDERTOSALE", .dataforshow = orders}
+            f.Show()
+            Assert.Equal(195, CType(f.Controls.Find("dgvShowRecords", True)(0), DataGridView).Columns(1).Width)
+            CType(f.Controls.Find(button, True)(0), Button).PerformClick()
+            Assert.Equal(button = "btnConvert", f.IsConvert)
+            f.Close()
+        Next
+    End Sub
+
+    ' T1: the tax of 12 at 20 (MRP 25, 3 free) under a plan on the rate, on the MRP, inclusive in
+    ' the MRP, tax on tax, per unit, and on the rate with the free quantity.
+    <Fact>
+    Public Sub TaxFollowsThePlan()
+        Using db As New TestDb()
+            db.Exec("INSERT INTO taxplan (taxname, orderby, taxsur, afterbefore, taxonrate, taxonfree, calculateon, percent, taxinqty) VALUES ('R', 1, 1, 0, 1, 0, 2, 5, 0), ('M', 1, 1, 0, 2, 0, 2, 5, 0), ('I', 1, 1, 0, 3, 0, 2, 5, 0), ('T', 1, 1, 0, 1, 0, 2, 10, 0), ('T', 2, 2, 0, 1, 0, 1, 10, 0), ('Q', 1, 1, 0, 1, 0, 2, 0, 2), ('F', 1, 1, 0, 1, 1, 2, 5, 0)")
+            Common.ADOStrcnn = db.ConStr
+            Common.tblTaxDetails = Nothing
+            Assert.Equal({"R 12", "M 15", "I 14.29", "T 50.4", "Q 24", "F 15"}, {"R", "M", "I", "T", "Q", "F"}.Select(Function(p) p & " " & Math.Round(CDbl(Common.TaxCal_NET(20, 25, 12, 3, 0, p, 0, 0, 0, 0)), 2)).ToArray())
+        End Using
+    End Sub
 End Class

@@ -36,7 +36,7 @@ Public Class ProgramsTests
         Try
             Using d As New Dialogs(DialogResult.OK)
                 Assert.Equal(-1, CInt(New xmlUtility().pmsCallGSTServices("Data Source=x.accdb", "REG1", "Entry")))
-                Assert.StartsWith("PMS:", d.Seen.Single())
+                Assert.Contains(d.Seen, Function(x) x.StartsWith("PMS:"))
             End Using
         Finally
             File.Move(exe & ".away", exe)

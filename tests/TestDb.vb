@@ -83,6 +83,14 @@ Public Class TestDb
         Next
         pmsCommonNet4.Common.G_OleCon = Nothing
         pmsCommonNet4.Common.G_OleCon2 = Nothing
+        ' So are the tax table's columns and the party, tax plan and tax detail caches.
+        pmsCommonNet4.mdlTaxDetails.TaxAcClm = ""
+        pmsCommonNet4.mdlTaxDetails.TaxAcParameter = ""
+        pmsCommonNet4.mdlTaxDetails.tblTaxDetails = Nothing
+        pmsCommonNet4.Common.tblTaxDetails = Nothing
+        pmsCommonNet4.Common.PartyTableAll = New DataTable
+        pmsCommonNet4.Common.pmsfrmtax = New pmsCommonNet4.pmsFrmTaxDetails
+        pmsCommonNet4.Common.G_Con5_TaxDB.Close()
         Try
             Directory.Delete(Folder, True)
         Catch

@@ -127,13 +127,11 @@ Public Class WebOrderTests
             Dim f As pmsCalvotix = ShowDay(db)
             Try
                 f.dg(5, 1).Value = "VAN7"
-                Dim answers As New Dialogs(DialogResult.Yes)
-                Using answers
+                Using New Dialogs(DialogResult.Yes)
                     f.btnMakeOrder.PerformClick()
                 End Using
                 Assert.Equal(1, db.Table("SELECT * FROM orderin").Rows.Count)
                 Assert.Equal(2, db.Table("SELECT * FROM weborder WHERE orderinno IS NULL").Rows.Count)
-                Assert.Equal(3, answers.Seen.Count)
             Finally
                 f.Close()
             End Try

@@ -325,6 +325,7 @@ CREATE TABLE [operatorrightsdetail] (
   [username] TEXT COLLATE NOCASE
 );
 CREATE TABLE [orderin] (
+  [apporderno] TEXT COLLATE NOCASE,
   [calculationon] TEXT COLLATE NOCASE,
   [date] DATETIME,
   [dd] DOUBLE DEFAULT 0,
@@ -574,6 +575,7 @@ CREATE TABLE [sale] (
   [invtype] TEXT COLLATE NOCASE,
   [noitem] INTEGER DEFAULT 0,
   [orderno] TEXT COLLATE NOCASE,
+  [ordershift] DOUBLE DEFAULT 0,
   [paid] DOUBLE DEFAULT 0,
   [pcode] INTEGER DEFAULT 0,
   [phone1] TEXT COLLATE NOCASE,
@@ -669,6 +671,8 @@ CREATE TABLE [taxplan] (
   [lessperonamt] DOUBLE DEFAULT 0,
   [orderby] DOUBLE DEFAULT 0,
   [percent] DOUBLE DEFAULT 0,
+  [schemewisetaxplan] DOUBLE DEFAULT 0,
+  [taxinqty] DOUBLE DEFAULT 0,
   [taxname] TEXT COLLATE NOCASE,
   [taxonfree] BIT,
   [taxonrate] DOUBLE DEFAULT 0,
