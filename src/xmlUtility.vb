@@ -288,8 +288,9 @@ Public Class xmlUtility
             End If
         End While
         asstreamreader.Close()
-        ' The file is deleted once it has been read.
+        ' The file is rewritten with the new list once it has been read.
         File.Delete(Dirname)
+        File.WriteAllText(Dirname, asSb.ToString)
         asNewMenu = Nothing
         asLoopCtr = 0
         asstreamreader = Nothing

@@ -47,6 +47,10 @@ Public Class EmiTests
                                                End Function)
                 result = New xmlUtility().pmsOpenEMIEntry(db.ConStr, "SALE", "S7", "11", "9876543210", "9000", "REG1")
             End Using
+            ' The opener leaves the form hidden, as the host reads it; the host's form is closed here.
+            For Each hidden In Application.OpenForms.OfType(Of asMakeEMI)().ToList()
+                hidden.Close()
+            Next
             Assert.Equal("1:1", result)
             Dim emiRow As DataRow = db.Table("SELECT * FROM EMI").Rows.Cast(Of DataRow)().Single()
             Assert.Equal("S7", CStr(emiRow("INVNO")))

@@ -113,7 +113,10 @@ Public Class OrderToSaleTests
                 f.btnShow.PerformClick()
                 Assert.Equal(2, f.dg.Rows.Count)
                 f.dg.Rows(1).Cells("Convert").Value = False
-                f.btnConvert.PerformClick()
+                Using d As New Dialogs(DialogResult.OK)
+                    f.btnConvert.PerformClick()
+                    Assert.Empty(d.Seen)
+                End Using
                 Assert.Equal("Invoices: A1", f.lblStatus.Text)
                 Assert.Equal({"A1 11"}, db.Table("SELECT invno, pcode FROM sale").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
                 Assert.Equal(1, f.dg.Rows.Count)
@@ -137,7 +140,7 @@ Public Class OrderToSaleTests
             Assert.Equal(195, CType(f.Controls.Find("dgvShowRecords", True)(0), DataGridView).Columns(1).Width)
             CType(f.Controls.Find(button, True)(0), Button).PerformClick()
             Assert.Equal(button = "btnConvert", f.IsConvert)
-            f.Close()
+            f.Dispose()
         Next
     End Sub
 

@@ -28,7 +28,7 @@ Public Class WebOrderTests
     ' The form for the day's web orders, shown as the host opens it.
     Friend Shared Function ShowDay(ByVal db As TestDb) As pmsCalvotix
         Call New xmlUtility().pmsShowComfed(db.ConStr, 0)
-        Dim f As pmsCalvotix = Application.OpenForms.OfType(Of pmsCalvotix)().Single()
+        Dim f As pmsCalvotix = Application.OpenForms.OfType(Of pmsCalvotix)().Last()
         f.dtPick.Value = #1/10/2026#
         f.btnShow.PerformClick()
         Return f
