@@ -34,11 +34,11 @@ Public Class OrderToSaleTests
             AddTaxPartyAndGodown(db)
             Dim result As String = New asClsConvertOrderToSale().asConvertOrderToSale_New_Normal("1,2", db.Connection(), #1/10/2026#, #1/10/2026#, "A", -1, db.Connection())
             Assert.Equal("A1, A2", result)
-            Assert.Equal({"A1 11 410 19.5", "A2 12 420 20"}, db.Table("SELECT invno, pcode, gross, prodwisetax FROM sale ORDER BY invno").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
-            Assert.Equal({"A1 101 B1 12 20 12 MAIN", "A1 102 B2 5 30 7.5 MAIN", "A2 101 B1 20 20 20 MAIN"}, db.Table("SELECT invno, pno1, batchno, quantity, rate, tax, godownname FROM saledetail ORDER BY invno, pno1").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
+            Assert.Equal({"A1 11 410 19.5", "A2 12 420 20"}, TestDb.Lines(db.Table("SELECT invno, pcode, gross, prodwisetax FROM sale ORDER BY invno")))
+            Assert.Equal({"A1 101 B1 12 20 12 MAIN", "A1 102 B2 5 30 7.5 MAIN", "A2 101 B1 20 20 20 MAIN"}, TestDb.Lines(db.Table("SELECT invno, pno1, batchno, quantity, rate, tax, godownname FROM saledetail ORDER BY invno, pno1")))
             Assert.Equal(0, db.Table("SELECT * FROM orderindetail WHERE releaseqty <> quantity").Rows.Count)
             Assert.Equal({68.0, 68.0}, db.Table("SELECT quantity FROM stock WHERE pno1 = 101 UNION ALL SELECT quantity FROM stockgodown WHERE pno1 = 101").Rows.Cast(Of DataRow)().Select(Function(r) CDbl(r(0))).ToArray())
-            Assert.Equal({"A1 101 240 12", "A1 102 150 7.5", "A2 101 400 20"}, db.TaxTable("SELECT InvNo, pno1, [61_NET_SALE_G@S@T5], [61_G@S@T5] FROM Sale_TaxAc ORDER BY InvNo, pno1").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
+            Assert.Equal({"A1 101 240 12", "A1 102 150 7.5", "A2 101 400 20"}, TestDb.Lines(db.TaxTable("SELECT InvNo, pno1, [61_NET_SALE_G@S@T5], [61_G@S@T5] FROM Sale_TaxAc ORDER BY InvNo, pno1")))
             Assert.Equal(2, db.WaitForRows(2, "SELECT * FROM USERLOG WHERE Rtype = 'Convert Sale Order To Sale Invoice'").Rows.Count)
         End Using
     End Sub
@@ -46,8 +46,8 @@ Public Class OrderToSaleTests
     ' What every converter leaves: its invoices (number, party, gross), their lines (product,
     ' quantity, rate, godown), every order line released, one user-log row per invoice.
     Private Shared Sub AssertConverted(ByVal db As TestDb, ByVal invoices As String(), ByVal lines As String())
-        Assert.Equal(invoices, db.Table("SELECT invno, pcode, gross FROM sale ORDER BY invno").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
-        Assert.Equal(lines, db.Table("SELECT invno, pno1, quantity, rate, godownname FROM saledetail ORDER BY invno, pno1").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
+        Assert.Equal(invoices, TestDb.Lines(db.Table("SELECT invno, pcode, gross FROM sale ORDER BY invno")))
+        Assert.Equal(lines, TestDb.Lines(db.Table("SELECT invno, pno1, quantity, rate, godownname FROM saledetail ORDER BY invno, pno1")))
         Assert.Equal(0, db.Table("SELECT * FROM orderindetail WHERE releaseqty <> quantity").Rows.Count)
         Assert.Equal(invoices.Length, db.WaitForRows(invoices.Length, "SELECT * FROM USERLOG WHERE Rtype = 'Convert Sale Order To Sale Invoice'").Rows.Count)
     End Sub
@@ -118,7 +118,7 @@ Public Class OrderToSaleTests
                     Assert.Empty(d.Seen)
                 End Using
                 Assert.Equal("Invoices: A1", f.lblStatus.Text)
-                Assert.Equal({"A1 11"}, db.Table("SELECT invno, pcode FROM sale").Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
+                Assert.Equal({"A1 11"}, TestDb.Lines(db.Table("SELECT invno, pcode FROM sale")))
                 Assert.Equal(1, f.dg.Rows.Count)
             Finally
                 f.Close()

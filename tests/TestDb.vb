@@ -28,35 +28,51 @@ Public Class TestDb
 
     ' A closed connection of the library's OleDb stand-in to the main database, as a host hands one in.
     Public Function Connection() As Object
-        Return Activator.CreateInstance(OleDbType("OleDbConnection"), ConStr)
+        Return ConnectionTo(ConStr)
     End Function
 
+    Private Shared Function ConnectionTo(ByVal conStr As String) As Object
+        Return Activator.CreateInstance(OleDbType("OleDbConnection"), conStr)
+    End Function
+
+    ' The tax database beside the main one (PmsTax*).
+    Private ReadOnly Property TaxConStr As String
+        Get
+            Return ConStr.Replace("pmsTest", "PmsTaxTest")
+        End Get
+    End Property
+
     Public Sub Exec(ByVal sql As String, ParamArray values As Object())
-        Using con As IDisposable = CType(Activator.CreateInstance(OleDbType("OleDbConnection"), ConStr), IDisposable)
-            CObj(con).Open()
-            Command(con, sql, values).ExecuteNonQuery()
-        End Using
+        ExecIn(ConStr, sql, values)
+    End Sub
+
+    Public Sub TaxExec(ByVal sql As String)
+        ExecIn(TaxConStr, sql, {})
     End Sub
 
     Public Function Table(ByVal sql As String, ParamArray values As Object()) As DataTable
         Return TableIn(ConStr, sql, values)
     End Function
 
-    ' The tax database beside the main one (PmsTax*).
     Public Function TaxTable(ByVal sql As String) As DataTable
-        Return TableIn(ConStr.Replace("pmsTest", "PmsTaxTest"), sql, {})
+        Return TableIn(TaxConStr, sql, {})
     End Function
 
-    Public Sub TaxExec(ByVal sql As String)
-        Using con As IDisposable = CType(Activator.CreateInstance(OleDbType("OleDbConnection"), ConStr.Replace("pmsTest", "PmsTaxTest")), IDisposable)
+    ' A table's rows, each as its values joined by spaces.
+    Public Shared Function Lines(ByVal dt As DataTable) As String()
+        Return dt.Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray()
+    End Function
+
+    Private Sub ExecIn(ByVal conStr As String, ByVal sql As String, ByVal values As Object())
+        Using con As IDisposable = CType(ConnectionTo(conStr), IDisposable)
             CObj(con).Open()
-            Command(con, sql, {}).ExecuteNonQuery()
+            Command(con, sql, values).ExecuteNonQuery()
         End Using
     End Sub
 
     Private Function TableIn(ByVal conStr As String, ByVal sql As String, ByVal values As Object()) As DataTable
         Dim dt As New DataTable
-        Using con As IDisposable = CType(Activator.CreateInstance(OleDbType("OleDbConnection"), conStr), IDisposable)
+        Using con As IDisposable = CType(ConnectionTo(conStr), IDisposable)
             Dim da As Object = Activator.CreateInstance(OleDbType("OleDbDataAdapter"), Command(con, sql, values))
             da.Fill(dt)
         End Using

@@ -87,7 +87,7 @@ Public Class WebOrderTests
                     f.btnMakeOrder.PerformClick()
                 End Using
                 Dim lines As DataTable = db.Table("SELECT o.pcode, d.factoryno, d.pno1, d.quantity, d.rate, d.tax FROM orderin o INNER JOIN orderindetail d ON o.sno = d.sno ORDER BY o.pcode, d.pno1")
-                Assert.Equal({"11 1 101 12 20 12", "11 2 102 5 28 7", "12 1 101 20 19 19", "12 2 102 4 27 5.4"}, lines.Rows.Cast(Of DataRow)().Select(Function(r) String.Join(" ", r.ItemArray)).ToArray())
+                Assert.Equal({"11 1 101 12 20 12", "11 2 102 5 28 7", "12 1 101 20 19 19", "12 2 102 4 27 5.4"}, TestDb.Lines(lines))
                 Assert.Equal(4, db.Table("SELECT DISTINCT sno FROM orderin").Rows.Count)
                 Assert.Equal(0, db.Table("SELECT * FROM weborder WHERE orderinno IS NULL").Rows.Count)
                 Assert.Equal(4, db.Table("SELECT * FROM Webordersaved WHERE partycode > 0").Rows.Count)
