@@ -183,25 +183,25 @@ Public Class clsSmallUtilities
                 If Val(resultStrAry(0)) + Val(resultStrAry(1)) > 0 Then
 
                     If Val(resultStrAry(0)) > 0 Then
-                        gObj1.TextMatrix(0, 0) = IIf(PartyCode > 0, "ORDER: ", "ORD ALL: ") & resultStrAry(0).ToString
+                        gObj1.set_TextMatrix(0, 0, IIf(PartyCode > 0, "ORDER: ", "ORD ALL: ") & resultStrAry(0).ToString)
                         r = 1
                     End If
                     If Val(resultStrAry(1)) > 0 Then
-                        gObj1.TextMatrix(0, 1) = IIf(PartyCode > 0, "PACKING: ", "PACK ALL: ") & resultStrAry(1).ToString
+                        gObj1.set_TextMatrix(0, 1, IIf(PartyCode > 0, "PACKING: ", "PACK ALL: ") & resultStrAry(1).ToString)
                         c = 1
                     End If
                     If r = 1 And c = 0 Then
-                        gObj1.ColWidth(0) = GridWidth
-                        gObj1.ColWidth(1) = 0
+                        gObj1.set_ColWidth(0, GridWidth)
+                        gObj1.set_ColWidth(1, 0)
                         gObj1.ToolTipText = "Showing Pending Order" & IIf(PartyCode > 0, "", " [ALL]") & "."
 
                     ElseIf r = 0 And c = 1 Then
-                        gObj1.ColWidth(0) = 0
-                        gObj1.ColWidth(1) = GridWidth
+                        gObj1.set_ColWidth(0, 0)
+                        gObj1.set_ColWidth(1, GridWidth)
                         gObj1.ToolTipText = "Showing Pending Challan" & IIf(PartyCode > 0, "", " [ALL]") & "."
                     ElseIf r = 1 And c = 1 Then
-                        gObj1.ColWidth(0) = GridWidth / 2
-                        gObj1.ColWidth(1) = GridWidth / 2
+                        gObj1.set_ColWidth(0, GridWidth / 2)
+                        gObj1.set_ColWidth(1, GridWidth / 2)
                         gObj1.ToolTipText = "Showing Pending Order and Pending Challan" & IIf(PartyCode > 0, "", " [ALL]") & "."
                     End If
 
@@ -350,9 +350,9 @@ Public Class clsSmallUtilities
             Dim datastr As String = ""
             resultArylst.Add(tbl1.Rows.Count)
             Dim r As Integer = 0
-            ' The loop starts at row 1, so the newest row fetched is not listed. The first element
-            ' still holds the full row count N, so the grid gets N - 1 entries. The completion
-            ' handler's "asShowLastNInvoice - 1 > 3" test depends on this offset.
+            ' Row 0 is the parameter2 (or operator) row tbl1 was first filled with; the invoices
+            ' follow it. So the loop starts at row 1, and the first element, N invoices + 1, is
+            ' why the completion handler tests "asShowLastNInvoice - 1 > 3".
             For r = 1 To tbl1.Rows.Count - 1
 
                 ' Each entry has the form "invno|PMS|gross|PMS|pname|PMS|phone1". The completion
@@ -447,26 +447,26 @@ Public Class clsSmallUtilities
                     Dim resultStrAray1() As String
                     resultStrAray1 = Split(resultStr, "|PMS|", , CompareMethod.Binary)
                     If asShowPhone2 Then
-                        gObj2.TextMatrix(r, 0) = resultStrAray1(0)
-                        gObj2.TextMatrix(r, 1) = resultStrAray1(1)
+                        gObj2.set_TextMatrix(r, 0, resultStrAray1(0))
+                        gObj2.set_TextMatrix(r, 1, resultStrAray1(1))
                     Else
-                        gObj2.TextMatrix(r, 0) = "INV: " & resultStrAray1(0)
+                        gObj2.set_TextMatrix(r, 0, "INV: " & resultStrAray1(0))
                         ' The gross arrives already rounded, so the two decimals are always ".00".
                         ' Example: "1235" shows as "GR: 1235.00".
-                        gObj2.TextMatrix(r, 1) = "GR: " & Format(Val(resultStrAray1(1)), "#######.00")
+                        gObj2.set_TextMatrix(r, 1, "GR: " & Format(Val(resultStrAray1(1)), "#######.00"))
                     End If
 
 
                     r = gObj2.Rows - 1
 
                     If asShowPhone2 Then
-                        gObj2.TextMatrix(r, 0) = resultStrAray1(2)
-                        gObj2.TextMatrix(r, 1) = resultStrAray1(3)
+                        gObj2.set_TextMatrix(r, 0, resultStrAray1(2))
+                        gObj2.set_TextMatrix(r, 1, resultStrAray1(3))
                     Else
-                        gObj2.TextMatrix(r, 0) = "PARTY: " & resultStrAray1(2)
-                        gObj2.TextMatrix(r, 1) = "PARTY: " & resultStrAray1(2)
+                        gObj2.set_TextMatrix(r, 0, "PARTY: " & resultStrAray1(2))
+                        gObj2.set_TextMatrix(r, 1, "PARTY: " & resultStrAray1(2))
                         gObj2.MergeCells = 2
-                        gObj2.MergeRow(r) = True
+                        gObj2.set_MergeRow(r, True)
                     End If
 
                     ' c flips after each entry, so consecutive two-row entries alternate between a
@@ -516,13 +516,13 @@ Public Class clsSmallUtilities
                 gObj2.FIXEDCOLS = 0
 
                 If asShowPhone2 Then
-                    gObj2.ColWidth(0) = 1800
+                    gObj2.set_ColWidth(0, 1800)
                     ' With a width of 206, column 1 gets 206 * 15 - 1800 = 1290, so the two
                     ' columns together fill 3090.
-                    gObj2.ColWidth(1) = gObj2.Width * 15 - 1800
+                    gObj2.set_ColWidth(1, gObj2.Width * 15 - 1800)
                 Else
-                    gObj2.ColWidth(0) = gObj2.width / 2
-                    gObj2.ColWidth(1) = gObj2.Width / 2
+                    gObj2.set_ColWidth(0, gObj2.width / 2)
+                    gObj2.set_ColWidth(1, gObj2.Width / 2)
                 End If
 
                 Dim grLen As Integer
@@ -533,20 +533,20 @@ Public Class clsSmallUtilities
                     Dim y As Integer = 0
 
                     For y = 0 To 5
-                        grLen = grLen + gObj2.RowHeight(y)
+                        grLen = grLen + gObj2.get_RowHeight(y)
                     Next
 
                 Else
                     Dim y As Integer = 0
                     For y = 0 To gObj2.Rows - 1
-                        grLen = grLen + gObj2.RowHeight(y)
+                        grLen = grLen + gObj2.get_RowHeight(y)
                     Next
                 End If
                 gObj2.Height = grLen / 15
                 ' More than 3 entries need scrolling. Column 0 narrows to 1700 and the grid widens
                 ' by 100 to make room for the bar.
                 If asShowLastNInvoice - 1 > 3 Then
-                    gObj2.ColWidth(0) = 1700
+                    gObj2.set_ColWidth(0, 1700)
                     gObj2.ScrollBars = 2
                     gObj2.Width = gObj2.Width + 100
                 End If
@@ -845,15 +845,15 @@ Public Class clsSmallUtilities
                 gObj3.COLS() = 3
 
                 gObj3.ROWS = 1
-                gObj3.TextMatrix(0, 0) = "RETURN INFO"
-                gObj3.TextMatrix(0, 1) = resultStrAry(1)
-                gObj3.TextMatrix(0, 2) = resultStrAry(2)
+                gObj3.set_TextMatrix(0, 0, "RETURN INFO")
+                gObj3.set_TextMatrix(0, 1, resultStrAry(1))
+                gObj3.set_TextMatrix(0, 2, resultStrAry(2))
                 gObj3.ToolTipText = resultStrAry(3)
                 ' Column 0 takes half of 3090 (1545) for the label. Total and average get a
                 ' quarter each.
-                gObj3.ColWidth(0) = gObj3.Width / 2
-                gObj3.ColWidth(1) = (gObj3.Width / 2 / 2)
-                gObj3.ColWidth(2) = (gObj3.Width / 2 / 2)
+                gObj3.set_ColWidth(0, gObj3.Width / 2)
+                gObj3.set_ColWidth(1, (gObj3.Width / 2 / 2))
+                gObj3.set_ColWidth(2, (gObj3.Width / 2 / 2))
                 gObj3.FIXEDROWS = 0
                 gObj3.FIXEDCOLS = 0
                 gObj3.Visible = True
@@ -1002,8 +1002,8 @@ Public Class clsSmallUtilities
 
                 gObj4.ROWS = 1
 
-                gObj4.TextMatrix(0, 0) = "PENDING QUOTATION: " & resultStr.ToUpper
-                gObj4.ColWidth(0) = 3090
+                gObj4.set_TextMatrix(0, 0, "PENDING QUOTATION: " & resultStr.ToUpper)
+                gObj4.set_ColWidth(0, 3090)
                 gObj4.FIXEDROWS = 0
                 gObj4.FIXEDCOLS = 0
 
@@ -1117,27 +1117,27 @@ Public Class clsSmallUtilities
             End If
 
             SR_Obj.cols = 3
-            SR_Obj.ColWidth(0) = 1800
-            SR_Obj.ColWidth(1) = 500
-            SR_Obj.ColWidth(2) = 1300
+            SR_Obj.set_ColWidth(0, 1800)
+            SR_Obj.set_ColWidth(1, 500)
+            SR_Obj.set_ColWidth(2, 1300)
 
 
             SR_Obj.Height = 1600
 
             SR_Obj.BackColor = Color.FromArgb(255, 224, 192)
-            SR_Obj.ColAlignmentFixed(0) = 1
-            SR_Obj.ColAlignmentFixed(1) = 3
-            SR_Obj.ColAlignmentFixed(2) = 3
+            SR_Obj.set_ColAlignmentFixed(0, 1)
+            SR_Obj.set_ColAlignmentFixed(1, 3)
+            SR_Obj.set_ColAlignmentFixed(2, 3)
 
 
-            SR_Obj.ColAlignment(0) = 1
-            SR_Obj.ColAlignment(1) = 7
-            SR_Obj.ColAlignment(2) = 1
+            SR_Obj.set_ColAlignment(0, 1)
+            SR_Obj.set_ColAlignment(1, 7)
+            SR_Obj.set_ColAlignment(2, 1)
 
 
-            SR_Obj.TextMatrix(0, 0) = "RETURN PRODUCT"
-            SR_Obj.TextMatrix(0, 1) = "QTY"
-            SR_Obj.TextMatrix(0, 2) = "RETURN DATE"
+            SR_Obj.set_TextMatrix(0, 0, "RETURN PRODUCT")
+            SR_Obj.set_TextMatrix(0, 1, "QTY")
+            SR_Obj.set_TextMatrix(0, 2, "RETURN DATE")
 
 
             Dim r As Integer = 1
@@ -1151,11 +1151,11 @@ Public Class clsSmallUtilities
 
                     SR_Obj.rows += 1
 
-                    SR_Obj.TextMatrix(r, 0) = rgrd.Rows(i).Item("Pname")
-                    SR_Obj.TextMatrix(r, 1) = rgrd.Rows(i).Item("Qty")
+                    SR_Obj.set_TextMatrix(r, 0, rgrd.Rows(i).Item("Pname"))
+                    SR_Obj.set_TextMatrix(r, 1, rgrd.Rows(i).Item("Qty"))
 
                     ' Only the month and year of the return date are shown.
-                    SR_Obj.TextMatrix(r, 2) = Format(rgrd.Rows(i).Item("Return Date"), "MM/yyyy")
+                    SR_Obj.set_TextMatrix(r, 2, Format(rgrd.Rows(i).Item("Return Date"), "MM/yyyy"))
                     r = r + 1
 
                     If c = 0 Then
@@ -1283,12 +1283,12 @@ Public Class clsSmallUtilities
 
             CrlObj.Height = 70.0
             CrlObj.BackColor = Color.FromArgb(255, 224, 192)
-            CrlObj.ColWidth(0) = 1800
-            CrlObj.ColWidth(1) = 1250
-            CrlObj.ColAlignmentFixed(0) = 1
-            CrlObj.ColAlignmentFixed(1) = 3
-            CrlObj.ColAlignment(0) = 1
-            CrlObj.ColAlignment(1) = 7
+            CrlObj.set_ColWidth(0, 1800)
+            CrlObj.set_ColWidth(1, 1250)
+            CrlObj.set_ColAlignmentFixed(0, 1)
+            CrlObj.set_ColAlignmentFixed(1, 3)
+            CrlObj.set_ColAlignment(0, 1)
+            CrlObj.set_ColAlignment(1, 7)
             Dim r As Integer = 1
 
 
@@ -1305,12 +1305,12 @@ Public Class clsSmallUtilities
                 ' The grid grows from 2 rows to 3, one each for Credit Limit, Amount and Pending
                 ' Limit.
                 CrlObj.rows += 1
-                CrlObj.TextMatrix(0, 0) = "Credit Limit"
-                CrlObj.TextMatrix(1, 0) = "Amount"
-                CrlObj.TextMatrix(2, 0) = "Pending Limit"
-                CrlObj.TextMatrix(0, 1) = Format(rgrd.Rows(0).Item("Credit Limit"), "0.00")
-                CrlObj.TextMatrix(1, 1) = Format(rgrd.Rows(0).Item("Amount"), "0.00")
-                CrlObj.TextMatrix(2, 1) = Format(rgrd.Rows(0).Item("Pending Limit"), "0.00")
+                CrlObj.set_TextMatrix(0, 0, "Credit Limit")
+                CrlObj.set_TextMatrix(1, 0, "Amount")
+                CrlObj.set_TextMatrix(2, 0, "Pending Limit")
+                CrlObj.set_TextMatrix(0, 1, Format(rgrd.Rows(0).Item("Credit Limit"), "0.00"))
+                CrlObj.set_TextMatrix(1, 1, Format(rgrd.Rows(0).Item("Amount"), "0.00"))
+                CrlObj.set_TextMatrix(2, 1, Format(rgrd.Rows(0).Item("Pending Limit"), "0.00"))
 
 
                 CrlObj.col = 0

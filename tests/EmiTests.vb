@@ -50,6 +50,7 @@ Public Class EmiTests
             ' The opener leaves the form hidden, as the host reads it; the host's form is closed here.
             For Each hidden In Application.OpenForms.OfType(Of asMakeEMI)().ToList()
                 hidden.Close()
+                hidden.Dispose()
             Next
             Assert.Equal("1:1", result)
             Dim emiRow As DataRow = db.Table("SELECT * FROM EMI").Rows.Cast(Of DataRow)().Single()
@@ -126,6 +127,7 @@ Public Class EmiTests
 
             Finally
                 f.Close()
+                f.Dispose()
             End Try
             Call New xmlUtility().pmsOpenEMIEntryNormal(db.ConStr, "REG1")
             f = Application.OpenForms.OfType(Of asMakeEMI)().Single()
@@ -159,6 +161,7 @@ Public Class EmiTests
                 Assert.False(f.BtnDelete.Enabled OrElse f.BtnAccept.Enabled)
             Finally
                 f.Close()
+                f.Dispose()
             End Try
         End Using
     End Sub

@@ -56,7 +56,7 @@ CREATE TABLE [creditdetail] (
   [creditno] TEXT COLLATE NOCASE,
   [pno1] INTEGER DEFAULT 0,
   [quantity] DOUBLE DEFAULT 0,
-  [status] INTEGER DEFAULT 0
+  [status] TEXT COLLATE NOCASE
 );
 CREATE TABLE [cusparty] (
   [checkvalue] TEXT COLLATE NOCASE,
@@ -383,6 +383,7 @@ CREATE TABLE [orderindetail] (
 );
 CREATE TABLE [pack] (
   [convert] DOUBLE DEFAULT 0,
+  [entrytype] BIT,
   [gross] DOUBLE DEFAULT 0,
   [invdate] DATETIME,
   [invno] TEXT COLLATE NOCASE,
@@ -415,6 +416,7 @@ CREATE TABLE [parameter] (
 CREATE TABLE [parameter2] (
   [fieldname1] TEXT COLLATE NOCASE,
   [fieldvalue1] TEXT COLLATE NOCASE,
+  [filedusedname] TEXT COLLATE NOCASE,
   [filedvalue2] TEXT COLLATE NOCASE
 );
 CREATE TABLE [party] (
@@ -541,7 +543,7 @@ CREATE TABLE [purchasedetail] (
   [sno] INTEGER DEFAULT 0
 );
 CREATE TABLE [quotation] (
-  [convertedinvno] DOUBLE DEFAULT 0,
+  [convertedinvno] TEXT COLLATE NOCASE,
   [invdate] DATETIME,
   [invno] TEXT COLLATE NOCASE,
   [pcode] INTEGER DEFAULT 0
@@ -556,7 +558,7 @@ CREATE TABLE [replaceindetail] (
   [creditno] TEXT COLLATE NOCASE,
   [pno1] INTEGER DEFAULT 0,
   [quantity] DOUBLE DEFAULT 0,
-  [status] INTEGER DEFAULT 0
+  [status] TEXT COLLATE NOCASE
 );
 CREATE TABLE [sale] (
   [address1] TEXT COLLATE NOCASE,
@@ -628,7 +630,7 @@ CREATE TABLE [salesreturndetail] (
   [creditno] TEXT COLLATE NOCASE,
   [pno1] INTEGER DEFAULT 0,
   [quantity] DOUBLE DEFAULT 0,
-  [status] INTEGER DEFAULT 0
+  [status] TEXT COLLATE NOCASE
 );
 CREATE TABLE [scheme] (
   [pcode] INTEGER DEFAULT 0,
