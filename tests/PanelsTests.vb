@@ -7,20 +7,106 @@ Public Class PanelsTests
     ' pumps the messages until the worker's completion has laid out the grid (Cols leaves 7).
     Private Shared Function Fill(ByVal start As Action(Of AxMSHFlexGrid)) As AxMSHFlexGrid
         Dim grid As New AxMSHFlexGrid With {.Rows = 7, .Cols = 7, .Visible = True}
+        Run(Sub() start(grid), Function() grid.Cols <> 7)
+        Return grid
+    End Function
+
+    Private Shared Sub Run(ByVal start As Action, ByVal done As Func(Of Boolean))
         Dim previous As SynchronizationContext = SynchronizationContext.Current
         SynchronizationContext.SetSynchronizationContext(New WindowsFormsSynchronizationContext())
         Try
-            start(grid)
+            start()
             Dim deadline As Date = Now.AddSeconds(10)
-            While grid.Cols = 7 AndAlso Now < deadline
+            While Not done() AndAlso Now < deadline
                 Application.DoEvents()
                 Thread.Sleep(20)
             End While
         Finally
             SynchronizationContext.SetSynchronizationContext(previous)
         End Try
-        Return grid
+    End Sub
+
+    ' The chart a host hands in, as the code drives it late-bound: the label and sum of each row.
+    Public Class Chart
+        Public Property Visible As Object
+        Public Property Width As Long
+        Public Property ToolTipText As String
+        Public Property RowCount As Integer
+        Public Property ColumnCount As Integer
+        Public Property Column As Integer
+        Public Property Row As Integer
+        Public ReadOnly Rows As New SortedDictionary(Of Integer, String)
+        Public ReadOnly Plot As New Style()
+        Public WriteOnly Property RowLabel As String
+            Set(ByVal value As String)
+                Rows(Row) = value
+            End Set
+        End Property
+        Public WriteOnly Property Data As Double
+            Set(ByVal value As Double)
+                Rows(Row) &= " " & value
+            End Set
+        End Property
+    End Class
+
+    ' Plot.SeriesCollection(n).DataPoints(-1).DataPointLabel(.TextLayout): one object keeps the style.
+    Public Class Style
+        Public Property LocationType As Integer
+        Public Property Orientation As Integer
+        Public Function SeriesCollection(ByVal n As Integer) As Style
+            Return Me
+        End Function
+        Public Function DataPoints(ByVal n As Integer) As Style
+            Return Me
+        End Function
+        Public ReadOnly Property DataPointLabel As Style
+            Get
+                Return Me
+            End Get
+        End Property
+        Public ReadOnly Property TextLayout As Style
+            Get
+                Return Me
+            End Get
+        End Property
+    End Class
+
+    Private Shared Function Drawn(ByVal start As Action(Of Chart)) As Chart
+        Dim c As New Chart()
+        Run(Sub() start(c), Function() c.Visible IsNot Nothing)
+        Return c
     End Function
+
+    ' The financial year 2025-26 with the chart switched on at width 6000.
+    Private Shared Sub AddYearAndChartSwitch(ByVal db As TestDb)
+        db.Exec("INSERT INTO company (cname, yearfrom, yearto) VALUES ('TEST CO', ?, ?)", #4/1/2025#, #3/31/2026#)
+        db.Exec("INSERT INTO parameter2 (fieldname1, fieldvalue1, filedvalue2) VALUES ('CPANELCHART', 1, '6000')")
+    End Sub
+
+    ' C1: the year's sales summed by month (April's two, January's one; May 2026 is next year).
+    <Fact>
+    Public Sub FinancialYearSaleChart()
+        Using db As New TestDb()
+            AddYearAndChartSwitch(db)
+            db.Exec("INSERT INTO sale (invno, invdate, gross) VALUES ('S1', ?, 1000), ('S2', ?, 500), ('S3', ?, 700), ('S4', ?, 900)", #4/15/2025#, #4/20/2025#, #1/10/2026#, #5/10/2026#)
+            Dim c = Drawn(Sub(ch) Call New clsClientInformation().asShowFinYearSaleGraph(db.ConStr, ch))
+            Assert.True(CBool(c.Visible))
+            Assert.Equal({"4-25 1500", "1-26 700"}, c.Rows.Values.ToArray())
+            Assert.Equal({6000L, 2, 1, 2}, {c.Width, c.RowCount, c.Plot.LocationType, c.Plot.Orientation})
+        End Using
+    End Sub
+
+    ' C2: the year's purchases summed by month.
+    <Fact>
+    Public Sub FinancialYearPurchaseChart()
+        Using db As New TestDb()
+            AddYearAndChartSwitch(db)
+            db.Exec("INSERT INTO purchase (sno, sdate, gross) VALUES (1, ?, 300), (2, ?, 200), (3, ?, 400)", #3/31/2025#, #6/1/2025#, #6/30/2025#)
+            Dim c = Drawn(Sub(ch) Call New clsClientInformation().asShowFinYearPurchaseGraph(db.ConStr, ch))
+            Assert.Equal({"6-25 600"}, c.Rows.Values.ToArray())
+            Assert.Equal("Current Financial Year Purchase Chart.", c.ToolTipText)
+        End Using
+    End Sub
 
     ' The grid's rows, each as its cells joined by "|".
     Private Shared Function Cells(ByVal grid As AxMSHFlexGrid) As String()
@@ -130,7 +216,8 @@ Public Class PanelsTests
         End Using
     End Sub
 
-    ' Every panel hides the grid the host hands in while its parameter2 switch is off.
+    ' Every panel hides the grid the host hands in while its parameter2 switch is off; so does
+    ' the chart.
     <Fact>
     Public Sub PanelsAreHiddenWhileSwitchedOff()
         Using db As New TestDb()
@@ -146,6 +233,7 @@ Public Class PanelsTests
                 Sub(g) Call New clsSmallUtilities().ProdReturnInfo(11, 101, g, db.ConStr),
                 Sub(g) Call New clsSmallUtilities().asShowPartyCreditLimit(db.ConStr, g, 11, "SALE")}
             Assert.Equal({False, False, False, False, False, False}, starts.Select(Function(s) Fill(s).Visible).ToArray())
+            Assert.False(CBool(Drawn(Sub(ch) Call New clsClientInformation().asShowFinYearSaleGraph(db.ConStr, ch)).Visible))
         End Using
     End Sub
 End Class
