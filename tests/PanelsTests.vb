@@ -236,4 +236,38 @@ Public Class PanelsTests
             Assert.False(CBool(Drawn(Sub(ch) Call New clsClientInformation().asShowFinYearSaleGraph(db.ConStr, ch)).Visible))
         End Using
     End Sub
+    ' X1: RAMESH's two sales of MILK, newest first, each with the packs sent against it (linked
+    ' by transport = invoice), their total and the balance; purchases with their challans.
+    <Fact>
+    Public Sub VirtualAgainstPhysicalProducts()
+        Using db As New TestDb()
+            AddPartyAndProducts(db)
+            db.Exec("UPDATE product SET saleableno = pno1")
+            db.Exec("INSERT INTO sale (invno, pcode, invdate) VALUES ('S1', 11, ?), ('S2', 11, ?)", #1/10/2026#, #1/12/2026#)
+            db.Exec("INSERT INTO saledetail (invno, pno1, quantity, freequantity) VALUES ('S1', 101, 10, 2), ('S2', 101, 5, 0), ('S2', 102, 8, 0)")
+            db.Exec("INSERT INTO pack (invno, pcode, invdate, transport, lrno, lrdate) VALUES ('P1', 11, ?, 'S1', 'LR1', ?), ('P2', 11, ?, 'S1', '', NULL)", #1/11/2026#, #1/11/2026#, #1/13/2026#)
+            db.Exec("INSERT INTO packdetail (invno, pno1, quantity) VALUES ('P1', 101, 4), ('P2', 101, 3)")
+            db.Exec("INSERT INTO purchase (sno, pcode, sdate) VALUES (7, 11, ?)", #1/5/2026#)
+            db.Exec("INSERT INTO purchasedetail (sno, pno1, qtybilled, qtyfree) VALUES (7, 101, 20, 0)")
+            db.Exec("INSERT INTO challan (sno, pcode, sdate, transport) VALUES (8, 11, ?, '7')", #1/6/2026#)
+            db.Exec("INSERT INTO challandetail (sno, pno1, qtybilled) VALUES (8, 101, 20)")
+            Dim shown As New List(Of String)
+            Using New Dialogs(DialogResult.OK, Function(f)
+                                                   Dim grid = TryCast(f, pmsFrmCommonGridForm)
+                                                   If grid Is Nothing Then Return False
+                                                   shown.Add(grid.lblTitle.Text)
+                                                   shown.AddRange(grid.dg.Rows.Cast(Of DataGridViewRow)().Select(Function(r) String.Join("|", r.Cells.Cast(Of DataGridViewCell)().Select(Function(c) c.Value))))
+                                                   Return False
+                                               End Function)
+                Call New xmlUtility().asShowVirtual_Vs_PhysicalProducts(db.ConStr, "11", "101", "")
+                Call New xmlUtility().asShowVirtual_Vs_PhysicalProducts(db.ConStr, "11", "101", "", 1)
+            End Using
+            Assert.Equal({"MILK:  Physical Product Out Details ",
+                          "1|SALE (A)|5|S2|12-01-2026||", "|TOTAL PACK OUT (B)|0||||", "|BALANCE QTY (A-B)|5||||", "||||||",
+                          "2|SALE (A)|12|S1|10-01-2026||", "|PACK (OUT)|4|P1|11-01-2026|LR1|11-01-2026", "|PACK (OUT)|3|P2|13-01-2026||",
+                          "||||||", "|TOTAL PACK OUT (B)|7||||", "|BALANCE QTY (A-B)|5||||",
+                          "MILK:  Physical Product IN Details ",
+                          "1|PURCHASE (A)|20|7|05-01-2026||", "|PACK (IN)|20|8|06-01-2026||", "||||||", "|TOTAL PACK IN (B)|20||||", "|BALANCE QTY (A-B)|0||||"}, shown)
+        End Using
+    End Sub
 End Class
