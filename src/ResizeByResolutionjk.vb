@@ -22,7 +22,6 @@ Module ResizeByResolutionjk
     ''' in fill mode.
     ''' </summary>
     Public PmsDesignX, PmsDesignY As Double
-    Public Property VB6 As Object
     ''' <summary>
     ''' Set by every resize that passes the width check. Once True, the resize routines also rescale
     ''' the form's font or the form's own size.
