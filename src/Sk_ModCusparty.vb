@@ -321,7 +321,7 @@ Module Sk_ModCusparty
         On Error Resume Next
         With SK_FrmCusparty
             Dim vRst1 As New ADODB.Recordset
-            Dim varOpt
+            Dim varOpt As ADODB.CursorTypeEnum = ADODB.CursorTypeEnum.adOpenStatic
             Dim vcount
             Dim vGrid1, vGrid2, vGrid3, vGrid4
 

@@ -59,6 +59,7 @@ CREATE TABLE [creditdetail] (
   [status] TEXT COLLATE NOCASE
 );
 CREATE TABLE [cusparty] (
+  [checkbox] BIT,
   [checkvalue] TEXT COLLATE NOCASE,
   [cuspartyno] INTEGER DEFAULT 0,
   [grid1] TEXT COLLATE NOCASE,
