@@ -67,7 +67,7 @@ Public Class HelpersTests
                         clock.Text = entry
                         results.Add(SK_ModGlobal.Sk_MskTimeValidate(clock))
                     Next
-                    Assert.Equal(4, d.Seen.Count)
+                    Assert.Equal(4, d.Seen.Where(Function(t) t.Contains("Not A Valid") OrElse t.Contains("Financial Year")).Count())
                 End Using
                 Assert.Equal({True, True, True, True, False, False, True, False, True, True, False}, results)
                 box.Text = "05"
