@@ -32,15 +32,9 @@ Public Class AccountsTests
             db.Exec("INSERT INTO moneydetail (mno, mdate, cramount, dramount, paid, pcode, acctype) VALUES ('M1', ?, 200, 0, 0, 11, 'Cr')", #1/9/2026#)
             db.Exec("INSERT INTO [money] (mno, mdate) VALUES ('M1', ?)", #1/9/2026#)
             ' The host's open connection, as the loan openers leave it.
-            Dim hostCon = PmsLoanV4Global.G_con
-            PmsLoanV4Global.G_con = New ADODB.Connection()
-            PmsLoanV4Global.G_con.Open(db.ConStr)
-            Try
+            Using db.HostConnection()
                 Assert.Equal(400.0, CDbl(Common.ReturnBalance(11, #1/15/2026#)))
-            Finally
-                PmsLoanV4Global.G_con.Close()
-                PmsLoanV4Global.G_con = hostCon
-            End Try
+            End Using
         End Using
     End Sub
 End Class

@@ -52,10 +52,7 @@ Public Class HelpersTests
     Public Sub MaskedDatesAndTimes()
         Using db As New TestDb(), box As New MaskedTextBox("00/00/0000"), clock As New MaskedTextBox("00:00 >LL")
             db.Exec("INSERT INTO company (cname, yearfrom, yearto) VALUES ('TEST CO', ?, ?)", #4/1/2025#, #3/31/2026#)
-            Dim hostCon = PmsLoanV4Global.G_con
-            PmsLoanV4Global.G_con = New ADODB.Connection()
-            PmsLoanV4Global.G_con.Open(db.ConStr)
-            Try
+            Using db.HostConnection()
                 Dim results As New List(Of Boolean)
                 Using d As New Dialogs(DialogResult.OK)
                     For Each entry In {"", "31/12/2025", "31/02/2026", "15/06/2026"}
@@ -73,10 +70,7 @@ Public Class HelpersTests
                 box.Text = "05"
                 SK_ModGlobal.Sk_Fulldate(box)
                 Assert.Equal(New Date(Today.Year, Today.Month, 5), CDate(box.Text))
-            Finally
-                PmsLoanV4Global.G_con.Close()
-                PmsLoanV4Global.G_con = hostCon
-            End Try
+            End Using
         End Using
     End Sub
 
@@ -86,10 +80,7 @@ Public Class HelpersTests
     Public Sub PickerDefaultsSavedAndRead()
         Using db As New TestDb()
             db.Exec("INSERT INTO party (pcode, pname, accounttype) VALUES (11, 'RAMESH', 1), (12, 'SURESH', 1), (13, 'VIJAY', 1)")
-            Dim hostCon = PmsLoanV4Global.G_con
-            PmsLoanV4Global.G_con = New ADODB.Connection()
-            PmsLoanV4Global.G_con.Open(db.ConStr)
-            Try
+            Using db.HostConnection()
                 Dim open = Sub(defaults As Integer, handler As Func(Of Form, Boolean))
                                Using New Dialogs(DialogResult.OK, handler)
                                    Sk_ModCusparty.Sk_LoadCusparty("Select pname, pcode from party order by pcode", 0, "PARTY,PCODE", "3000,800", "1,1", 1, PmsLoanV4Global.G_con,
@@ -118,10 +109,7 @@ Public Class HelpersTests
                             Return True
                         End Function)
                 Assert.Equal("0,1,0 ALL BRANCHES True", restored)
-            Finally
-                PmsLoanV4Global.G_con.Close()
-                PmsLoanV4Global.G_con = hostCon
-            End Try
+            End Using
         End Using
     End Sub
 End Class

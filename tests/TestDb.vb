@@ -79,6 +79,29 @@ Public Class TestDb
         Return dt
     End Function
 
+    ' Opens PmsLoanV4Global.G_con on this database, as the loan openers leave the host's
+    ' connection; disposing it closes it and puts the earlier one back.
+    Public Function HostConnection() As IDisposable
+        Dim earlier As ADODB.Connection = pmsCommonNet4.PmsLoanV4Global.G_con
+        pmsCommonNet4.PmsLoanV4Global.G_con = New ADODB.Connection()
+        pmsCommonNet4.PmsLoanV4Global.G_con.Open(ConStr)
+        Return New Undo(Sub()
+                            pmsCommonNet4.PmsLoanV4Global.G_con.Close()
+                            pmsCommonNet4.PmsLoanV4Global.G_con = earlier
+                        End Sub)
+    End Function
+
+    Private Class Undo
+        Implements IDisposable
+        Private ReadOnly action As Action
+        Public Sub New(ByVal action As Action)
+            Me.action = action
+        End Sub
+        Public Sub Dispose() Implements IDisposable.Dispose
+            action()
+        End Sub
+    End Class
+
     ' Rows that another thread writes (the user log): the query's rows once there are count of
     ' them, or after ten seconds.
     Public Function WaitForRows(ByVal count As Integer, ByVal sql As String, ParamArray values As Object()) As DataTable
