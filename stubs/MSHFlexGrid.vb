@@ -108,11 +108,9 @@ Namespace AxMSHierarchicalFlexGridLib
         Public Property ToolTipText As String
         Public Property ScrollBars As Integer
         Public Property MergeCells As Integer
-        Private mergeRows As New HashSet(Of Integer)
 
-        ''' <summary>Marks a row whose equal neighbouring cells merge (kept, not drawn merged).</summary>
+        ''' <summary>Marks a row whose equal neighbouring cells merge; this grid draws them unmerged.</summary>
         Public Sub set_MergeRow(ByVal r As Integer, ByVal value As Boolean)
-            If value Then mergeRows.Add(r) Else mergeRows.Remove(r)
         End Sub
 
         Public Property Row As Integer
