@@ -156,6 +156,7 @@ Public Class EmiTests
                     f.BtnDelete.PerformClick()
                 End Using
                 Assert.Equal(1, db.Table("SELECT * FROM EMI").Rows.Count)
+                Assert.Equal(1, db.WaitForRows(1, "SELECT * FROM USERLOG WHERE Rtype = 'EMI DELETE'").Rows.Count)
                 f.TxtEmiSno.Text = ""
                 f.TxtEmiSno.Text = "1"
                 Assert.False(f.BtnDelete.Enabled OrElse f.BtnAccept.Enabled)

@@ -40,16 +40,19 @@ Public Class OrderToSaleTests
             Assert.Equal({68.0, 68.0}, db.Table("SELECT quantity FROM stock WHERE pno1 = 101 UNION ALL SELECT quantity FROM stockgodown WHERE pno1 = 101").Rows.Cast(Of DataRow)().Select(Function(r) CDbl(r(0))).ToArray())
             Assert.Equal({"A1 101 240 12", "A1 102 150 7.5", "A2 101 400 20"}, TestDb.Lines(db.TaxTable("SELECT InvNo, pno1, [61_NET_SALE_G@S@T5], [61_G@S@T5] FROM Sale_TaxAc ORDER BY InvNo, pno1")))
             Assert.Equal(2, db.WaitForRows(2, "SELECT * FROM USERLOG WHERE Rtype = 'Convert Sale Order To Sale Invoice'").Rows.Count)
+            Assert.Equal(3, db.WaitForRows(3, "SELECT * FROM UserLogProduct").Rows.Count)
         End Using
     End Sub
 
     ' What every converter leaves: its invoices (number, party, gross), their lines (product,
-    ' quantity, rate, godown), every order line released, one user-log row per invoice.
+    ' quantity, rate, godown), every order line released, one user-log row per invoice and a
+    ' product row per line.
     Private Shared Sub AssertConverted(ByVal db As TestDb, ByVal invoices As String(), ByVal lines As String())
         Assert.Equal(invoices, TestDb.Lines(db.Table("SELECT invno, pcode, gross FROM sale ORDER BY invno")))
         Assert.Equal(lines, TestDb.Lines(db.Table("SELECT invno, pno1, quantity, rate, godownname FROM saledetail ORDER BY invno, pno1")))
         Assert.Equal(0, db.Table("SELECT * FROM orderindetail WHERE releaseqty <> quantity").Rows.Count)
         Assert.Equal(invoices.Length, db.WaitForRows(invoices.Length, "SELECT * FROM USERLOG WHERE Rtype = 'Convert Sale Order To Sale Invoice'").Rows.Count)
+        Assert.Equal(lines.Length, db.WaitForRows(lines.Length, "SELECT * FROM UserLogProduct").Rows.Count)
     End Sub
 
     ' O3 party-wise: the party's orders of the day become one invoice at the order rates.
@@ -120,6 +123,7 @@ Public Class OrderToSaleTests
                 Assert.Equal("Invoices: A1", f.lblStatus.Text)
                 Assert.Equal({"A1 11"}, TestDb.Lines(db.Table("SELECT invno, pcode FROM sale")))
                 Assert.Equal(1, f.dg.Rows.Count)
+                Assert.Equal(2, db.WaitForRows(2, "SELECT * FROM UserLogProduct").Rows.Count)
             Finally
                 f.Close()
             End Try

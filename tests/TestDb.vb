@@ -103,7 +103,9 @@ Public Class TestDb
     End Class
 
     ' Rows that another thread writes (the user log): the query's rows once there are count of
-    ' them, or after ten seconds.
+    ' them, or after ten seconds. A test waits for the log's last row: a log thread still writing
+    ' when Dispose deletes the database shows a message box from its thread, which leaves the next
+    ' test's form disabled (its PerformClick then does nothing).
     Public Function WaitForRows(ByVal count As Integer, ByVal sql As String, ParamArray values As Object()) As DataTable
         Dim deadline As Date = Now.AddSeconds(10)
         Dim dt As DataTable = Table(sql, values)
