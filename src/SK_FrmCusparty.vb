@@ -119,12 +119,12 @@ Namespace pmsCommonNet4.Criteria
 
         Private Sub BtnOk_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnOk.Click
             cbCheckReject.Checked = False
-            Me.Hide()
+            Me.DialogResult = DialogResult.OK
         End Sub
 
         Private Sub BtnCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnCancel.Click
             cbCheckReject.Checked = True
-            Me.Hide()
+            Me.DialogResult = DialogResult.Cancel
         End Sub
     End Class
 End Namespace

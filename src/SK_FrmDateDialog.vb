@@ -77,12 +77,12 @@ Namespace pmsCommonNet4
                 End If
             End If
             AccessibleDescription = "0"
-            Me.Hide()
+            Me.DialogResult = DialogResult.OK
         End Sub
 
         Private Sub BtnCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles BtnCancel.Click
             AccessibleDescription = "1"
-            Me.Hide()
+            Me.DialogResult = DialogResult.Cancel
         End Sub
     End Class
 End Namespace

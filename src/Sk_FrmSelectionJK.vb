@@ -57,7 +57,7 @@ Namespace pmsCommonNet4
             Sk_Setsearchtext(MSHFlexGrid1, Text1, Label1, Asc(e.KeyChar), GroupBox1)
             If Not GroupBox1.Visible Then
                 Text2.Text = If(Asc(e.KeyChar) = 27, "1", "0")
-                Me.Hide()
+                Me.DialogResult = If(Text2.Text = "1", DialogResult.Cancel, DialogResult.OK)
             End If
         End Sub
 

@@ -20,6 +20,11 @@ Partial Public Class frmCreateLoan
             frm.TxtPartyName.Focus()
             Exit Sub
         End If
+        If Val(frm.TextBox2.Text) = 0 Then
+            MsgBox("Please Select The Sales Man ???", MsgBoxStyle.Information)
+            frm.TxtSalesMan.Focus()
+            Exit Sub
+        End If
         If Val(frm.TxtLoanAmt.Text) <= 0 Then
             MsgBox("Please Enter The Loan Amount ???", MsgBoxStyle.Information)
             frm.TxtLoanAmt.Focus()
@@ -166,10 +171,10 @@ Partial Public Class frmCreateLoan
         frm.TxtRemarks.Text = Convert.ToString(r("Narration"))
         frm.rbBank.Checked = Convert.ToString(r("PaymentMode")) = "BANK"
         frm.rbCash.Checked = Not frm.rbBank.Checked
-        If frm.rbBank.Checked Then frm.cmbBankName.SelectedValue = r("BankAc")
-        frm.cmbPrincipal.SelectedValue = r("PrincipalAc")
-        frm.cmbInterestAC.SelectedValue = r("InterestAc")
-        frm.cmdpenalty.SelectedValue = r("PenaltyAc")
+        If frm.rbBank.Checked Then frm.cmbBankName.SelectedValue = CLng(Val(r("BankAc").ToString))
+        frm.cmbPrincipal.SelectedValue = CLng(Val(r("PrincipalAc").ToString))
+        frm.cmbInterestAC.SelectedValue = CLng(Val(r("InterestAc").ToString))
+        frm.cmdpenalty.SelectedValue = CLng(Val(r("PenaltyAc").ToString))
         frm.rdamount.Checked = Val(r("FineCalcType").ToString) = 2
         frm.rdpercentage.Checked = Not frm.rdamount.Checked
         frm.txtfineperamt.Text = Convert.ToString(r("FinePerAmt"))

@@ -99,6 +99,10 @@ Public Class frmLoanCloser
         daptr.SelectCommand.Parameters.AddWithValue("@CloseDate", DateTimePicker1.Text.Trim)
         daptr.Fill(dtab)
         daptr.Dispose()
+        daptr = New OleDb.OleDbDataAdapter("UPDATE LoanAllotment SET LoanClosed = 1 WHERE LoanID = ?", lblConStr.Text.ToString.Trim)
+        daptr.SelectCommand.Parameters.AddWithValue("@LoanID", Val(txtloanidcloser.Text))
+        daptr.Fill(dtab)
+        daptr.Dispose()
         ' Under On Error Resume Next, this log call still runs if the insert above raised an
         ' error.
         Common.WriteUserlog("Loan Closer Entry", strloanno, "ACCOUNTS", "", "", "", "", "", Nothing, 1, 0, lblConStr.Text.Trim)

@@ -1,22 +1,34 @@
 Imports pmsCommonNet4
 
 Public Class LoanTests
-    ' L1: a loan entered on frmCreateLoan is saved with its two journals, reads back by id and is
-    ' deleted with its journals.
+    ' L1: a loan whose party is picked in the selection window is refused without a salesman,
+    ' then saved with its two journals; read back by id on a new form it keeps its accounts,
+    ' accepted again it keeps them, and it is deleted with its journals.
     <Fact>
     Public Sub CreateLoanSavesLoanAndJournals()
         Using db As New TestDb()
-            db.Exec("INSERT INTO party (pcode, pname, accounttype) VALUES (?, ?, 1)", 11, "RAMESH")
-            db.Exec("INSERT INTO party (pcode, pname, accounttype) VALUES (?, ?, 15)", 21, "LOAN INTEREST")
+            db.Exec("INSERT INTO party (pcode, pname, accounttype) VALUES (11, 'RAMESH', 1), (21, 'LOAN INTEREST', 15), (22, 'LATE FEES', 15), (31, 'AGENT', 30), (41, 'SBI', 17), (42, 'HDFC', 17)")
             Call New xmlUtility().pmsOpenCreateLoanAllotment(db.ConStr)
             Dim f As frmCreateLoan = Application.OpenForms.OfType(Of frmCreateLoan)().Single()
             Try
                 Assert.Equal("1", f.TxtLoanId.Text)
-                f.TxtPartyName.Text = "RAMESH"
-                f.TextBox1.Text = "11"
+                Using New Dialogs(DialogResult.OK, AddressOf PickFirstRow)
+                    WebOrderTests.Raise(f.TxtPartyName, "OnKeyPress", New KeyPressEventArgs(Chr(13)))
+                End Using
+                Assert.Equal("11", f.TextBox1.Text)
                 f.TxtLoanAmt.Text = "10000"
                 f.TxtLoanTenure.Text = "1"
                 f.TxtPercentPerYrOrAmt.Text = "12"
+                f.rbBank.Checked = True
+                f.cmbBankName.SelectedValue = 42L
+                f.cmbInterestAC.SelectedValue = 22L
+                Using d As New Dialogs(DialogResult.OK)
+                    f.BtnAccept.PerformClick()
+                    Assert.Contains(d.Seen, Function(s) s.EndsWith("Please Select The Sales Man ???"))
+                End Using
+                Assert.Equal(0, db.Table("SELECT * FROM LoanAllotment").Rows.Count)
+                f.TxtSalesMan.Text = "AGENT"
+                f.TextBox2.Text = "31"
                 Using New Dialogs(DialogResult.OK)
                     f.BtnAccept.PerformClick()
                 End Using
@@ -28,9 +40,24 @@ Public Class LoanTests
                 Assert.True(Val(jrl(0)) > 0 AndAlso Val(jrl(1)) > Val(jrl(0)), "journal numbers " & String.Join(",", jrl))
                 Assert.Equal(4, db.Table("SELECT * FROM JOURNALDETAIL WHERE MNO IN (?, ?)", jrl(0), jrl(1)).Rows.Count)
                 Assert.Equal("2", f.TxtLoanId.Text)
+            Finally
+                f.Close()
+                f.Dispose()
+            End Try
+            Call New xmlUtility().pmsOpenCreateLoanAllotment(db.ConStr)
+            f = Application.OpenForms.OfType(Of frmCreateLoan)().Single()
+            Try
                 f.TxtLoanId.Text = "1"
                 Assert.Equal("RAMESH", f.TxtPartyName.Text)
-                Assert.Equal(CStr(loan.Rows(0)("JRLNo")), f.lblJrNo.Text)
+                Assert.Equal({42L, 22L}, {CLng(f.cmbBankName.SelectedValue), CLng(f.cmbInterestAC.SelectedValue)})
+                Using New Dialogs(DialogResult.OK)
+                    f.BtnAccept.PerformClick()
+                End Using
+                Dim loan As DataTable = db.Table("SELECT BankAc, InterestAc, JRLNo FROM LoanAllotment")
+                Assert.Equal({42.0, 22.0}, {CDbl(loan.Rows(0)("BankAc")), CDbl(loan.Rows(0)("InterestAc"))})
+                Dim jrl() As String = Split(CStr(loan.Rows(0)("JRLNo")), ",")
+                Assert.Equal(10000.0, CDbl(db.Table("SELECT CRAMOUNT FROM JOURNALDETAIL WHERE MNO = ? AND PCODE = 42", jrl(1)).Rows(0)(0)))
+                f.TxtLoanId.Text = "1"
                 Using New Dialogs(DialogResult.Yes)
                     f.btnDetele.PerformClick()
                 End Using
@@ -38,9 +65,18 @@ Public Class LoanTests
                 Assert.Equal(0, db.Table("SELECT * FROM JOURNALDETAIL WHERE MNO IN (?, ?)", jrl(0), jrl(1)).Rows.Count)
             Finally
                 f.Close()
+                f.Dispose()
             End Try
         End Using
     End Sub
+
+    ' The selection window's answer: Enter on its first row.
+    Private Shared Function PickFirstRow(ByVal d As Form) As Boolean
+        If Not TypeOf d Is Sk_FrmSelectionJK Then Return False
+        CType(d, Sk_FrmSelectionJK).MSHFlexGrid1.Row = 1
+        WebOrderTests.Raise(CType(d, Sk_FrmSelectionJK).MSHFlexGrid1, "OnKeyPress", New KeyPressEventArgs(Chr(13)))
+        Return True
+    End Function
 
     ' L2: interest generated for a range over two monthly loans and a daily one, raised as one
     ' journal per loan period with LoanInterest/LoanInterestDetail, dues dates moved, then
@@ -170,12 +206,14 @@ Public Class LoanTests
         End Using
     End Sub
 
-    ' L5: a loan found by id is closed with its remarks (LoanCloser row) and printed.
+    ' L5: a loan found by id is closed with its remarks (LoanCloser row) and printed; the interest
+    ' raiser no longer lists it.
     <Fact>
     Public Sub CloseLoan()
         Using db As New TestDb()
             AddCompanyAndParties(db)
             AddLoan(db, 1, 11, 2, 1, "Percent", 12, 10000, #1/1/2026#)
+            AddLoan(db, 2, 12, 2, 1, "Percent", 12, 20000, #1/1/2026#)
             Call New xmlUtility().pmsOpenLoanCloser(db.ConStr)
             Dim f As frmLoanCloser = Application.OpenForms.OfType(Of frmLoanCloser)().Single()
             Try
@@ -198,6 +236,17 @@ Public Class LoanTests
             Finally
                 f.Close()
             End Try
+            Call New xmlUtility().pmsOpenLoanInterestRaiser(db.ConStr)
+            Dim raiser As frmLoanInterestRaiser = Application.OpenForms.OfType(Of frmLoanInterestRaiser)().Single()
+            Try
+                raiser.CmbLoanType.Text = "CC Loan"
+                raiser.txtFromDate.Value = #1/1/2026#
+                raiser.txtToDate.Value = #2/1/2026#
+                raiser.btnFind.PerformClick()
+                Assert.Equal({"2"}, raiser.dg.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).Value)).Distinct())
+            Finally
+                raiser.Close()
+            End Try
         End Using
     End Sub
 
@@ -213,6 +262,7 @@ Public Class LoanTests
             Try
                 f.TxtPartyName.Text = "SURESH"
                 f.TextBox1.Text = "12"
+                f.TextBox2.Text = "31"
                 f.TxtLoanAmt.Text = "5000"
                 Using New Dialogs(DialogResult.OK)
                     f.BtnAccept.PerformClick()
@@ -239,8 +289,9 @@ Public Class LoanTests
             Using New Dialogs(DialogResult.OK, AddressOf PickRangeAndRamesh)
                 result = New PmsCommonNetReport().pmsLoanAllotmentRegister(db.ConStr)
             End Using
-            Dim temp As DataTable = db.Table("SELECT dinteger, dinteger1, ddouble FROM temp1")
+            Dim temp As DataTable = db.Table("SELECT dinteger, dinteger1, ddouble, ddate1 FROM temp1")
             Assert.Equal(1, temp.Rows.Count)
+            Assert.Equal(#2/1/2026#, CDate(temp.Rows(0)("ddate1")))
             Assert.Equal(1L, CLng(temp.Rows(0)("dinteger")))
             Assert.Equal(10000.0, CDbl(temp.Rows(0)("ddouble")))
             Assert.Equal(#1/1/2026#, CDate(result("1")))

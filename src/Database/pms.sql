@@ -685,8 +685,8 @@ CREATE TABLE [taxplan] (
   [taxsur] DOUBLE DEFAULT 0
 );
 CREATE TABLE [temp1] (
-  [ddate1] DOUBLE DEFAULT 0,
-  [ddate2] DOUBLE DEFAULT 0,
+  [ddate1] DATETIME,
+  [ddate2] DATETIME,
   [ddouble] DOUBLE DEFAULT 0,
   [ddouble1] DOUBLE DEFAULT 0,
   [dinteger] DOUBLE DEFAULT 0,
