@@ -349,7 +349,7 @@ Partial Public Class asMakeEMI
             ' principal + interest, e.g. 1100 = 1000 + 100.
             If isJournalValue = 1 Then
                 lblIsJRL.Text = 1
-                If txtInvNo.Text = "" Then
+                If txtInvNo.Text <> "" Then
                     Narration = "P-EMI- INVNO: " & txtInvNo.Text & ", TYPE: " & txtInvoiceType.Text & ",LOAN: " & TxtLoanAmt.Text & ",PARTY: " & txtpartyName.Text & ",NO: " & Dg.Rows(i).Cells(0).Value
                 Else
                     Narration = "P-EMI- LOAN: " & TxtLoanAmt.Text & ",PARTY: " & txtpartyName.Text & ",NO: " & Dg.Rows(i).Cells(0).Value

@@ -224,6 +224,7 @@ Partial Class asMakeEMI
         '
         'DtpEmiDate
         '
+        Me.DtpEmiDate.CustomFormat = "dd/MM/yyyy"
         Me.DtpEmiDate.Format = System.Windows.Forms.DateTimePickerFormat.Custom
         Me.DtpEmiDate.Location = New System.Drawing.Point(196, 12)
         Me.DtpEmiDate.Name = "DtpEmiDate"

@@ -67,14 +67,15 @@ Public Class EmiTests
             Dim first As DataTable = db.Table("SELECT ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT FROM JOURNALDETAIL WHERE MNO = ? ORDER BY MNO2, PCODE", CStr(detail.Rows(0)("JRLNO")))
             Assert.Equal({"DR 11", "CR 42", "CR 51"}, first.Rows.Cast(Of DataRow)().Select(Function(r) r("ACCTYPE") & " " & r("PCODE")).ToArray())
             Assert.Equal(CDbl(detail.Rows(0)("EMIAMOUNT")), CDbl(first.Rows(0)("DRAMOUNT")))
+            Assert.StartsWith("P-EMI- INVNO: S7, TYPE: SALE,", CStr(db.Table("SELECT NARRATION FROM JOURNAL WHERE MNO = ?", CStr(detail.Rows(0)("JRLNO"))).Rows(0)(0)))
             Assert.Equal(0, db.Table("SELECT * FROM xxx").Rows.Count)
             Assert.Equal(1, db.WaitForRows(1, "SELECT * FROM USERLOG WHERE Rtype = 'EMI GENERATION'").Rows.Count)
         End Using
     End Sub
 
     ' E2: the stand-alone EMI: party from the name list, a MANUAL daily schedule saved in the
-    ' other mode (interest journals only), reloaded by number, modified, deleted with its
-    ' postings; Reject releases the number the form holds.
+    ' other mode (interest journals only), reloaded by number with its start date, modified
+    ' keeping its dates, deleted with its postings; Reject releases the number the form holds.
     <Fact>
     Public Sub StandAloneEmiSavesReloadsModifiesDeletesAndRejects()
         Using db As New TestDb()
@@ -101,6 +102,7 @@ Public Class EmiTests
                     f.BtnAccept.PerformClick()
                 End Using
                 Assert.Equal("2", f.TxtEmiSno.Text)
+                Assert.Equal(Today, f.DtpEmiDate.Value.Date)
                 Dim detail As DataTable = db.Table("SELECT JRLNO FROM EMIDETAIL WHERE EMINO = 1")
                 Assert.Equal(3, detail.Rows.Count)
                 Dim interest As DataTable = db.Table("SELECT ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT FROM JOURNALDETAIL WHERE MNO = ? ORDER BY MNO2", CStr(detail.Rows(0)("JRLNO")))
@@ -111,11 +113,15 @@ Public Class EmiTests
                 Assert.Equal("&Modify", f.BtnAccept.Text)
                 Assert.Equal({"RAMESH", "9000", "D"}, {f.txtpartyName.Text, f.TxtLoanAmt.Text, If(f.rbDaily.Checked, "D", "M")})
                 Assert.Equal(3, f.Dg.Rows.Count)
+                Assert.Equal(#1/15/2026#, f.DtpEmiDate.Value.Date)
                 f.txtremarks.Text = "SECOND"
                 Using New Dialogs(DialogResult.No)
                     f.BtnAccept.PerformClick()
                 End Using
-                Assert.Equal("SECOND", CStr(db.Table("SELECT REMARKS FROM EMI WHERE EMINO = 1").Rows(0)(0)))
+                Dim saved As DataRow = db.Table("SELECT REMARKS, EMISTARTDATE FROM EMI WHERE EMINO = 1").Rows(0)
+                Assert.Equal("SECOND", CStr(saved("REMARKS")))
+                Assert.Equal(#1/15/2026#, CDate(saved("EMISTARTDATE")).Date)
+                Assert.Equal({#1/15/2026#, #1/16/2026#, #1/17/2026#}, db.Table("SELECT EMIMONTH FROM EMIDETAIL ORDER BY MONTHNO").Rows.Cast(Of DataRow)().Select(Function(r) CDate(r(0))))
                 Assert.Equal(6, db.Table("SELECT * FROM JOURNALDETAIL").Rows.Count)
 
                 f.TxtEmiSno.Text = "1"
