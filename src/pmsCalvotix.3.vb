@@ -154,6 +154,9 @@ Partial Public Class pmsCalvotix
             Exit Sub
         End If
 SHOWSaveRecord:
+        ' Make Order prices from the day's web orders, parties and party rates, which only the
+        ' fresh load reads; the saved grid is then built in place of the fresh one.
+        If cbOrdType.Checked Then asPrepairForm_PartyWebOrderWise()
         dg.Rows.Clear()
         dg.Columns.Clear()
 

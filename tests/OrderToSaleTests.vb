@@ -25,20 +25,22 @@ Public Class OrderToSaleTests
     End Sub
 
     ' O3 (batch-aware): orders 1 and 2 become invoices A1 and A2 priced from their batches, with
-    ' tax, the released quantity, the stock and godown taken, the tax details in the tax database,
-    ' the invoice numbers accepted in the pool and the user log.
+    ' tax, the discount master's credit discount for SURESH's milk, the released quantity, the
+    ' stock and godown taken, the tax details in the tax database, the invoice numbers accepted
+    ' in the pool and the user log.
     <Fact>
     Public Sub NormalConverterMakesInvoicesFromBatches()
         Using db As New TestDb()
             AddOrders(db)
             AddTaxPartyAndGodown(db)
+            db.Exec("INSERT INTO discount (partycode, prodcode, companycode, groupname, statecode, fromamt, toamt, cash, credit) VALUES (12, 101, 0, '', 0, 0, 0, 5, 10)")
             Dim result As String = New asClsConvertOrderToSale().asConvertOrderToSale_New_Normal("1,2", db.Connection(), #1/10/2026#, #1/10/2026#, "A", -1, db.Connection())
             Assert.Equal("A1, A2", result)
-            Assert.Equal({"A1 11 410 19.5", "A2 12 420 20"}, TestDb.Lines(db.Table("SELECT invno, pcode, gross, prodwisetax FROM sale ORDER BY invno")))
-            Assert.Equal({"A1 101 B1 12 20 12 MAIN", "A1 102 B2 5 30 7.5 MAIN", "A2 101 B1 20 20 20 MAIN"}, TestDb.Lines(db.Table("SELECT invno, pno1, batchno, quantity, rate, tax, godownname FROM saledetail ORDER BY invno, pno1")))
+            Assert.Equal({"A1 11 410 19.5", "A2 12 380 20"}, TestDb.Lines(db.Table("SELECT invno, pcode, gross, prodwisetax FROM sale ORDER BY invno")))
+            Assert.Equal({"A1 101 B1 12 20 12 MAIN 0 0", "A1 102 B2 5 30 7.5 MAIN 0 0", "A2 101 B1 20 20 20 MAIN 10 40"}, TestDb.Lines(db.Table("SELECT invno, pno1, batchno, quantity, rate, tax, godownname, discountper, discount FROM saledetail ORDER BY invno, pno1")))
             Assert.Equal(0, db.Table("SELECT * FROM orderindetail WHERE releaseqty <> quantity").Rows.Count)
             Assert.Equal({68.0, 68.0}, db.Table("SELECT quantity FROM stock WHERE pno1 = 101 UNION ALL SELECT quantity FROM stockgodown WHERE pno1 = 101").Rows.Cast(Of DataRow)().Select(Function(r) CDbl(r(0))).ToArray())
-            Assert.Equal({"A1 101 240 12", "A1 102 150 7.5", "A2 101 400 20"}, TestDb.Lines(db.TaxTable("SELECT InvNo, pno1, [61_NET_SALE_G@S@T5], [61_G@S@T5] FROM Sale_TaxAc ORDER BY InvNo, pno1")))
+            Assert.Equal({"A1 101 240 12", "A1 102 150 7.5", "A2 101 360 20"}, TestDb.Lines(db.TaxTable("SELECT InvNo, pno1, [61_NET_SALE_G@S@T5], [61_G@S@T5] FROM Sale_TaxAc ORDER BY InvNo, pno1")))
             Assert.Equal(2, db.WaitForRows(2, "SELECT * FROM USERLOG WHERE Rtype = 'Convert Sale Order To Sale Invoice'").Rows.Count)
             Assert.Equal(3, db.WaitForRows(3, "SELECT * FROM UserLogProduct").Rows.Count)
         End Using

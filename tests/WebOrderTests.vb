@@ -45,8 +45,8 @@ Public Class WebOrderTests
 
     ' O1: the day's web orders in the grid, a quantity edited with the totals following, a vehicle
     ' set from the right-click menu after Validate marked it missing, the estimate, the draft saved
-    ' and loaded back, and Make Order writing one order per party and factory, priced from the web
-    ' order, the party's own rate, the billing column or the sale rate.
+    ' and loaded back in a new form, and Make Order writing one order per party and factory, priced
+    ' from the web order, the party's own rate, the billing column or the sale rate.
     <Fact>
     Public Sub WebOrdersBecomeOrdersPerPartyAndFactory()
         Using db As New TestDb()
@@ -78,8 +78,14 @@ Public Class WebOrderTests
                     f.btnSave.PerformClick()
                 End Using
                 Assert.Equal(4, db.Table("SELECT * FROM Webordersaved WHERE partycode > 0").Rows.Count)
-                f.cbMode.Checked = True
-                f.btnShow.PerformClick()
+            Finally
+                f.Close()
+                f.Dispose()
+            End Try
+            Using New Dialogs(DialogResult.Yes)
+                f = ShowDay(db)
+            End Using
+            Try
                 Assert.Equal("&Modify", f.btnSave.Text)
                 Assert.Equal("MILK|101|32|12|NORTH|VAN7|20|NORTH|VAN7", Cells(f, 2))
 

@@ -77,6 +77,22 @@ CREATE TABLE [debit] (
   [pcode] INTEGER DEFAULT 0,
   [postinginaccount] TEXT COLLATE NOCASE
 );
+CREATE TABLE [discount] (
+  [cash] DOUBLE DEFAULT 0,
+  [companycode] INTEGER DEFAULT 0,
+  [credit] DOUBLE DEFAULT 0,
+  [credit2] DOUBLE DEFAULT 0,
+  [credit3] DOUBLE DEFAULT 0,
+  [disamt] DOUBLE DEFAULT 0,
+  [fromamt] DOUBLE DEFAULT 0,
+  [groupname] TEXT COLLATE NOCASE,
+  [lessby] DOUBLE DEFAULT 0,
+  [partycode] INTEGER DEFAULT 0,
+  [prodcode] INTEGER DEFAULT 0,
+  [rsdis] DOUBLE DEFAULT 0,
+  [statecode] INTEGER DEFAULT 0,
+  [toamt] DOUBLE DEFAULT 0
+);
 CREATE TABLE [district] (
   [areano] INTEGER DEFAULT 0,
   [districtname] TEXT COLLATE NOCASE,
@@ -267,6 +283,9 @@ CREATE TABLE [mailsmssetting] (
   [smsoption] TEXT COLLATE NOCASE,
   [smssentoption] DOUBLE DEFAULT 0,
   [sno] INTEGER DEFAULT 0
+);
+CREATE TABLE [message] (
+  [moneyremarks] TEXT COLLATE NOCASE
 );
 CREATE TABLE [mjournal] (
   [mdate] DATETIME,
@@ -503,6 +522,7 @@ CREATE TABLE [prodstockopening] (
   [quantityfree] DOUBLE DEFAULT 0
 );
 CREATE TABLE [product] (
+  [company] INTEGER DEFAULT 0,
   [groupname] TEXT COLLATE NOCASE,
   [gstprodcategory] TEXT COLLATE NOCASE,
   [instrate] DOUBLE DEFAULT 0,
