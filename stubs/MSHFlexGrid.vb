@@ -26,7 +26,7 @@ Namespace AxMSHierarchicalFlexGridLib
         Private foreColors As New Dictionary(Of Long, System.Drawing.Color)
         Private bolds As New HashSet(Of Long)
         Private rs As ADODB.Recordset
-        Private mRow, mCol, mRowSel, mColSel, mTopRow As Integer
+        Private mRow, mCol, mRowSel, mColSel, mTopRow, mFixedRows As Integer
 
         Public Event ClickEvent As EventHandler
         Public Event DblClick As EventHandler
@@ -96,7 +96,16 @@ Namespace AxMSHierarchicalFlexGridLib
             End Set
         End Property
 
+        ' The first scrollable row (TopRow) follows the fixed rows, as in the ActiveX grid.
         Public Property FixedRows As Integer
+            Get
+                Return mFixedRows
+            End Get
+            Set(ByVal value As Integer)
+                mFixedRows = value : mTopRow = value
+                Invalidate()
+            End Set
+        End Property
         Public Property BackColorFixed As System.Drawing.Color = System.Drawing.SystemColors.Control
         Public Property CellFontName As String
         Public Property CellFontSize As Single
@@ -352,7 +361,7 @@ Namespace AxMSHierarchicalFlexGridLib
                         cells(r + 1)(c + FixedCols) = Convert.ToString(records(r)(c))
                     Next
                 Next
-                mRow = Math.Min(1, Rows - 1) : mRowSel = mRow : mTopRow = mRow
+                mRow = Math.Min(1, Rows - 1) : mRowSel = mRow : mTopRow = FixedRows
                 mCol = FixedCols : mColSel = mCol
             End Set
         End Property
