@@ -12,9 +12,7 @@ Public Class LoanTests
             Dim f As frmCreateLoan = Application.OpenForms.OfType(Of frmCreateLoan)().Single()
             Try
                 Assert.Equal("1", f.TxtLoanId.Text)
-                Using New Dialogs(DialogResult.OK, AddressOf PickFirstRow)
-                    WebOrderTests.Raise(f.TxtPartyName, "OnKeyPress", New KeyPressEventArgs(Chr(13)))
-                End Using
+                PickIn(f.TxtPartyName, "RAMESH")
                 Assert.Equal("11", f.TextBox1.Text)
                 f.TxtLoanAmt.Text = "10000"
                 f.TxtLoanTenure.Text = "1"
@@ -27,8 +25,7 @@ Public Class LoanTests
                     Assert.Contains(d.Seen, Function(s) s.EndsWith("Please Select The Sales Man ???"))
                 End Using
                 Assert.Equal(0, db.Table("SELECT * FROM LoanAllotment").Rows.Count)
-                f.TxtSalesMan.Text = "AGENT"
-                f.TextBox2.Text = "31"
+                PickIn(f.TxtSalesMan, "AGENT", "OnDoubleClick")
                 Using New Dialogs(DialogResult.OK)
                     f.BtnAccept.PerformClick()
                 End Using
@@ -70,13 +67,19 @@ Public Class LoanTests
         End Using
     End Sub
 
-    ' The selection window's answer: Enter on its first row.
-    Private Shared Function PickFirstRow(ByVal d As Form) As Boolean
-        If Not TypeOf d Is Sk_FrmSelectionJK Then Return False
-        CType(d, Sk_FrmSelectionJK).MSHFlexGrid1.Row = 1
-        WebOrderTests.Raise(CType(d, Sk_FrmSelectionJK).MSHFlexGrid1, "OnKeyPress", New KeyPressEventArgs(Chr(13)))
-        Return True
-    End Function
+    ' A field's selection window, opened by Enter (or the event given), answered by Enter on the
+    ' row of that name.
+    Private Shared Sub PickIn(ByVal field As TextBox, ByVal name As String, Optional ByVal onEvent As String = "OnKeyPress")
+        Using New Dialogs(DialogResult.OK, Function(d)
+                                               Dim grid = TryCast(d, Sk_FrmSelectionJK)?.MSHFlexGrid1
+                                               If grid Is Nothing Then Return False
+                                               grid.Row = Enumerable.Range(1, grid.Rows - 1).First(Function(r) grid.get_TextMatrix(r, 0) = name)
+                                               WebOrderTests.Raise(grid, "OnKeyPress", New KeyPressEventArgs(Chr(13)))
+                                               Return True
+                                           End Function)
+            WebOrderTests.Raise(field, onEvent, If(onEvent = "OnKeyPress", New KeyPressEventArgs(Chr(13)), EventArgs.Empty))
+        End Using
+    End Sub
 
     ' L2: interest generated for a range over two monthly loans and a daily one, raised as one
     ' journal per loan period with LoanInterest/LoanInterestDetail, dues dates moved, then
@@ -137,7 +140,8 @@ Public Class LoanTests
             Call New xmlUtility().pmsLoanClub(db.ConStr)
             Dim f As frmLoanClub = Application.OpenForms.OfType(Of frmLoanClub)().Single()
             Try
-                f.txtPcode.Text = "11"
+                PickIn(f.TxtPartyName, "RAMESH")
+                Assert.Equal("11", f.txtPcode.Text)
                 f.rbinterest.Checked = True
                 f.btnfind.PerformClick()
                 Assert.Equal(1, f.dg.Rows.Count)
@@ -176,8 +180,7 @@ Public Class LoanTests
             Call New xmlUtility().pmsOpenLoanPanaltity(db.ConStr)
             Dim f As frmLoanPenalty = Application.OpenForms.OfType(Of frmLoanPenalty)().Single()
             Try
-                f.TxtPartyName.Text = "RAMESH"
-                f.TextBox2.Text = "11"
+                PickIn(f.TxtPartyName, "RAMESH")
                 f.txtpenaltydate.Text = "20/03/2026"
                 f.btnok.PerformClick()
                 Assert.Equal(1, f.dg.Rows.Count)
@@ -260,9 +263,8 @@ Public Class LoanTests
             Call New xmlUtility().PmsGenerateLoan(con)
             Dim f As frmCreateLoan = Application.OpenForms.OfType(Of frmCreateLoan)().Single()
             Try
-                f.TxtPartyName.Text = "SURESH"
-                f.TextBox1.Text = "12"
-                f.TextBox2.Text = "31"
+                PickIn(f.TxtPartyName, "SURESH")
+                PickIn(f.TxtSalesMan, "AGENT", "OnDoubleClick")
                 f.TxtLoanAmt.Text = "5000"
                 Using New Dialogs(DialogResult.OK)
                     f.BtnAccept.PerformClick()
