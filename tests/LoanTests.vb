@@ -91,13 +91,8 @@ Public Class LoanTests
             AddLoan(db, 1, 11, 2, 1, "Percent", 12, 10000, #1/1/2026#)
             AddLoan(db, 2, 12, 2, 1, "Amount", 250, 20000, #1/1/2026#)
             AddLoan(db, 3, 13, 1, 30, "Percent", 12, 10000, #1/1/2026#)
-            Call New xmlUtility().pmsOpenLoanInterestRaiser(db.ConStr)
-            Dim f As frmLoanInterestRaiser = Application.OpenForms.OfType(Of frmLoanInterestRaiser)().Single()
+            Dim f As frmLoanInterestRaiser = RaiserFinds(#1/1/2026#, #4/1/2026#, db)
             Try
-                f.CmbLoanType.Text = "CC Loan"
-                f.txtFromDate.Value = #1/1/2026#
-                f.txtToDate.Value = #4/1/2026#
-                f.btnFind.PerformClick()
                 Dim rows = f.dg.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).Value) & ":" & CStr(r.Cells(6).Value)).ToList()
                 Assert.Equal({"1:100.00", "1:100.00", "1:100.00", "2:250.00", "2:250.00", "2:250.00", "3:99.00", "3:99.00", "3:99.00", "3:99.00"}, rows)
                 For Each r As DataGridViewRow In f.dg.Rows
@@ -126,6 +121,17 @@ Public Class LoanTests
             End Try
         End Using
     End Sub
+
+    ' The interest raiser, opened as the host does, listing the CC loans' periods of a range.
+    Private Shared Function RaiserFinds(ByVal fromDate As Date, ByVal toDate As Date, ByVal db As TestDb) As frmLoanInterestRaiser
+        Call New xmlUtility().pmsOpenLoanInterestRaiser(db.ConStr)
+        Dim f As frmLoanInterestRaiser = Application.OpenForms.OfType(Of frmLoanInterestRaiser)().Single()
+        f.CmbLoanType.Text = "CC Loan"
+        f.txtFromDate.Value = fromDate
+        f.txtToDate.Value = toDate
+        f.btnFind.PerformClick()
+        Return f
+    End Function
 
     ' L3: a party's unpaid interest journal is posted to principal as one journal and a
     ' LoanInterestClub batch, which reloads by its number.
@@ -239,13 +245,8 @@ Public Class LoanTests
             Finally
                 f.Close()
             End Try
-            Call New xmlUtility().pmsOpenLoanInterestRaiser(db.ConStr)
-            Dim raiser As frmLoanInterestRaiser = Application.OpenForms.OfType(Of frmLoanInterestRaiser)().Single()
+            Dim raiser As frmLoanInterestRaiser = RaiserFinds(#1/1/2026#, #2/1/2026#, db)
             Try
-                raiser.CmbLoanType.Text = "CC Loan"
-                raiser.txtFromDate.Value = #1/1/2026#
-                raiser.txtToDate.Value = #2/1/2026#
-                raiser.btnFind.PerformClick()
                 Assert.Equal({"2"}, raiser.dg.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).Value)).Distinct())
             Finally
                 raiser.Close()
