@@ -133,8 +133,9 @@ Public Class WebOrderTests
             Dim f As pmsCalvotix = ShowDay(db)
             Try
                 f.dg(5, 1).Value = "VAN7"
-                Using New Dialogs(DialogResult.Yes)
+                Using answers As New Dialogs(DialogResult.Yes)
                     f.btnMakeOrder.PerformClick()
+                    Assert.Equal(3, answers.Seen.Count)
                 End Using
                 Assert.Equal(1, db.Table("SELECT * FROM orderin").Rows.Count)
                 Assert.Equal(2, db.Table("SELECT * FROM weborder WHERE orderinno IS NULL").Rows.Count)
