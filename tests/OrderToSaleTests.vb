@@ -57,15 +57,24 @@ Public Class OrderToSaleTests
         Assert.Equal(lines.Length, db.WaitForRows(lines.Length, "SELECT * FROM UserLogProduct").Rows.Count)
     End Sub
 
-    ' O3 party-wise: the party's orders of the day become one invoice at the order rates.
+    ' O3 party-wise: the party's orders of the day become one invoice at the order rates, in the
+    ' party's default bill series (type 1 with a BSTNO, else type 2), with the discount of the
+    ' party's state (party, district, area, state) for the product: SURESH's milk 20 x 19 = 380
+    ' less 9 % (34.2), tax 5 % before the discount (19), gross 364.8 rounded to 365.
     <Fact>
     Public Sub PartyWiseConverterMakesOneInvoice()
         Using db As New TestDb()
             AddOrders(db)
             AddTaxPartyAndGodown(db)
-            db.Exec("DELETE FROM orderindetail WHERE sno = 2")
-            Assert.Equal("1", New asClsConvertOrderToSale().asConvertOrderToSale("11", db.Connection(), #1/10/2026#))
-            AssertConverted(db, {"1 11 399"}, {"1 101 12 20 MAIN", "1 102 5 28 MAIN"})
+            db.Exec("INSERT INTO billseries (billtype, invoicetype, seriesname) VALUES ('SALE', 1, 'GT'), ('SALE', 2, 'RT')")
+            db.Exec("UPDATE party SET bstno = '27AAA', partydistrict = 11 WHERE pcode = 12")
+            db.Exec("INSERT INTO state (stateno) VALUES (27)")
+            db.Exec("INSERT INTO area (areano, stateno) VALUES (1, 27)")
+            db.Exec("INSERT INTO district (districtno, areano) VALUES (11, 1)")
+            db.Exec("INSERT INTO discount (prodcode, statecode, credit) VALUES (101, 27, 9)")
+            Assert.Equal("RT1,GT1", New asClsConvertOrderToSale().asConvertOrderToSale("11,12", db.Connection(), #1/10/2026#))
+            AssertConverted(db, {"GT1 12 365", "RT1 11 399"}, {"GT1 101 20 19 MAIN", "RT1 101 12 20 MAIN", "RT1 102 5 28 MAIN"})
+            Assert.Equal({"GT1 101 9 34.2 19", "RT1 101 0 0 12", "RT1 102 0 0 7"}, TestDb.Lines(db.Table("SELECT invno, pno1, discountper, discount, tax FROM saledetail ORDER BY invno, pno1")))
         End Using
     End Sub
 

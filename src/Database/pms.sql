@@ -13,6 +13,11 @@ CREATE TABLE [area] (
   [areano] INTEGER DEFAULT 0,
   [stateno] INTEGER DEFAULT 0
 );
+CREATE TABLE [billseries] (
+  [billtype] TEXT COLLATE NOCASE,
+  [invoicetype] INTEGER DEFAULT 0,
+  [seriesname] TEXT COLLATE NOCASE
+);
 CREATE TABLE [challan] (
   [gross] DOUBLE DEFAULT 0,
   [invdate] DATETIME,
@@ -85,7 +90,7 @@ CREATE TABLE [discount] (
   [credit3] DOUBLE DEFAULT 0,
   [disamt] DOUBLE DEFAULT 0,
   [fromamt] DOUBLE DEFAULT 0,
-  [groupname] TEXT COLLATE NOCASE,
+  [groupname] TEXT COLLATE NOCASE DEFAULT '',
   [lessby] DOUBLE DEFAULT 0,
   [partycode] INTEGER DEFAULT 0,
   [prodcode] INTEGER DEFAULT 0,
@@ -659,6 +664,9 @@ CREATE TABLE [scheme] (
   [pnoon] DOUBLE DEFAULT 0,
   [scheme1] DOUBLE DEFAULT 0,
   [to] DOUBLE DEFAULT 0
+);
+CREATE TABLE [state] (
+  [stateno] INTEGER DEFAULT 0
 );
 CREATE TABLE [statemaster] (
   [statecode] DOUBLE DEFAULT 0,
