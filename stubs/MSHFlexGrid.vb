@@ -26,7 +26,8 @@ Namespace AxMSHierarchicalFlexGridLib
         Private foreColors As New Dictionary(Of Long, System.Drawing.Color)
         Private bolds As New HashSet(Of Long)
         Private rs As ADODB.Recordset
-        Private mRow, mCol, mRowSel, mColSel, mTopRow, mFixedRows As Integer
+        Private mRow, mCol, mRowSel, mColSel, mTopRow, mFixedRows, mScrollBars As Integer
+        Private WithEvents vBar As New VScrollBar With {.Dock = DockStyle.Right, .Visible = False}
 
         Public Event ClickEvent As EventHandler
         Public Event DblClick As EventHandler
@@ -40,6 +41,8 @@ Namespace AxMSHierarchicalFlexGridLib
             FixedRows = 1
             FixedCols = 1
             mRow = 1 : mCol = 1 : mRowSel = 1 : mColSel = 1 : mTopRow = 1
+            mScrollBars = 3
+            Controls.Add(vBar)
         End Sub
 
         Private Sub SetDimensions(ByVal r As Integer, ByVal c As Integer)
@@ -115,7 +118,17 @@ Namespace AxMSHierarchicalFlexGridLib
         Public Property Redraw As Boolean = True
         Public Property FillStyle As MSHierarchicalFlexGridLib.FillStyleSettings
         Public Property ToolTipText As String
+
+        ''' <summary>0 none, 1 horizontal, 2 vertical, 3 both (the default); this grid draws the vertical bar only.</summary>
         Public Property ScrollBars As Integer
+            Get
+                Return mScrollBars
+            End Get
+            Set(ByVal value As Integer)
+                mScrollBars = value
+                Invalidate()
+            End Set
+        End Property
         Public Property MergeCells As Integer
 
         ''' <summary>Marks a row whose equal neighbouring cells merge; this grid draws them unmerged.</summary>
@@ -354,11 +367,12 @@ Namespace AxMSHierarchicalFlexGridLib
                 If records.Count > 0 Then value.MoveFirst()
                 SetDimensions(0, 0)
                 SetDimensions(Math.Max(2, records.Count + 1), n + FixedCols)
+                ' A date shows as the ActiveX grid shows it: a midnight date as its date alone.
                 For c As Integer = 0 To n - 1
                     fields(c + FixedCols) = value.Fields(c).Name
                     cells(0)(c + FixedCols) = value.Fields(c).Name
                     For r As Integer = 0 To records.Count - 1
-                        cells(r + 1)(c + FixedCols) = Convert.ToString(records(r)(c))
+                        cells(r + 1)(c + FixedCols) = If(TypeOf records(r)(c) Is Date, CStr(records(r)(c)), Convert.ToString(records(r)(c)))
                     Next
                 Next
                 mRow = Math.Min(1, Rows - 1) : mRowSel = mRow : mTopRow = FixedRows
@@ -387,7 +401,47 @@ Namespace AxMSHierarchicalFlexGridLib
             Return r >= 0 AndAlso c >= 0
         End Function
 
+        ' The last scrollable row wholly shown when top is the first one (top itself at least).
+        Private Function LastShownRow(ByVal top As Integer) As Integer
+            Dim y As Integer = 0
+            For i As Integer = 0 To Math.Min(FixedRows, Rows) - 1
+                y += Px(heights(i))
+            Next
+            Dim r As Integer = top
+            While r < Rows AndAlso y + Px(heights(r)) <= ClientSize.Height
+                y += Px(heights(r)) : r += 1
+            End While
+            Return Math.Max(top, r - 1)
+        End Function
+
+        ' The vertical bar shows when ScrollBars asks for it and the rows overflow; it follows TopRow.
+        Private Sub UpdateBar()
+            Dim show As Boolean = (mScrollBars = 2 OrElse mScrollBars = 3) AndAlso Rows > FixedRows AndAlso LastShownRow(FixedRows) < Rows - 1
+            If show Then
+                vBar.Minimum = FixedRows
+                vBar.Maximum = Rows - 1
+                vBar.LargeChange = Math.Max(1, LastShownRow(mTopRow) - mTopRow + 1)
+                vBar.Value = Math.Min(mTopRow, vBar.Maximum)
+            End If
+            vBar.Visible = show
+        End Sub
+
+        Private Sub vBar_ValueChanged(ByVal sender As Object, ByVal e As EventArgs) Handles vBar.ValueChanged
+            If vBar.Visible AndAlso vBar.Value <> mTopRow Then TopRow = vBar.Value
+        End Sub
+
+        ' The bar is part of the grid: the keys stay with the grid.
+        Private Sub vBar_GotFocus(ByVal sender As Object, ByVal e As EventArgs) Handles vBar.GotFocus
+            Focus()
+        End Sub
+
+        Protected Overrides Sub OnMouseWheel(ByVal e As MouseEventArgs)
+            MyBase.OnMouseWheel(e)
+            TopRow = mTopRow - Math.Sign(e.Delta) * SystemInformation.MouseWheelScrollLines
+        End Sub
+
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
+            UpdateBar()
             If Not Redraw Then Return
             Dim g = e.Graphics
             g.Clear(BackColor)
@@ -418,6 +472,7 @@ Namespace AxMSHierarchicalFlexGridLib
                             sf.Alignment = If(al >= 6, System.Drawing.StringAlignment.Far, If(al >= 3, System.Drawing.StringAlignment.Center, System.Drawing.StringAlignment.Near))
                             g.DrawString(cells(r)(c), f, b, New System.Drawing.RectangleF(rect.X + 2, rect.Y, rect.Width - 4, rect.Height), sf)
                         End Using
+                        If r = mRow AndAlso c = mCol AndAlso r >= FixedRows AndAlso c >= FixedCols Then ControlPaint.DrawFocusRectangle(g, System.Drawing.Rectangle.Inflate(rect, -1, -1))
                     End If
                     x += w
                 Next
@@ -455,6 +510,13 @@ Namespace AxMSHierarchicalFlexGridLib
                 Case Keys.Left : If mCol > FixedCols Then mCol -= 1
             End Select
             mRowSel = mRow : mColSel = mCol
+            ' The current row stays in view: TopRow follows it.
+            If mRow >= FixedRows Then
+                If mRow < mTopRow Then mTopRow = mRow
+                While mTopRow < mRow AndAlso LastShownRow(mTopRow) < mRow
+                    mTopRow += 1
+                End While
+            End If
             Invalidate()
             RaiseEvent KeyDownEvent(Me, e)
         End Sub
