@@ -55,7 +55,10 @@ Public Module Host
             Case "eminormal" : x.pmsOpenEMIEntryNormal(conStr, "")
             Case "comfed" : x.pmsShowComfed(conStr, 0)
             Case "ordertosale" : x.pmsShowComfed(conStr, 1, conStr)
-            Case "loanregister" : Return New PmsCommonNetReport().pmsLoanAllotmentRegister(conStr)
+            Case "loanregister"
+                ' The register hands back the date range it filtered: entries "1" and "2".
+                Dim range = New PmsCommonNetReport().pmsLoanAllotmentRegister(conStr)
+                If range IsNot Nothing Then Return range("1") & " - " & range("2")
             Case Else : Throw New ArgumentException("unknown opener " & opener & "; one of " & String.Join(", ", Openers))
         End Select
         Return Nothing

@@ -187,9 +187,9 @@ Public Class PmsCommonNetReport
                 I1 = Val(row("LoanID").ToString)
                 D7 = row("LoanDate")
                 D1 = row("pname")
-                D10 = row("address1")
-                D12 = row("phone1")
-                D13 = row("Salesman")
+                D10 = row("address1").ToString
+                D12 = row("phone1").ToString
+                D13 = row("Salesman").ToString
                 D14 = row("districtname").ToString
                 D8 = row("LoanType")
                 I2 = row("pcode")

@@ -280,23 +280,24 @@ Public Class LoanTests
     End Sub
 
     ' L7: a register asks the date range and the parties, fills temp1 with the loans of the
-    ' ticked party in that range and returns the range; a cancelled date dialog returns Nothing.
+    ' ticked parties in that range (a party without address, phone or salesman gets blanks) and
+    ' returns the range; a cancelled date dialog returns Nothing.
     <Fact>
     Public Sub LoanRegisterFillsTemp1()
         Using db As New TestDb()
             AddCompanyAndParties(db)
+            db.Exec("UPDATE party SET address1 = 'MG ROAD', phone1 = '98450' WHERE pcode = 11")
             AddLoan(db, 1, 11, 2, 1, "Percent", 12, 10000, #2/1/2026#)
             AddLoan(db, 2, 12, 2, 1, "Percent", 12, 20000, #2/1/2026#)
             AddLoan(db, 3, 11, 2, 1, "Percent", 12, 30000, #2/1/2025#)
+            AddLoan(db, 4, 13, 2, 1, "Percent", 12, 40000, #2/1/2026#)
+            db.Exec("UPDATE LoanAllotment SET SalesManNo = 0 WHERE LoanID = 2")
             Dim result As Object
-            Using New Dialogs(DialogResult.OK, AddressOf PickRangeAndRamesh)
+            Using New Dialogs(DialogResult.OK, Function(d) PickRange(d, "11", "12"))
                 result = New PmsCommonNetReport().pmsLoanAllotmentRegister(db.ConStr)
             End Using
-            Dim temp As DataTable = db.Table("SELECT dinteger, dinteger1, ddouble, ddate1 FROM temp1")
-            Assert.Equal(1, temp.Rows.Count)
-            Assert.Equal(#2/1/2026#, CDate(temp.Rows(0)("ddate1")))
-            Assert.Equal(1L, CLng(temp.Rows(0)("dinteger")))
-            Assert.Equal(10000.0, CDbl(temp.Rows(0)("ddouble")))
+            Assert.Equal({"1 RAMESH MG ROAD 98450 AGENT 10000", "2 SURESH    20000"}, TestDb.Lines(db.Table("SELECT dinteger, dstring, dstring1, dstring2, dstring3, ddouble FROM temp1 ORDER BY dinteger")))
+            Assert.Equal(#2/1/2026#, CDate(db.Table("SELECT ddate1 FROM temp1").Rows(0)(0)))
             Assert.Equal(#1/1/2026#, CDate(result("1")))
             Using New Dialogs(DialogResult.Cancel, Function(d) TypeOf d Is SK_FrmDateDialog AndAlso Click(CType(d, SK_FrmDateDialog).BtnCancel))
                 Assert.Null(New PmsCommonNetReport().pmsLoanAllotmentRegister(db.ConStr))
@@ -310,7 +311,7 @@ Public Class LoanTests
             Dim report As New PmsCommonNetReport()
             For Each register As Func(Of String, Object) In New Func(Of String, Object)() {AddressOf report.pmsLoanInterestGenerateRegister, AddressOf report.pmsLoanaDDInterestToPrincipalRegister, AddressOf report.pmsLoanPenalty, AddressOf report.pmsLoanCloseRegister, AddressOf report.pmsLoanProfitReport}
                 db.Exec("DELETE FROM temp1")
-                Using New Dialogs(DialogResult.OK, AddressOf PickRangeAndRamesh)
+                Using New Dialogs(DialogResult.OK, Function(d) PickRange(d, "11"))
                     Assert.NotNull(register(db.ConStr))
                 End Using
                 Assert.Equal(1L, CLng(db.Table("SELECT COUNT(*) FROM temp1").Rows(0)(0)))
@@ -318,7 +319,8 @@ Public Class LoanTests
         End Using
     End Sub
 
-    Private Shared Function PickRangeAndRamesh(ByVal d As Form) As Boolean
+    ' Answers the date dialog with 2026 and ticks the parties with these codes in the picker.
+    Private Shared Function PickRange(ByVal d As Form, ByVal ParamArray codes As String()) As Boolean
         If TypeOf d Is SK_FrmDateDialog Then
             Dim dd As SK_FrmDateDialog = CType(d, SK_FrmDateDialog)
             dd.MaskedTextBox1.Text = "01/01/2026"
@@ -327,9 +329,11 @@ Public Class LoanTests
         ElseIf TypeOf d Is pmsCommonNet4.Criteria.SK_FrmCusparty Then
             Dim p As pmsCommonNet4.Criteria.SK_FrmCusparty = CType(d, pmsCommonNet4.Criteria.SK_FrmCusparty)
             For r As Integer = 1 To p.MSHFlexGrid1.Rows - 1
-                If p.MSHFlexGrid1.get_TextMatrix(r, 3) = "11" Then p.MSHFlexGrid1.Row = r
+                If codes.Contains(p.MSHFlexGrid1.get_TextMatrix(r, 3)) Then
+                    p.MSHFlexGrid1.Row = r
+                    Sk_ModCusparty.SK_CuspartyMultiSelection(p, 32, p.MSHFlexGrid1, 0)
+                End If
             Next
-            Sk_ModCusparty.SK_CuspartyMultiSelection(p, 32, p.MSHFlexGrid1, 0)
             Return Click(p.BtnOk)
         End If
         Return False
