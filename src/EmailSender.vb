@@ -52,10 +52,10 @@ Public Class EmailSender
             ' empty.
             If f.Name.Contains("SMS") Then
                 tType = "SMS"
-            ElseIf f.Name.Contains("MAIL") Then
-                tType = "MAIL"
             ElseIf f.Name.Contains("IEMAIL") Then
                 tType = "IEMAIL"
+            ElseIf f.Name.Contains("MAIL") Then
+                tType = "MAIL"
             ElseIf f.Name.Contains("PROM") Then
                 tType = "PROM"
             End If
@@ -104,7 +104,6 @@ Public Class EmailSender
                 rnode.RemoveAll()
             Next
 
-            Exit For
         Next
 
 
