@@ -171,7 +171,8 @@ Module ResizeByResolutionjk
     ''' </summary>
     Public Sub Resize_For_Resolution(ByVal SFX As Double, ByVal SFY As Double, ByRef myform As Form, ByRef Wctl As Object, Optional ByVal onlyGrid As Boolean = False)
         On Error GoTo L2
-        Dim I, J, K, L, ScH, ScW As Integer
+        Dim I, J, K, L As Integer
+        Dim ScH As Double = SFY, ScW As Double = SFX
         Dim SF As Single = (SFX + SFY) / 2
         Dim Hgn, Wdn As Double
         Dim frm As Form
@@ -364,8 +365,8 @@ L2:
     End Sub
     ''' <summary>
     ''' Positions and sizes scale by SFX horizontally and SFY vertically, and fonts scale by the
-    ''' mean of the two. The routine recurses into TabControls. When Reposition is set, each call
-    ''' also scales frm's own size from its current value, so running it twice on one form compounds
+    ''' mean of the two. The routine recurses into TabControls. When Reposition is set and onlyGrid
+    ''' is not, each call also scales frm's own size from its current value, so running it twice on one form compounds
     ''' the scaling.
     ''' </summary>
     Public Sub Resize_For_ResolutionFull(ByVal SFX As Double, ByVal SFY As Double, ByRef myform As Control, ByRef Wctl As Object, Optional ByVal onlyGrid As Boolean = False)
@@ -600,7 +601,7 @@ L2:
             Next K
         End If
 
-        If Reposition Then
+        If Reposition And onlyGrid = False Then
             If KScreenX = 1024 And KScreenY = 768 Then
                 hgn = frm.Height
                 Wdn = frm.Width
