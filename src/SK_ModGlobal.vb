@@ -344,7 +344,7 @@ Namespace pmsCommonNet4
                 ' positional in OLE DB, so the parameters must be added in exactly the order of
                 ' the column list.
                 StrSql = "INSERT INTO USERLOG" & "(Username" & " , " & "Udate" & " , " & "Utime" & "  , " & "Rtype" & "," & " Recno" & ", " & "Cname" & ",ValueText" & ")" & "VALUES" & _
-                         "(?" & "," & "#" & Format(DateTime.Now, "dd/MM/yyyy") & "#" & "," & "#" & Format(DateTime.Now, "hh:mm:ss tt") & "#" & ",?,?,?,?)"
+                         "(?" & "," & "#" & Format(DateTime.Now, "yyyy-MM-dd") & "#" & "," & "#" & Format(DateTime.Now, "hh:mm:ss tt") & "#" & ",?,?,?,?)"
 
                 Dim wRec As Integer = 0
                 cm1 = New OleDb.OleDbCommand(StrSql, cn1)
@@ -429,10 +429,10 @@ Namespace pmsCommonNet4
         ''' </summary>
         Function Sk_CallDateDialog(ByVal constr As String, Optional ByVal CheckFinYear As Integer = 0) As Object
 
-            G_con = New ADODB.Connection
-            If G_con.State = 1 Then
+            If G_con IsNot Nothing AndAlso G_con.State = 1 Then
                 G_con.Close()
             End If
+            G_con = New ADODB.Connection
             G_con.ConnectionString = constr
             G_con.Open()
             SK_FrmDateDialog = New SK_FrmDateDialog
@@ -466,6 +466,7 @@ Namespace pmsCommonNet4
 
             If (Not SK_FrmDateDialog.AccessibleDescription Is Nothing) Then
                 If SK_FrmDateDialog.AccessibleDescription = "1" Then
+                    SK_FrmDateDialog.Dispose()
                     Return 5
                 End If
             End If
