@@ -30,10 +30,6 @@ Namespace pmsCommonNet4.Criteria
         Friend WithEvents lblCon2 As System.Windows.Forms.Label
         Friend WithEvents lblCon3 As System.Windows.Forms.Label
         Friend WithEvents lblCon4 As System.Windows.Forms.Label
-        Friend WithEvents Image1 As System.Windows.Forms.PictureBox
-        Friend WithEvents Image2 As System.Windows.Forms.PictureBox
-        Friend WithEvents Image3 As System.Windows.Forms.PictureBox
-        Friend WithEvents Image4 As System.Windows.Forms.PictureBox
         Friend WithEvents BtnOk As System.Windows.Forms.Button
         Friend WithEvents BtnCancel As System.Windows.Forms.Button
 
@@ -57,10 +53,6 @@ Namespace pmsCommonNet4.Criteria
             Me.lblCon2 = New System.Windows.Forms.Label()
             Me.lblCon3 = New System.Windows.Forms.Label()
             Me.lblCon4 = New System.Windows.Forms.Label()
-            Me.Image1 = New System.Windows.Forms.PictureBox()
-            Me.Image2 = New System.Windows.Forms.PictureBox()
-            Me.Image3 = New System.Windows.Forms.PictureBox()
-            Me.Image4 = New System.Windows.Forms.PictureBox()
             Me.BtnOk = New System.Windows.Forms.Button()
             Me.BtnCancel = New System.Windows.Forms.Button()
             Me.SuspendLayout()
@@ -78,7 +70,7 @@ Namespace pmsCommonNet4.Criteria
             Me.Check2.Location = New System.Drawing.Point(273, 370)
             Me.Check2.Size = New System.Drawing.Size(265, 20)
             Me.cbCheckReject.Visible = False
-            For Each l As System.Windows.Forms.Control In New System.Windows.Forms.Control() {Me.LblGrid1, Me.LblGrid2, Me.LblGrid3, Me.LblGrid4, Me.lblCon1, Me.lblCon2, Me.lblCon3, Me.lblCon4, Me.Image1, Me.Image2, Me.Image3, Me.Image4}
+            For Each l As System.Windows.Forms.Control In New System.Windows.Forms.Control() {Me.LblGrid1, Me.LblGrid2, Me.LblGrid3, Me.LblGrid4, Me.lblCon1, Me.lblCon2, Me.lblCon3, Me.lblCon4}
                 l.Visible = False
             Next
             Me.BtnOk.Location = New System.Drawing.Point(372, 396)
@@ -90,7 +82,7 @@ Namespace pmsCommonNet4.Criteria
             Me.AcceptButton = Me.BtnOk
             Me.CancelButton = Me.BtnCancel
             Me.ClientSize = New System.Drawing.Size(543, 428)
-            Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label1, Me.Label5, Me.MSHFlexGrid1, Me.MSHFlexGrid2, Me.MSHFlexGrid3, Me.MSHFlexGrid4, Me.Label2, Me.Text1, Me.Check1, Me.Check2, Me.cbCheckReject, Me.LblGrid1, Me.LblGrid2, Me.LblGrid3, Me.LblGrid4, Me.lblCon1, Me.lblCon2, Me.lblCon3, Me.lblCon4, Me.Image1, Me.Image2, Me.Image3, Me.Image4, Me.BtnOk, Me.BtnCancel})
+            Me.Controls.AddRange(New System.Windows.Forms.Control() {Me.Label1, Me.Label5, Me.MSHFlexGrid1, Me.MSHFlexGrid2, Me.MSHFlexGrid3, Me.MSHFlexGrid4, Me.Label2, Me.Text1, Me.Check1, Me.Check2, Me.cbCheckReject, Me.LblGrid1, Me.LblGrid2, Me.LblGrid3, Me.LblGrid4, Me.lblCon1, Me.lblCon2, Me.lblCon3, Me.lblCon4, Me.BtnOk, Me.BtnCancel})
             Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
             Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
             Me.Text = "Select The Range"

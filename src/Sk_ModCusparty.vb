@@ -45,6 +45,9 @@ Module Sk_ModCusparty
         ' A fresh form per call means no ticks or sizes carry over. Every helper in this module
         ' works through this module-level field, so each one acts on the most recently opened
         ' dialog.
+        If SK_FrmCusparty IsNot Nothing Then
+            SK_FrmCusparty.Dispose()
+        End If
         SK_FrmCusparty = New SK_FrmCusparty()
 
         With SK_FrmCusparty
@@ -409,17 +412,19 @@ Module Sk_ModCusparty
 
                 For i = LBound(vArray) To UBound(vArray)
                     P_Tgt.set_TextMatrix(i + 1, 1, Val(vArray(i)))
-                    ' Flag 0 takes Image1 or Image3 and any other value takes Image2 or Image4,
+                    ' Flag 0 takes the empty glyph and any other value takes the tick glyph,
                     ' chosen by P_SelType 1 or 2.
                     If Val(vArray(i)) = 0 Then
                         P_Tgt.Row = i + 1
                         P_Tgt.Col = 0
+                        P_Tgt.CellFontName = "Wingdings"
+                        P_Tgt.CellFontSize = 14
                         If P_SelType = 1 Then
-                            P_Tgt.CellPicture = .Image1.Image
+                            P_Tgt.set_TextMatrix(i + 1, 0, "q")
                         End If
 
                         If P_SelType = 2 Then
-                            P_Tgt.CellPicture = .Image3.Image
+                            P_Tgt.set_TextMatrix(i + 1, 0, "¢")
                         End If
 
 
@@ -436,12 +441,14 @@ Module Sk_ModCusparty
                         P_Tgt.Row = i + 1
                         P_Tgt.Col = 0
 
+                        P_Tgt.CellFontName = "Wingdings"
+                        P_Tgt.CellFontSize = 14
                         If P_SelType = 1 Then
-                            P_Tgt.CellPicture = .Image2.Image
+                            P_Tgt.set_TextMatrix(i + 1, 0, "ü")
                         End If
 
                         If P_SelType = 2 Then
-                            P_Tgt.CellPicture = .Image4.Image
+                            P_Tgt.set_TextMatrix(i + 1, 0, "¤")
                         End If
 
                         P_Tgt.CellPictureAlignment = 4
@@ -483,6 +490,8 @@ Module Sk_ModCusparty
             vGrid4 = ""
 
             Dim vRst1 As New ADODB.Recordset
+
+            PmsLoanV4Global.G_con.BeginTrans()
 
             ' Deleting first keeps one row per report and number. The Select that follows then
             ' returns an empty recordset that carries the table's columns for AddNew.
@@ -545,7 +554,15 @@ Module Sk_ModCusparty
                 vRst1.Fields("Grid4").Value = vGrid4
             End If
 
+            Err.Clear()
             vRst1.Update()
+            If Err.Number <> 0 Then
+                Sk_SaveCuspartyDefault = Err.Number
+                vRst1.CancelUpdate()
+                PmsLoanV4Global.G_con.RollbackTrans()
+            Else
+                PmsLoanV4Global.G_con.CommitTrans()
+            End If
             vRst1.Close()
         End With
     End Function
@@ -618,7 +635,7 @@ Module Sk_ModCusparty
                 P_Tgt.FixedRows = 1
                 P_Tgt.FixedCols = 2
                 '---Set check all option for sql type = 0 
-                If Split(UCase(P_Sql), "|SL|", , CompareMethod.Binary).Length > 0 Then
+                If Split(UCase(P_Sql), "|SL|", , CompareMethod.Binary).Length > 1 Then
                     vSelAll = 1
                     ' In query mode the select list before the first FROM is split on commas. An
                     ' item prefixed with |SL| ticks the grid row at the same position: in "SELECT
@@ -1143,7 +1160,7 @@ OnErrorLine:
             V2 = P_Tgt.Col
 
             For i = 1 To (c - 1) Step 1
-                v3 = Len(Trim(P_Tx))
+                v3 = Len(P_Tx)
                 V4 = P_Tgt.get_TextMatrix(i, V2)
                 V5 = P_Tx
                 v6 = Left(V4, v3)
@@ -1363,6 +1380,8 @@ OnErrorLine:
                     P_TTgt.Text = ""
                     P_TTgt.Text = "ü"
 
+                    P_TTgt.Col = 1
+                    P_TTgt.Row = 1
                     P_TTgt.RowSel = P_TTgt.Rows - 1
                     P_TTgt.ColSel = 1
                     P_TTgt.Text = 0
@@ -1380,6 +1399,7 @@ OnErrorLine:
                     P_TTgt.set_ColData(0, 1)
                     P_TTgt.Redraw = True
                 End If
+                vCnn.Close()
             End If
         End If
 

@@ -59,6 +59,19 @@ Namespace ADODB
             RecordsAffected = New OleDbCommand(CommandText, Ole).ExecuteNonQuery()
             Return New Recordset()
         End Function
+
+        Public Function BeginTrans() As Integer
+            Execute("BEGIN")
+            Return 1
+        End Function
+
+        Public Sub CommitTrans()
+            Execute("COMMIT")
+        End Sub
+
+        Public Sub RollbackTrans()
+            Execute("ROLLBACK")
+        End Sub
     End Class
 
     Public Class Field
