@@ -170,6 +170,8 @@ Partial Public Class asClsConvertOrderToSale
         adp = New OleDb.OleDbDataAdapter(strQuery, asCon)
         adp.SelectCommand.Parameters.AddWithValue("?", If(P_TaxPlan, ""))
         adp.Fill(dt)
+        adp.SelectCommand.Dispose()
+        adp.Dispose()
 
 
         kget = dt.Rows.Count
