@@ -243,6 +243,7 @@ Partial Public Class asClsConvertOrderToSale
         Dim i As Object
         j3 = Len(tar)
         a3 = 100
+        asK = 100
         Do While j3 > 0
             For i = j3 To 1 Step -1
                 a4 = Mid(tar, i, 1)
@@ -355,7 +356,7 @@ Partial Public Class asClsConvertOrderToSale
             Dim BillOn2 As Object
             Dim Product1 As Object = 0
             Product1 = Product
-            Str0 = "select stock." & LTrim(RTrim(BillOn)) & " as BillMy from " & BillOn2 & ".stock where (pno1=" & LTrim(RTrim(Str$(Product1))) & " and batchno=?)"
+            Str0 = "select stock." & LTrim(RTrim(BillOn)) & " as BillMy from stock where (pno1=" & LTrim(RTrim(Str$(Product1))) & " and batchno=?)"
             Dt0 = New DataTable
             Da0 = New OleDbDataAdapter(Str0, asCon)
             Da0.SelectCommand.Parameters.AddWithValue("?", LTrim(RTrim(batch)))

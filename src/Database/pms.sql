@@ -698,6 +698,7 @@ CREATE TABLE [taxplan] (
   [afterbefore] DOUBLE DEFAULT 0,
   [calculateon] DOUBLE DEFAULT 0,
   [gsttype] TEXT COLLATE NOCASE,
+  [inclusiveinmrp] DOUBLE DEFAULT 0,
   [inclusiveinsalerate] DOUBLE DEFAULT 0,
   [lessperonamt] DOUBLE DEFAULT 0,
   [orderby] DOUBLE DEFAULT 0,
