@@ -263,7 +263,7 @@ Partial Public Class asClsConvertOrderToSale
                                 End If
                                 asQtyDone = Val(asQtyDone) + Val(asq)
                                 If asAutoSchemeSaleFrom = 2 Then
-                                    asscheme = Sk_PartyProductScheme(asCon, Nothing, asProduct_No1, asq, Now.Date, 0, 0)
+                                    asscheme = Sk_PartyProductScheme(asCon, asPC, asProduct_No1, asq, Now.Date, 0, 0)
                                 Else
                                     asscheme = IIf(IsDBNull(asTable3.Rows(asStockRow).Item("Scheme")), "", asTable3.Rows(asStockRow).Item("Scheme"))
                                 End If
@@ -274,7 +274,7 @@ Partial Public Class asClsConvertOrderToSale
                                         freeqty = Fix(Val(freeqty))
                                         asq = Val(asq) - Val(freeqty)
                                     Else
-                                        If (asscheme <> "0" And asscheme <> "") Then
+                                        If (asscheme <> "0" And asscheme <> "" And InStr(asscheme, "+") > 0) Then
                                             Dim sparray As Object
                                             Dim schFreeQTY As Object
                                             Dim NormalQTY As Object
@@ -341,7 +341,7 @@ Partial Public Class asClsConvertOrderToSale
                                 asTotTax = asTotTax + Val(astaxforadjustment)
                                 asTotDis = asTotDis + Val(aspurchcom)
                                 asQueryString = "insert into " & InvDet & " (invno,pno1,batchno,quantity,freequantity,taxper,tax,rate,mrp,amount,netrate,NETAMOUNT,scheme,type,excise, discountrs,rscalamt,rscalamtdis,productpos,orderno,discount,discountper) values('" & invno & "'," & asPNO & ",'" & Replace(aspno1, "'", "''") & "'," & AsQty1 & "," & AsQty2 & ",'" & AstaxPer & "'," & astax & "," & SaleRate & "," & amrp & "," & asamount & "," & asnetrate & "," & asnetamtText &
-                                        ",'" & asremarks & "','SALE'," & asexcisev & "," & asdiscountrs & "," & asrscalamt & "," & asdiscountrs & "," & asI3 & "," & asTable.Rows(asI1).Item("sno") & "," & asdisrs & "," & asdisper & ")"
+                                        ",'" & asremarks & "','SALE'," & asexcisev & "," & asdiscountrs & "," & asrscalamt & "," & asrscaldisamt & "," & asI3 & "," & asTable.Rows(asI1).Item("sno") & "," & asdisrs & "," & asdisper & ")"
 
                                 asRunInsertUpdateQuery(asQueryString, asCon)
 
@@ -380,6 +380,7 @@ Partial Public Class asClsConvertOrderToSale
                 Next
                 If (asI2 > 0) Then
                     asQueryString = "update orderin set WebToSale=true where sno=" & asTable.Rows(asI1).Item("sno")
+                    asRunInsertUpdateQuery(asQueryString, asCon)
                 End If
             Next
             Dim asAdjustment As Double = 0
@@ -399,12 +400,12 @@ Partial Public Class asClsConvertOrderToSale
                     Dim ascredit1 As Double = 0
                     Dim asdebit1 As Double = 0
                     asQueryString = "Select debit from party where pcode=1"
-                    ascredit = as_GetValue(asQueryString, asCon)
-                    asQueryString = "Select credit from party where pcode=1"
                     asdebit = as_GetValue(asQueryString, asCon)
+                    asQueryString = "Select credit from party where pcode=" & asPC
+                    ascredit = as_GetValue(asQueryString, asCon)
 
-                    ascredit1 = asdebit - asNetAmt
-                    asdebit1 = asdebit1 - asNetAmt
+                    ascredit1 = ascredit
+                    asdebit1 = asdebit
 
                     asQueryString = "Update party set credit=" & ascredit1.ToString & " where pcode=" & asPC
                     asRunInsertUpdateQuery(asQueryString, asCon)
