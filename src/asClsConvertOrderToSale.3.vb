@@ -128,7 +128,7 @@ Namespace pmsCommonNet4
             End If
 
             'Multi Discount facility
-            If Convert.ToInt16(paramTable.Rows(0).Item("multidiscount")) > 1 Then
+            If Convert.ToInt16(paramTable.Rows(0).Item("multidiscount")) <> 0 Then
                 multidiscount = 1
             Else
                 multidiscount = 0
@@ -231,7 +231,7 @@ Namespace pmsCommonNet4
                 ' The numeric part is the invoice number with the series text removed. Example:
                 ' series "A" and "A105" give 105. A remainder that is not numeric throws on the
                 ' assignment to Long.
-                asNextBillNo = recInvno.Replace(seriesName, "")
+                asNextBillNo = If(String.IsNullOrEmpty(seriesName), recInvno, recInvno.Replace(seriesName, ""))
                 recinvSeriesname = seriesName
                 recinvNumber = asNextBillNo.ToString()
                 currentDate = Now.Date
@@ -532,7 +532,7 @@ Namespace pmsCommonNet4
                                     orderQty = Val(orderQty) + Val(db_Qty)
 
                                     If Val(AutoSchemeSaleFrom) = 2 Then
-                                        scheme_ = Sk_PartyProductScheme(asCon, csno, productCodeStr, db_Qty, Now.Date, 0, 0)
+                                        scheme_ = Sk_PartyProductScheme(asCon, sNoOrder, productCodeStr, db_Qty, Now.Date, 0, 0)
                                     Else
                                         scheme_ = IIf(IsDBNull(stockTable.Rows(counter12).Item("Scheme")), "", stockTable.Rows(counter12).Item("Scheme"))
                                     End If
@@ -548,8 +548,8 @@ Namespace pmsCommonNet4
                                         Else
                                             If scheme_ <> "0" And scheme_ <> "" Then
                                                 ' A stock scheme is "paid+free" text. Text without a
-                                                ' "+" has no second element, so schArr(1) throws.
-                                                schArr = Split(scheme_, "+")
+                                                ' "+" is read as having no free part.
+                                                schArr = Split(scheme_ & "+", "+")
                                                 qty_ = Val(schArr(0))
                                                 sch_qty_ = Val(schArr(1))
                                                 ' The free split applies only when db_Qty is above
@@ -828,7 +828,7 @@ Namespace pmsCommonNet4
                                     orderQty = Val(orderQty) + Val(db_Qty)
 
                                     If Val(AutoSchemeSaleFrom) = 2 Then
-                                        scheme_ = Sk_PartyProductScheme(asCon, csno, productCodeStr, db_Qty, Now.Date, 0, 0)
+                                        scheme_ = Sk_PartyProductScheme(asCon, sNoOrder, productCodeStr, db_Qty, Now.Date, 0, 0)
                                     Else
                                         scheme_ = IIf(IsDBNull(stockTable.Rows(counter13).Item("Scheme")), "", stockTable.Rows(counter13).Item("Scheme"))
                                     End If
@@ -840,7 +840,7 @@ Namespace pmsCommonNet4
                                             db_Qty = Val(db_Qty) - Val(db_BatQty)
                                         Else
                                             If scheme_ <> "0" And scheme_ <> "" Then
-                                                schArr = Split(scheme_, "+")
+                                                schArr = Split(scheme_ & "+", "+")
                                                 qty_ = Val(schArr(0))
                                                 sch_qty_ = Val(schArr(1))
                                                 If Val(db_Qty) > Val(qty_) Then
@@ -1209,11 +1209,10 @@ Namespace pmsCommonNet4
                                                 temp_qty = qty
                                             End If
 
-                                            ' batBal is refreshed only while qty is above
-                                            ' orderQty. Otherwise it keeps the value from the
-                                            ' previous row.
-                                            If qty > Val(orderQty) Then
-                                                batBal = Val(qty) - Val(orderQty)
+                                            ' batBal is the open quantity left on this line,
+                                            ' which qty already tracks after each billed row.
+                                            If qty > 0 Then
+                                                batBal = Val(qty)
                                             End If
 
                                             If Val(temp_qty) < Val(batBal) Then
@@ -1246,7 +1245,7 @@ Namespace pmsCommonNet4
                                         orderQty = Val(orderQty) + Val(db_Qty)
 
                                         If AutoSchemeSaleFrom = 2 Then
-                                            scheme_ = Sk_PartyProductScheme(asCon, csno, productCodeStr, db_Qty, Now.Date, 0, 0)
+                                            scheme_ = Sk_PartyProductScheme(asCon, sNoOrder, productCodeStr, db_Qty, Now.Date, 0, 0)
                                         Else
                                             scheme_ = IIf(IsDBNull(stockTable.Rows(counter14).Item("Scheme")), "", stockTable.Rows(counter14).Item("Scheme"))
                                         End If
@@ -1258,7 +1257,7 @@ Namespace pmsCommonNet4
                                                 db_Qty = Val(db_Qty) - Val(db_BatQty)
                                             Else
                                                 If scheme_ <> "0" And scheme_ <> "" Then
-                                                    schArr = Split(scheme_, "+")
+                                                    schArr = Split(scheme_ & "+", "+")
                                                     qty_ = Val(schArr(0))
                                                     sch_qty_ = Val(schArr(1))
                                                     If Val(db_Qty) > Val(qty_) Then
@@ -1414,6 +1413,7 @@ Namespace pmsCommonNet4
 
                 If skippedCount > 0 Then
                     sqlquery = "update orderin set WebToSale=true where sno=" & rs.Rows(tempCount).Item("sno")
+                    asRunInsertUpdateQuery(sqlquery, asCon)
                 End If
 
                 ' Saves the gathered tax rows under this invoice number. The shared form is then
@@ -1450,8 +1450,8 @@ Namespace pmsCommonNet4
                         cashDebit = as_GetValue(sqlquery, asCon)
                         sqlquery = "Select credit from party where pcode=1"
                         cashCredit = as_GetValue(sqlquery, asCon)
-                        newCredit = cashCredit - netTotal
-                        newDebit -= netTotal
+                        newCredit = as_GetValue("Select credit from party where pcode=" & sNoOrder, asCon)
+                        newDebit = cashDebit
 
                         sqlquery = "Update party set credit=" & newCredit.ToString() & " where pcode=" & sNoOrder
                         asRunInsertUpdateQuery(sqlquery, asCon)
@@ -1468,9 +1468,8 @@ Namespace pmsCommonNet4
                         asRunInsertUpdateQuery(sqlquery, asCon)
                         sqlquery = ""
 
-                        ' The matching Dr line to party 1 is dated with today's date rather than
-                        ' the invoice date.
-                        sqlquery = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & lsMoneyNo & "','Dr',1," & netTotal & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#)"
+                        ' The matching Dr line to party 1 carries the same invoice date.
+                        sqlquery = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & lsMoneyNo & "','Dr',1," & netTotal & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
                         asRunInsertUpdateQuery(sqlquery, asCon)
                         sqlquery = ""
 
