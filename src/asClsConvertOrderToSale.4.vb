@@ -85,7 +85,7 @@ Partial Public Class asClsConvertOrderToSale
             ' One invoice number is reserved per order before anything is known to be billable.
             ' Example: series "A" and "A1023" leave 1023 as the numeric part.
             asInvStr = objMainEn.pmsGenerateInvoiceNoString(asCon.ConnectionString, asCon2.ConnectionString, seriesName, asInvDate, "123456")
-            als1 = asInvStr.Replace(seriesName, "")
+            als1 = If(String.IsNullOrEmpty(seriesName), asInvStr, asInvStr.Replace(seriesName, ""))
             seriesname_v = JetText(seriesName)
             invno_v = als1.ToString
 
@@ -394,6 +394,7 @@ Partial Public Class asClsConvertOrderToSale
                                 AlreadyBilledQty = Val(AlreadyBilledQty) + Val(realQty)
 
                                 If autoSchemeSaleFrom = 2 Then
+                                    schemePartyCode = asPCode
                                     allDiscStr = Sk_PartyProductScheme(asCon, schemePartyCode, chkPno1, realQty, Now.Date, 0, 0)
                                 Else
                                     allDiscStr = IIf(IsDBNull(ssssTot.Rows(alEnter).Item("Scheme")) = True, "", ssssTot.Rows(alEnter).Item("Scheme"))
@@ -416,14 +417,14 @@ Partial Public Class asClsConvertOrderToSale
 
                                     Else
 
-                                        ' A scheme value must contain "+", or spLit(1) throws. It
+                                        ' A scheme value without "+" has no free part. It
                                         ' applies only when the billed quantity exceeds the buy
                                         ' part. Example: realQty 25 with "10+2" gives 2 whole
                                         ' blocks of 12, so 20 sale and 4 free. The leftover 1 goes
                                         ' to sale, giving 21 sale and 4 free, and the total stays
                                         ' 25.
                                         If allDiscStr <> "0" And allDiscStr <> "" Then
-                                            spLit = Split(allDiscStr, "+")
+                                            spLit = Split(allDiscStr & "+", "+")
                                             realQty2 = Val(spLit(0))
                                             realQty3 = Val(spLit(1))
 
@@ -624,11 +625,11 @@ Partial Public Class asClsConvertOrderToSale
 
                     asSql = "Select debit from party where pcode=1"
                     oldDebit = as_GetValue(asSql, asCon)
-                    asSql = "Select credit from party where pcode=1"
+                    asSql = "Select credit from party where pcode=" & asPCode
                     oldcredit = as_GetValue(asSql, asCon)
 
-                    newCredit = oldcredit - asFinalGrandTot
-                    newDebit = newDebit - asFinalGrandTot
+                    newCredit = oldcredit
+                    newDebit = oldDebit
 
                     asSql = "Update party set credit=" & newCredit.ToString & " where pcode=" & asPCode
                     asRunInsertUpdateQuery(asSql, asCon)
@@ -647,7 +648,7 @@ Partial Public Class asClsConvertOrderToSale
                     asSql = ""
 
 
-                    asSql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & moneynoV & "','Dr',1," & asFinalGrandTot & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#)"
+                    asSql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & moneynoV & "','Dr',1," & asFinalGrandTot & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
                     asRunInsertUpdateQuery(asSql, asCon)
 
                     asSql = ""
