@@ -53,7 +53,7 @@ Partial Public Class asClsConvertOrderToSale
             ' The numeric part is the invoice string with every occurrence of the series name
             ' removed. For example, "A105" in series "A" gives 105. A non-numeric remainder fails
             ' the Long conversion.
-            lInvno = invno.Replace(seriesName, "")
+            lInvno = If(String.IsNullOrEmpty(seriesName), invno, invno.Replace(seriesName, ""))
             nseriesname = seriesName
             nsno = lInvno.ToString
             Dim dt As Date
@@ -83,6 +83,7 @@ Partial Public Class asClsConvertOrderToSale
                 asPartyCode = 0
                 ' asPartyCode now holds the party code and is passed to SaleRateInclusiveRateSale.
                 asPartyCode = DefaultSaleRate
+                SchemePartyCode = DefaultSaleRate
 
                 Dim rsOrderDetail As New DataTable
                 ' CatType -1 takes every open line, 1 takes product category 0, 1 or null, and 2
@@ -150,8 +151,9 @@ Partial Public Class asClsConvertOrderToSale
                         If negativeStock = 0 Then
                             ' AND binds tighter than OR. So this returns the named unexpired
                             ' batch, plus any batch of the product that has no expiry date,
-                            ' whatever its batch number.
-                            asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And batchno='" & m & "' And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And ExpDate is Null"
+                            ' whatever its batch number, when it holds the full outstanding
+                            ' quantity.
+                            asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And batchno='" & m & "' And Quantity >= (" & Val(actQty) & ") And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate is Null"
                         Else
                             If billingMode = 1 Then
                                 If rsPara.Rows(0).Item("negativebilling") = False Then
@@ -174,7 +176,7 @@ Partial Public Class asClsConvertOrderToSale
                         If negativeStock = 0 Then
                             ' When no batch is named, batches come oldest first by entdate, and
                             ' the first one found is the one billed.
-                            asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And ExpDate is Null Order BY entdate"
+                            asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate is Null Order BY entdate"
                         Else
                             If billingMode = 1 Then
                                 If rsPara.Rows(0).Item("negativebilling") = False Then
@@ -339,13 +341,13 @@ Partial Public Class asClsConvertOrderToSale
                                         nBillQty = Val(nBillQty) - Val(NcFreequantity)
                                     Else
                                         If vscheme <> "0" And vscheme <> "" Then
-                                            ' The batch scheme is read as "buy+free", so it must
-                                            ' contain a plus sign for arrs(1) to exist. Whole
+                                            ' The batch scheme is read as "buy+free", and a plain
+                                            ' number is read as having no free part. Whole
                                             ' scheme sets are counted and any remainder goes to
                                             ' the billed side, so billed plus free still equals
                                             ' the original quantity. For example, "10+2" on 25
                                             ' gives np = 2, billed 20 + 1 = 21 and free 4.
-                                            Dim arrs As Object = Split(vscheme, "+")
+                                            Dim arrs As Object = Split(vscheme & "+", "+")
                                             Dim sch1 As Object = Val(arrs(0))
                                             Dim sch2 As Object = Val(arrs(1))
 
@@ -499,13 +501,13 @@ Partial Public Class asClsConvertOrderToSale
                     Dim NewCreditAmount As Double = 0
                     Dim NewDebitAmount As Double = 0
 
-                    asSql = "Select debit from party where pcode=1"
+                    asSql = "Select iif(credit is null,0,credit) as tot from party where pcode=" & DefaultSaleRate
                     CreditAmount = as_GetValue(asSql, asCon)
-                    asSql = "Select credit from party where pcode=1"
+                    asSql = "Select iif(debit is null,0,debit) as tot from party where pcode=1"
                     DebitAmount = as_GetValue(asSql, asCon)
 
-                    NewCreditAmount = DebitAmount - nactamt
-                    NewDebitAmount = NewDebitAmount - nactamt
+                    NewCreditAmount = CreditAmount
+                    NewDebitAmount = DebitAmount
                     asSql = "Update party set credit=" & NewCreditAmount.ToString & " where pcode=" & DefaultSaleRate
 
                     asRunInsertUpdateQuery(asSql, asCon)
@@ -526,7 +528,7 @@ Partial Public Class asClsConvertOrderToSale
 
                     asSql = ""
 
-                    asSql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & nMno & "','Dr',1," & nactamt & ",#" & Format(Date.Now.Date, "MM/dd/yyyy") & "#)"
+                    asSql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & nMno & "','Dr',1," & nactamt & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
 
                     asRunInsertUpdateQuery(asSql, asCon)
                     asSql = ""
