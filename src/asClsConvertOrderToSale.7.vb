@@ -26,7 +26,7 @@ Partial Public Class asClsConvertOrderToSale
         Else
             negBilling = 0
         End If
-        If Convert.ToInt16(rsParameter.Rows(0)("multidiscount")) > 1 Then
+        If Convert.ToInt16(rsParameter.Rows(0)("multidiscount")) <> 0 Then
             multiDiscount = 1
         Else
             multiDiscount = 0
@@ -78,7 +78,7 @@ Partial Public Class asClsConvertOrderToSale
             ' The returned string carries the series name. Stripping it leaves the numeric part,
             ' so series "A" and "A125" give 125, which must convert to Long.
             mInvNo = atrObj.pmsGenerateInvoiceNoString(asCon.ConnectionString, asCon2.ConnectionString, seriesName, asInvDate, "123456")
-            xINvNo = mInvNo.Replace(seriesName, "")
+            xINvNo = If(String.IsNullOrEmpty(seriesName), mInvNo, mInvNo.Replace(seriesName, ""))
             mseriesname = seriesName
             Dim mSeriesSql As String = Replace(mseriesname, "'", "''")
             Dim mInvNoSql As String = Replace(mInvNo, "'", "''")
@@ -339,7 +339,7 @@ Partial Public Class asClsConvertOrderToSale
                             If AutoEstSch = 2 Then
 
 
-                                mscheme = Sk_PartyProductScheme(asCon, mPartyCode, mcode1, mQty, Now.Date, 0, 0)
+                                mscheme = Sk_PartyProductScheme(asCon, mPcode, mcode1, mQty, Now.Date, 0, 0)
                             Else
                                 mscheme = IIf(IsDBNull(rsStock1.Rows(p)("Scheme")), "", rsStock1.Rows(p)("Scheme"))
                             End If
@@ -355,7 +355,7 @@ Partial Public Class asClsConvertOrderToSale
                                     ' and the leftover 1 is added to the paid quantity. The result
                                     ' is 21 paid plus 4 free, still 25.
                                     If mscheme <> "0" And mscheme <> "" Then
-                                        ssArr = Split(mscheme, "+")
+                                        ssArr = Split(mscheme & "+", "+")
 
                                         m1 = Val(ssArr(0))
                                         m2 = Val(ssArr(1))
@@ -538,11 +538,11 @@ Partial Public Class asClsConvertOrderToSale
                     aQry = "Select debit from party where pcode=1"
                     totCash = as_GetValue(aQry, asCon)
 
-                    aQry = "Select credit from party where pcode=1"
+                    aQry = "Select credit from party where pcode=" & mPcode
                     ExistCash = as_GetValue(aQry, asCon)
 
-                    newCredit = ExistCash - totAmt
-                    newDebit = newDebit - totAmt
+                    newCredit = ExistCash
+                    newDebit = totCash
 
                     '(1)update party credit
                     aQry = "Update party set credit=" & newCredit.ToString & " where pcode=" & mPcode
@@ -565,7 +565,7 @@ Partial Public Class asClsConvertOrderToSale
                     '(5)
                     aQry = ""
                     aQry = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)" _
-                            & "values('" & mnoCash & "','Dr',1," & totAmt & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#)"
+                            & "values('" & mnoCash & "','Dr',1," & totAmt & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
                     asRunInsertUpdateQuery(aQry, asCon)
 
                     '(6)
