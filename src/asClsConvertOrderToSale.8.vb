@@ -106,7 +106,7 @@ Partial Public Class asClsConvertOrderToSale
 
                 asBillingRate = TempTable.Rows(j).Item("rate")
                 asPendingQty = TempTable.Rows(j).Item("QUANTITY") - TempTable.Rows(j).Item("ReleaseQty")
-                asBatchNo = TempTable.Rows(j)("batchno").ToString
+                asBatchNo = TempTable.Rows(j)("batchno").ToString.Replace("'", "''")
                 Dim asIssuedQty As Object = 0
                 Dim asTotal As Object = 0
                 Dim asDis1 As Object = 0
@@ -282,7 +282,7 @@ Partial Public Class asClsConvertOrderToSale
 
                             Dim asClaimPer As Object
                             If asSaleFrom = 2 Then
-                                asClaimPer = Sk_PartyProductScheme(asCon, asAccountHead, asProductPno, asSaleQty, Now.Date, 0, 0)
+                                asClaimPer = Sk_PartyProductScheme(asCon, asPartyCode, asProductPno, asSaleQty, Now.Date, 0, 0)
                             Else
                                 asClaimPer = IIf(IsDBNull(asOptStock.Rows(i)("Scheme")), "", asOptStock.Rows(i)("Scheme"))
                             End If
@@ -299,7 +299,7 @@ Partial Public Class asClsConvertOrderToSale
                                         asTempArr = Split(asClaimPer, "+")
                                         Dim asTempFreeQty, asTempFreeRate As Object
                                         asTempFreeQty = Val(asTempArr(0))
-                                        asTempFreeRate = Val(asTempArr(1))
+                                        asTempFreeRate = If(UBound(asTempArr) > 0, Val(asTempArr(1)), 0)
 
                                         If Val(asSaleQty) > Val(asTempFreeQty) Then
                                             Dim mainFQty, AvgRate As Object
@@ -381,14 +381,14 @@ Partial Public Class asClsConvertOrderToSale
 
                             asQueryString = "insert into " & asSaleItemTable & " (invno,pno1,batchno,quantity,freequantity,taxper,tax," & _
                                             "rate,mrp,amount,netrate,NETAMOUNT,scheme,type,excise, discountrs,rscalamt,rscalamtdis,productpos," & _
-                                            "orderno,discount,discountper) values('" & asBillNo & "'," & tempProdpno & ",'" & tempBatchno & "'," & tempSaleQty & "," & tempFreeQty & ",'" & tempTaxPer & "'," _
+                                            "orderno,discount,discountper) values('" & asBillNo & "'," & tempProdpno & ",'" & tempBatchno.Replace("'", "''") & "'," & tempSaleQty & "," & tempFreeQty & ",'" & tempTaxPer & "'," _
                                             & tempTax & "," & tempSaleRate & "," & tempMrp & "," & asTempActualQty & "," & tempNetRate & "," & tempNetAmount & ",'" & tempScheme & "','SALE'," & tempExcise & "," & tempRsDis & "," _
                                             & tempRsCalAmt & "," & tempRsDis & "," & asLineNo & "," & asProductTable.Rows(asCount)("sno") & "," & tempDiscAmt & "," & tempDiscPer & ")"
 
 
                             asRunInsertUpdateQuery(asQueryString, asCon)
                             asTotalItems = asTotalItems + 1
-                            asStockQueryString = "UPDATE STOCK SET QUANTITY=QUANTITY- " & (tempSaleQty + tempFreeQty) & " WHERE BATCHNO='" & tempBatchno & "' AND PNO1=" & tempProdpno
+                            asStockQueryString = "UPDATE STOCK SET QUANTITY=QUANTITY- " & (tempSaleQty + tempFreeQty) & " WHERE BATCHNO='" & tempBatchno.Replace("'", "''") & "' AND PNO1=" & tempProdpno
 
 
                             asRunInsertUpdateQuery(asStockQueryString, asCon)
@@ -461,11 +461,11 @@ Partial Public Class asClsConvertOrderToSale
                     asQueryString = "Select debit from party where pcode=1"
                     tmpSaleInvDr = as_GetValue(asQueryString, asCon)
 
-                    asQueryString = "Select credit from party where pcode=1"
+                    asQueryString = "Select credit from party where pcode=" & asLastInvNo
                     tmpSaleInvCr = as_GetValue(asQueryString, asCon)
 
-                    tPay = tmpSaleInvCr - asNetAmount
-                    asDebitAmt -= asNetAmount
+                    tPay = tmpSaleInvCr
+                    asDebitAmt = tmpSaleInvDr
 
                     asQueryString = "Update party set credit=" & (tPay).ToString & " where pcode=" & asLastInvNo
                     asRunInsertUpdateQuery(asQueryString, asCon)
@@ -507,7 +507,8 @@ Partial Public Class asClsConvertOrderToSale
                 End If
 
                 Dim asAppOrderNo As String = ""
-                asAppOrderNo = IIf(IsDBNull(asProductTable.Rows(asCount).Item("apporderno")) = True, "", asProductTable.Rows(asCount).Item("apporderno"))
+                asAppOrderNo = CStr(IIf(IsDBNull(asProductTable.Rows(asCount).Item("apporderno")) = True, "", asProductTable.Rows(asCount).Item("apporderno"))).Replace("'", "''")
+                asOrderNo = asProductTable.Rows(asCount)("sno").ToString
 
                 asQueryString = ""
 
