@@ -32,8 +32,8 @@ Partial Public Class asClsConvertOrderToSale
         Dim TODAY_DATE As Date
         TODAY_DATE = Date.Today.Date
         Dim NOW_DATE As Date
-        ' Formatting to h:m:s and converting back keeps only the time of day.
-        NOW_DATE = CDate(Format(Now, "h:m:s"))
+        ' Formatting to H:m:s and converting back keeps only the time of day.
+        NOW_DATE = CDate(Format(Now, "H:m:s"))
         Dim firstname1 As String = TabelName
         Dim lastname As String = ""
         Dim fullname As String = ""
@@ -130,6 +130,7 @@ Partial Public Class asClsConvertOrderToSale
             cmd = New OleDbCommand(lastname, asCon)
             dr = cmd.ExecuteReader
         Loop
+        dr.Close()
         fullname = fullname
         ' Sno is the table name, series and number run together. It is the same key the probe loop
         ' searches for, so the next call's loop sees this number as taken and moves past it.
@@ -190,7 +191,7 @@ Partial Public Class asClsConvertOrderToSale
         " where partycode = " & LTrim(RTrim(Str(pcode))) & _
             " and prodcode=" & LTrim(RTrim(Str(pno1))) & _
             " and companycode=0" & _
-            " and (LEN(LTRIM(RTRIM(groupname)))=0 or Groupname=Null)" & _
+            " and (LEN(LTRIM(RTRIM(groupname)))=0 or Groupname Is Null)" & _
             " And FromAmt=0 And ToAmt=0 "
 
         ' Str puts a leading space before positive numbers, which is why every key in these
@@ -238,7 +239,7 @@ Partial Public Class asClsConvertOrderToSale
                 sql = "select discount.* from discount" & _
                 " where partycode = " & LTrim(RTrim(Str(pcode))) & _
                     " and companycode=" & LTrim(RTrim(Str(company))) & _
-                    " and (LEN(LTRIM(RTRIM(groupname)))=0 or Groupname=Null)" & _
+                    " and (LEN(LTRIM(RTRIM(groupname)))=0 or Groupname Is Null)" & _
                     " and prodcode=0" & _
                     " And FromAmt=0 And ToAmt=0"
 
@@ -265,7 +266,7 @@ Partial Public Class asClsConvertOrderToSale
                     "party on district.districtno = party.partydistrict where party.pcode = " & LTrim(RTrim(Str(pcode))) & ") And partycode = 0 " & _
                     " and prodcode=" & LTrim(RTrim(Str(pno1))) & _
                     " and companycode=0" & _
-                    " and (LEN(LTRIM(RTRIM(groupname)))=0 or GroupName=Null)" & _
+                    " and (LEN(LTRIM(RTRIM(groupname)))=0 or GroupName Is Null)" & _
                     " And FromAmt=0 And ToAmt=0"
 
                     TABLE_Disc1.Dispose()
@@ -319,7 +320,7 @@ Partial Public Class asClsConvertOrderToSale
                             "area on state.stateno = area.stateno) left join " & _
                             "district on area.areano = district.areano) left join " & _
                             "party on district.districtno = party.partydistrict where party.pcode = " & LTrim(RTrim(Str(pcode))) & ") And partycode = 0 and companycode=" & LTrim(RTrim(Str(company))) & _
-                            " and (LEN(LTRIM(RTRIM(groupname)))=0 or GroupName=Null) and prodcode=0" & _
+                            " and (LEN(LTRIM(RTRIM(groupname)))=0 or GroupName Is Null) and prodcode=0" & _
                             " And FromAmt=0 And ToAmt=0 "
 
                             TABLE_Disc1.Dispose()
@@ -344,7 +345,7 @@ Partial Public Class asClsConvertOrderToSale
                                 "area on state.stateno = area.stateno) left join " & _
                                 "district on area.areano = district.areano) left join " & _
                                 "party on district.districtno = party.partydistrict where party.pcode = " & LTrim(RTrim(Str(pcode))) & _
-                                ") And partycode = 0 and companycode=0 and (LEN(LTRIM(RTRIM(groupname)))=0 or groupname=null) and prodcode=0" & _
+                                ") And partycode = 0 and companycode=0 and (LEN(LTRIM(RTRIM(groupname)))=0 or groupname is null) and prodcode=0" & _
                                 " And FromAmt=0 And ToAmt=0 "
 
                                 TABLE_Disc1.Dispose()
@@ -362,7 +363,7 @@ Partial Public Class asClsConvertOrderToSale
                                 Else
 
                                     'prod
-                                    sql = "select discount.* from discount where partycode = 0 and companycode=0 and (LEN(LTRIM(RTRIM(groupname)))=0 or GroupName=Null)" & _
+                                    sql = "select discount.* from discount where partycode = 0 and companycode=0 and (LEN(LTRIM(RTRIM(groupname)))=0 or GroupName Is Null)" & _
                                     " And Statecode =0 And FromAmt=0 And ToAmt=0 and prodcode =" & LTrim(RTrim(Str(pno1)))
 
                                     TABLE_Disc1.Dispose()
@@ -399,7 +400,7 @@ Partial Public Class asClsConvertOrderToSale
                                             'Comp
                                             sql = "select discount.* from discount" & _
                                             " where partycode = 0 and companycode =" & LTrim(RTrim(Str(company))) & " and prodcode=0" & _
-                                            " and (LEN(LTRIM(RTRIM(groupname)))=0 or GroupName=Null)" & _
+                                            " and (LEN(LTRIM(RTRIM(groupname)))=0 or GroupName Is Null)" & _
                                             " And Statecode =0 And FromAmt=0 And ToAmt=0"
 
                                             TABLE_Disc1.Dispose()
@@ -420,7 +421,7 @@ Partial Public Class asClsConvertOrderToSale
                                                 ' a party's blanket rule.
                                                 sql = "select discount.* from discount" & _
                                                 " where partycode =" & LTrim(RTrim(Str(pcode))) & " and companycode =0 and prodcode=0" & _
-                                                " and (LEN(LTRIM(RTRIM(groupname)))=0 or GroupName=Null)" & _
+                                                " and (LEN(LTRIM(RTRIM(groupname)))=0 or GroupName Is Null)" & _
                                                 " And Statecode =0 And FromAmt=0 And ToAmt=0 "
 
                                                 TABLE_Disc1.Dispose()
@@ -437,7 +438,7 @@ Partial Public Class asClsConvertOrderToSale
                                                     disamt = TABLE_Disc1.Rows(0)("disamt")
                                                 Else
                                                     sql = "select discount.* from discount where partycode=0 and companycode=0 and prodcode=0" & _
-                                                    " and (LEN(LTRIM(RTRIM(groupname)))=0 or Groupname=Null)" & _
+                                                    " and (LEN(LTRIM(RTRIM(groupname)))=0 or Groupname Is Null)" & _
                                                     " And Statecode =0 And FromAmt=0 And ToAmt=0 "
                                                     TABLE_Disc1.Dispose()
                                                     TABLE_Disc1.Clear()
