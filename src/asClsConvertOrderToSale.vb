@@ -33,7 +33,10 @@ Partial Public Class asClsConvertOrderToSale
         ' Product position is matched too, so repeated lines of one product and batch each get
         ' their own godown.
         asQr = "update saledetail set godownname='" & asGodownForQuery & "' where invno='" & asInvNoForQuery & "' and pno1=" & asProductCode & " and batchno='" & asBatchNoForQuery & "' and productpos=" & asProductPos
+        Err.Clear()
         asRunInsertUpdateQuery(asQr, asCon)
+        ' Stock stays untouched when the sale line could not be written.
+        If Err.Number <> 0 Then Exit Sub
 
         ' Stock is taken from the same godown just written to the sale line.
         asQr = "update stockgodown set quantity=quantity" & "-" & asQuantity & " where pno1=" & asProductCode & " and batchno='" & asBatchNoForQuery & "' and godownname='" & asGodownForQuery & "'"
