@@ -52,9 +52,7 @@ Partial Public Class asMakeEMI
         Dim tTotal = 0.0
         tTotal = Val(TxtLoanAmt.Text) * Val(txtInterest.Text) / 100 + Val(TxtLoanAmt.Text)
 
-        tmpOpen = Format(Val(TxtLoanAmt.Text) * Val(txtInterest.Text) / 100 / Val(TxtEmiNo.Text), "#######0.00####")
-
-        tOpen = tmpOpen
+        tOpen = Format(Val(TxtLoanAmt.Text) * Val(txtInterest.Text) / 100 / Val(TxtEmiNo.Text), "#######0.00####")
 
         Dim tOpenValue = 0.0
         tOpenValue = Format(Val(TxtEmiAmtGen.Text) - tOpen, "#######0")
@@ -98,7 +96,7 @@ Partial Public Class asMakeEMI
             Dg.Item(2, RowIndex).Value = Format(Val(TxtEmiAmtGen.Text), "#######0")
 
             If tOpen = 0 Then
-                tOpen = Format(tNewOpen, "#######0")
+                tOpen = Format(tProductionQty, "#######0")
             Else
                 tOpen = Format(tOpen, "#######0")
             End If
@@ -117,7 +115,7 @@ Partial Public Class asMakeEMI
             tAmt = tAmt + Val(tOpenValue)
 
             If tBalValue = 0 Then
-                tBalValue = Format(tProductionQty, "#######0")
+                tBalValue = Format(tNewOpen, "#######0")
             Else
                 tBalValue = Format(tBalValue, "#######0")
             End If
@@ -272,7 +270,7 @@ Partial Public Class asMakeEMI
             Dg.Item(2, RowIndex).Value = Format(Val(TxtEmiAmtGen.Text), "#######0")
 
             If tOpen = 0 Then
-                tOpen = Format(tClose, "#######0")
+                tOpen = Format(tProductionQty, "#######0")
             Else
                 tOpen = Format(tOpen, "#######0")
             End If
@@ -281,18 +279,18 @@ Partial Public Class asMakeEMI
             tInterestValue = tInterestValue + tOpen
 
             If tTotal = 0 Then
-                tTotal = Format(tNewOpen, "#######0")
+                tTotal = Format(tClose, "#######0")
             Else
                 tTotal = Format(tTotal, "#######0")
             End If
 
             Dg.Item(4, RowIndex).Value = Format(Val(tTotal), "#######0")
 
-            tEMIAmount = tEMIAmount + Val(tTotal)
+            tEMIAmount = tEMIAmount + Val(TxtEmiAmtGen.Text)
 
 
             If tOpenValue = 0 Then
-                tOpenValue = Format(tProductionQty, "#######0")
+                tOpenValue = Format(tNewOpen, "#######0")
             Else
                 tOpenValue = Format(tOpenValue, "#######0")
             End If
@@ -303,7 +301,7 @@ Partial Public Class asMakeEMI
                 Dg.Item(5, RowIndex).Value = Format(Val(tOpenValue), "#######0")
             End If
 
-            tAmt = tAmt + Val(TxtEmiAmtGen.Text)
+            tAmt = tAmt + Val(tTotal)
             tNewOpen = Format(Val(tOpenValue), "#######0")
 
             tProductionQty = Format(Val(tNewOpen * Val(tmpOpen) / 100), "#######0")
@@ -351,7 +349,7 @@ Partial Public Class asMakeEMI
         Next
 
         lblInterest.Text = Format(tOpenInterest, "#######0.00")
-        ' tEMIAmount here is summed from the principal column, not the installment column.
+        ' tEMIAmount here is summed from the entered installment amount.
         lblEMIAmount.Text = Format(tEMIAmount, "#######0.00")
 
         RowIndex = Dg.RowCount.ToString
@@ -428,8 +426,8 @@ Partial Public Class asMakeEMI
 
             Dg.Item(2, RowIndex).Value = Format(tmpTotal, "#######0")
 
-            ' A running balance of 0 is read as the first row. Negative balances are shown as 0.
-            If tIn = 0 Then
+            ' The first row starts from the loan amount. Negative balances are shown as 0.
+            If N = 1 Then
                 Dg.Item(5, RowIndex).Value = Format(Val(TxtLoanAmt.Text) - tClose, "########0.00")
                 tIn = Val(TxtLoanAmt.Text) - tClose
             Else
@@ -554,11 +552,11 @@ Partial Public Class asMakeEMI
             tOpenBalance = tOpenBalance + Val(Dg.Item(4, int1).Value)
         Next
 
-        If tOpenEmiAmount < tValue Then
+        If Dg.RowCount > 0 AndAlso tOpenEmiAmount < tValue Then
             Dim tDiffAmt As Int32 = tValue - tOpenEmiAmount
             Dg.Item(2, Dg.RowCount - 1).Value = Val(Dg.Item(2, Dg.RowCount - 1).Value) + tDiffAmt
             Dg.Item(3, Dg.RowCount - 1).Value = Val(Dg.Item(3, Dg.RowCount - 1).Value) + tDiffAmt
-        ElseIf tOpenEmiAmount > tValue Then
+        ElseIf Dg.RowCount > 0 AndAlso tOpenEmiAmount > tValue Then
             Dim tDiffAmt As Int32 = tOpenEmiAmount - tValue
             Dg.Item(2, Dg.RowCount - 1).Value = Val(Dg.Item(2, Dg.RowCount - 1).Value) - tDiffAmt
             Dg.Item(3, Dg.RowCount - 1).Value = Val(Dg.Item(3, Dg.RowCount - 1).Value) - tDiffAmt
