@@ -46,8 +46,8 @@ Partial Public Class asMakeEMI
                 End If
 
                 ' The party's own phone is written first, but the sale's phone (aliased Mob) is
-                ' checked next and always overwrites it. When the sale phone is null or empty, the
-                ' field ends up empty even if the party phone was filled.
+                ' checked next and overwrites it when filled. When the sale phone is null or empty,
+                ' the party phone is kept.
                 If IsDBNull(asTable.Rows(0).Item("phone1")) = False Then
                     txtMobile.Text = asTable.Rows(0).Item("phone1")
                 End If
@@ -56,10 +56,10 @@ Partial Public Class asMakeEMI
                     If asTable.Rows(0).Item("mob") <> "" Then
                         txtMobile.Text = asTable.Rows(0).Item("mob")
                     Else
-                        txtMobile.Text = ""
+                        txtMobile.Text = asTable.Rows(0).Item("phone1").ToString
                     End If
                 Else
-                    txtMobile.Text = ""
+                    txtMobile.Text = asTable.Rows(0).Item("phone1").ToString
                 End If
             End If
 
@@ -211,8 +211,8 @@ Partial Public Class asMakeEMI
             Dim asTAB2 As New DataTable
             asTAB2 = KE_as_TableDataListInDataTable([cStr], asCon)
             If asTAB2.Rows.Count > 0 Then
-                asMsgtext = asMsgtext.Replace("<COMPNAMEBIG>", asTAB2.Rows(0).Item("NAME"))
-                asMsgtext = asMsgtext.Replace("<COMPANYNAME>", asTAB2.Rows(0).Item("SHORTNAME"))
+                asMsgtext = asMsgtext.Replace("<COMPNAMEBIG>", asTAB2.Rows(0).Item("NAME").ToString)
+                asMsgtext = asMsgtext.Replace("<COMPANYNAME>", asTAB2.Rows(0).Item("SHORTNAME").ToString)
             End If
         End If
 
