@@ -32,6 +32,7 @@ Public Class clsClientInformation
     ''' exception is logged.
     ''' </summary>
     Private Sub bg_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bg.DoWork
+        Dim cnLocal As New OleDb.OleDbConnection
         Try
             If bg.CancellationPending Then
                 e.Cancel = True
@@ -40,7 +41,6 @@ Public Class clsClientInformation
                 End If
             Else
                 Dim asSQL As String = ""
-                Dim cnLocal As New OleDb.OleDbConnection
                 cnLocal.ConnectionString = asConnectionString
                 cnLocal.Open()
                 Dim dtPMSParameter2 As New DataTable
@@ -95,6 +95,7 @@ Public Class clsClientInformation
             s.Write(Format(Now, "dd/MM/yyyy hh:mm:ss tt") & ":  " & "01. " & ex.Message)
             s.WriteLine()
             s.Close()
+            cnLocal.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -171,6 +172,7 @@ Public Class clsClientInformation
     ''' Same as bg_DoWork, but totals the purchase table by sdate and logs failures as 04.
     ''' </summary>
     Private Sub bg2_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles bg2.DoWork
+        Dim cnLocal As New OleDb.OleDbConnection
         Try
             If bg2.CancellationPending Then
                 e.Cancel = True
@@ -179,7 +181,6 @@ Public Class clsClientInformation
                 End If
             Else
                 Dim asSQL As String = ""
-                Dim cnLocal As New OleDb.OleDbConnection
                 cnLocal.ConnectionString = asConnectionString2
                 cnLocal.Open()
                 Dim dtPMSParameter2 As New DataTable
@@ -224,6 +225,7 @@ Public Class clsClientInformation
             s.Write(Format(Now, "dd/MM/yyyy hh:mm:ss tt") & ":  " & "04." & ex.Message)
             s.WriteLine()
             s.Close()
+            cnLocal.Dispose()
         End Try
     End Sub
     Public Sub asShowFinYearPurchaseGraph(ByVal ConnectionString, ByVal ChartObj)
