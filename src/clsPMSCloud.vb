@@ -33,7 +33,7 @@ Public Class clsPMSCloud
                 Dim BytesBuffer As Byte() = New Byte(4095) {}
                 IntReadFile = wr.GetResponseStream().Read(BytesBuffer, 0, 4096)
                 DataTotal += IntReadFile
-                Dim DataTotalP As Int64 = (DataTotal * 100L) / nFileLen
+                Dim DataTotalP As Int64 = If(nFileLen > 0, (DataTotal * 100L) / nFileLen, 0)
                 obj.Text = DataTotalP & "% downloaded..."
                 Application.DoEvents()
                 If IntReadFile = 0 Then
@@ -57,6 +57,9 @@ Public Class clsPMSCloud
         Catch err As Exception
 
             strReturn = "FAIL"
+        Finally
+            If fs IsNot Nothing Then fs.Close()
+            If wr IsNot Nothing Then wr.Close()
         End Try
 
         Return strReturn
@@ -66,8 +69,9 @@ Public Class clsPMSCloud
         Dim extractLocation = asLocationWhereFileWillBeExtract
 
         Dim strReturn As Boolean
+        Dim zip As ZipFile = Nothing
         Try
-            Dim zip As ZipFile = Ionic.Zip.ZipFile.Read(zipToExtract)
+            zip = Ionic.Zip.ZipFile.Read(zipToExtract)
             Dim baseFolder As String = Path.GetFullPath(If(String.IsNullOrEmpty(extractLocation), ".", extractLocation))
             If Not baseFolder.EndsWith(Path.DirectorySeparatorChar.ToString()) Then
                 baseFolder &= Path.DirectorySeparatorChar
@@ -85,6 +89,8 @@ Public Class clsPMSCloud
             strReturn = True
         Catch ex As Exception
             strReturn = False
+        Finally
+            If zip IsNot Nothing Then zip.Dispose()
         End Try
         Return strReturn
 
