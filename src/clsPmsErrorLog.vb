@@ -9,7 +9,7 @@ Public Class clsPmsErrorLog
             Dim sbStack As String = ""
             Dim stackFrames As StackFrame() = aa.GetFrames()
             For Each stack As StackFrame In stackFrames
-                sbStack = stack.GetMethod().Name & vbCrLf
+                sbStack &= stack.GetMethod().Name & vbCrLf
             Next
             My.Computer.FileSystem.WriteAllText(Application.StartupPath & "\OPERATION\errorlog\" & fileName & ".txt",
                                        "LN: -" & LN & "" & err.Number.ToString & " -Run Time Ex:(" & err.Description & ")" & " Fun:" & sbStack & vbCrLf,
