@@ -11,14 +11,14 @@ Public Class clsZip
         Try
 
 
-            Dim zip As Ionic.Zip.ZipFile = New Ionic.Zip.ZipFile()
+            Using zip As Ionic.Zip.ZipFile = New Ionic.Zip.ZipFile()
 
             ' The folder argument reduces to an empty string, so the file is stored at the archive
             ' root without its source path.
             zip.AddFile(asSoruceFile, "..\...\".ToString.Replace("..\...\", Nothing))
 
             zip.Save(asZipFileName)
-            zip.Dispose()
+            End Using
             Return True
         Catch ex As Exception
             Return False
