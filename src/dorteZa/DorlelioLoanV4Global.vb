@@ -19,7 +19,7 @@ Module PmsLoanV4Global
             Dim Atex, TXX, scm As String
             COL = Tgt.Col
             For ROW = 1 To Tgt.Rows - 1
-                Rw = TX.Trim.Length
+                Rw = TX.Length
                 Atex = Tgt.get_TextMatrix(ROW, COL)
                 TXX = TX
                 scm = Left(Atex, Rw)
@@ -260,7 +260,7 @@ Module PmsLoanV4Global
             dtsn = Rst.Fields("Date").Name
             If dtsn.ToString.Trim <> "" Then
                 Rst.Fields("Date").Value = Format(Today, "dd/MM/yyyy")
-                Rst.Fields("Time").Value = Format(TimeOfDay, "hh:mm:ss AM/PM")
+                Rst.Fields("Time").Value = Format(TimeOfDay, "hh:mm:ss tt")
             End If
             If SK_StrSnoExist(NewSno, "Sno", "XXX", P_Cnn) = False Then
                 On Error GoTo L1
@@ -322,7 +322,7 @@ START:  If Val(Flg) = 0 Then
             dtsn = Rst.Fields("Date").Name
             If dtsn.ToString.Trim <> "" Then
                 Rst.Fields("Date").Value = Format(Today, "dd/MM/yyyy")
-                Rst.Fields("Time").Value = Format(TimeOfDay, "hh:mm:ss AM/PM")
+                Rst.Fields("Time").Value = Format(TimeOfDay, "hh:mm:ss tt")
             End If
             If SK_StrSnoExist(NewSno, "Sno", "XXX", P_Cnn) = False Then
                 On Error GoTo L1
@@ -391,7 +391,7 @@ L1:     If Err.Number = Val("-2147217887") Then
                 dtsn = Rst.Fields("Date").Name
                 If dtsn.ToString.Trim <> "" Then
                     Rst.Fields("Date").Value = Format(Today, "dd/MM/yyyy")
-                    Rst.Fields("Time").Value = Format(TimeOfDay, "hh:mm:ss AM/PM")
+                    Rst.Fields("Time").Value = Format(TimeOfDay, "hh:mm:ss tt")
                 End If
                 If SK_StrSnoExist(NewSno, "Sno", "XXX", P_Cnn) = False Then
                     On Error GoTo L1
@@ -415,8 +415,12 @@ L1:     If Err.Number = Val("-2147217887") Then
                 GoTo START
             End If
         Else
-            Resume Next
+            Resume L2
         End If
+        Exit Function
+L2:     On Error Resume Next
+        Rst.CancelUpdate()
+        If Rst IsNot Nothing Then Rst.Close()
     End Function
     Public Function JK_RightsKeyValidate(ByRef P_Frm As Form, ByRef KeyCode As Object, Optional ByRef P_LastModify As Boolean = False, Optional ByRef Rk_right As String = "")
         On Error Resume Next
@@ -504,7 +508,7 @@ L1:     If Err.Number = Val("-2147217887") Then
                 Sqlstr = "Select Top 10 [" & Fd1 & "] From " & Tbl & " Where [" & Fd1 & "] < (" & Val(Cvalue) & ") Order By [" & Fd1 & "] DESC"
                 Rst.Open(Sqlstr, P_Cnn, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockUnspecified)
             End If
-            If Rst.BOF Then GoTo L0
+            If Rst.BOF Then Rst.Close() : GoTo L0
             If KeyCode = Keys.PageUp Then Rst.MoveLast()
 
             If DFd.Trim <> "" Then
@@ -539,7 +543,7 @@ L1:     If Err.Number = Val("-2147217887") Then
                 Rst.Open(Sqlstr, P_Cnn, ADODB.CursorTypeEnum.adOpenStatic, ADODB.LockTypeEnum.adLockUnspecified)
             End If
 
-            If Rst.BOF Then GoTo L0
+            If Rst.BOF Then Rst.Close() : GoTo L0
             If KeyCode = Keys.PageDown Then Rst.MoveLast()
             If DFd.Trim <> "" Then
                 If JK_DateWiseRights(LoginOperator, Tbl, DFd, Rst.Fields(DFd).Value, P_Nbox.FindForm, P_Cnn) = True Then
@@ -584,9 +588,8 @@ L1:     If Err.Number = Val("-2147217887") Then
             End If
 
         End If
-        JK_PrevMultiIntSno = KeyCode
+L0:     JK_PrevMultiIntSno = KeyCode
         Cursor.Current = Cursors.Default
-L0:
     End Function
     Public Function Sk_SelWndMasterCreation(ByVal P_Tgt As AxMSHierarchicalFlexGridLib.AxMSHFlexGrid) As Integer
 
@@ -614,6 +617,7 @@ L0:
             If Rst.EOF = False Then
                 P_Tgt.Recordset = Rst
             End If
+            Rst.Close()
             For cols = 0 To P_Tgt.Cols - 1
                 P_Tgt.Col = cols
                 P_Tgt.set_TextMatrix(0, cols, arColT(cols))
@@ -706,6 +710,7 @@ L0:
                     P_Tbox.Text = Rec_SRec.Fields(0).Value
                     P_Nbox.Text = Rec_SRec.Fields(1).Value
                     SK_Strvalidate = True
+                    Rec_SRec.Close()
                     Exit Function
                 Else
                     Rec_SRec.Close()
@@ -720,6 +725,7 @@ L0:
                 P_Tbox.Text = Rec_SRec.Fields(0).Value
                 P_Nbox.Text = Rec_SRec.Fields(1).Value
                 SK_Strvalidate = True
+                Rec_SRec.Close()
             Else
                 Rec_SRec.Close()
                 TmpCount = 0
@@ -730,6 +736,7 @@ L0:
                         P_Tbox.Text = Rec_SRec.Fields(0).Value
                         P_Nbox.Text = Rec_SRec.Fields(1).Value
                         SK_Strvalidate = True
+                        Rec_SRec.Close()
                     Else
                         Rec_SRec.Close()
                     End If
@@ -1090,6 +1097,7 @@ L1:     If Err.Number = "-2147217887" Then
             Nn = 1
         End If
 
+        Dtr.Close()
         Dim L As String = Nn
 
         Dim dta As DataTable
