@@ -33,7 +33,7 @@ Partial Public Class asClsConvertOrderToSale
             negativebillin = 0
         End If
 
-        If Convert.ToInt16(asSelectParameter_dt.Rows(0).Item("multidiscount")) > 1 Then
+        If Convert.ToInt16(asSelectParameter_dt.Rows(0).Item("multidiscount")) <> 0 Then
             MultiDiscFlag = 1
         Else
             MultiDiscFlag = 0
@@ -92,7 +92,7 @@ Partial Public Class asClsConvertOrderToSale
             asinv_no = asMain.pmsGenerateInvoiceNoString(asCon.ConnectionString, asCon2.ConnectionString, seriesName, CStr(asInvDate), "123456")
             ' The text left after removing the series name must be numeric, because it is stored
             ' in a Long. Example: series "A" and "A105" give 105.
-            Manulinvoiceno = asinv_no.Replace(seriesName, "")
+            Manulinvoiceno = Replace(asinv_no, seriesName, "")
             invSeries = Replace(seriesName, "'", "''")
             Dim asinvNoSql As String = Replace(asinv_no, "'", "''")
             invNo = Manulinvoiceno.ToString
@@ -352,7 +352,7 @@ Partial Public Class asClsConvertOrderToSale
                             Qty = Val(Qty) + Val(Temp1)
 
                             If AutoScheme = 2 Then
-                                Sce = Sk_PartyProductScheme(asCon, Sc, Parray, Temp1, Now.Date, 0, 0)
+                                Sce = Sk_PartyProductScheme(asCon, allPartyCode, Parray, Temp1, Now.Date, 0, 0)
                             Else
                                 Sce = IIf(IsDBNull(asProdSale_dt.Rows(i0).Item("Scheme")), "", asProdSale_dt.Rows(i0).Item("Scheme"))
                             End If
@@ -365,9 +365,9 @@ Partial Public Class asClsConvertOrderToSale
                                 Else
                                     If Sce <> "0" And Sce <> "" Then
 
-                                        ' Sce must have the form "paid+free", because TotResc(1)
-                                        ' is read.
-                                        TotResc = Split(Sce, "+")
+                                        ' Sce has the form "paid+free"; without "+" it has no
+                                        ' free part.
+                                        TotResc = Split(Sce & "+", "+")
                                         sctot = Val(TotResc(0))
                                         Ex = Val(TotResc(1))
 
@@ -522,11 +522,11 @@ Partial Public Class asClsConvertOrderToSale
                     Strsql = "Select debit from party where pcode=1"
                     OpngDb = as_GetValue(Strsql, asCon)
 
-                    Strsql = "Select credit from party where pcode=1"
+                    Strsql = "Select credit from party where pcode=" & allPartyCode
                     OpngCr = as_GetValue(Strsql, asCon)
 
-                    UpdatedCr = OpngCr - TOtAmt
-                    UpdatedDb = UpdatedDb - TOtAmt
+                    UpdatedCr = OpngCr
+                    UpdatedDb = OpngDb
 
                     Strsql = "Update party set credit=" & UpdatedCr.ToString & " where pcode=" & allPartyCode
                     asRunInsertUpdateQuery(Strsql, asCon)
@@ -544,7 +544,7 @@ Partial Public Class asClsConvertOrderToSale
                     asRunInsertUpdateQuery(Strsql, asCon)
 
                     Strsql = ""
-                    Strsql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & msno & "','Dr',1," & TOtAmt & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#)"
+                    Strsql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & msno & "','Dr',1," & TOtAmt & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
                     asRunInsertUpdateQuery(Strsql, asCon)
 
                     Strsql = ""
