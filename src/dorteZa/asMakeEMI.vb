@@ -139,14 +139,14 @@ Partial Public Class asMakeEMI
 
         Dim Dbl_Difference As Double = 0
 
-        ' The correction reads the last two rows, so at least two instalments are needed. With one
-        ' row the row index falls below zero and the grid throws. If the last instalment already
-        ' equals the one before and the instalments already sum to the target, the rows are left
-        ' as built.
-        If Val(Dg.Item(2, Dg.RowCount - 1).Value) = Dg.Item(2, Dg.RowCount - 2).Value And DBL_TOTAL_PRN_TILL_NOW = Int_Rounded_emi_prn_adj Then
+        ' The comparison reads the last two rows, so it is made only with at least two instalments.
+        ' With one row the correction below works on that row; with none nothing is corrected.
+        ' If the last instalment already equals the one before and the instalments already sum
+        ' to the target, the rows are left as built.
+        If Dg.RowCount >= 2 AndAlso Val(Dg.Item(2, Dg.RowCount - 1).Value) = Dg.Item(2, Dg.RowCount - 2).Value And DBL_TOTAL_PRN_TILL_NOW = Int_Rounded_emi_prn_adj Then
             Dg.Item(2, Dg.RowCount - 1).Value = Dg.Item(2, Dg.RowCount - 2).Value
             Dg.Item(3, Dg.RowCount - 1).Value = Dg.Item(3, Dg.RowCount - 2).Value
-        Else
+        ElseIf Dg.RowCount > 0 Then
 
             ' Rounding the sums to cents first keeps floating residue in the last binary digits
             ' from producing a tiny extra adjustment.
