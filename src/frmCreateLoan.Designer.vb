@@ -648,7 +648,7 @@ Partial Class frmCreateLoan
         Me.rbCash.Size = New System.Drawing.Size(56, 20)
         Me.rbCash.TabIndex = 0
         Me.rbCash.TabStop = True
-        Me.rbCash.Text = "&Cash"
+        Me.rbCash.Text = "Cas&h"
         Me.ToolTip1.SetToolTip(Me.rbCash, "Please Select to Monthly")
         Me.rbCash.UseVisualStyleBackColor = False
         '
@@ -798,7 +798,7 @@ Partial Class frmCreateLoan
         Me.rblumpsum.AutoSize = True
         Me.rblumpsum.BackColor = System.Drawing.Color.White
         Me.rblumpsum.Font = New System.Drawing.Font("Arial", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.rblumpsum.Location = New System.Drawing.Point(324, 350)
+        Me.rblumpsum.Location = New System.Drawing.Point(181, 3)
         Me.rblumpsum.Name = "rblumpsum"
         Me.rblumpsum.Size = New System.Drawing.Size(116, 20)
         Me.rblumpsum.TabIndex = 15
@@ -899,6 +899,7 @@ Partial Class frmCreateLoan
         '
         'Panel2
         '
+        Me.Panel2.Controls.Add(Me.rblumpsum)
         Me.Panel2.Controls.Add(Me.rdpercentage)
         Me.Panel2.Controls.Add(Me.rdamount)
         Me.Panel2.Location = New System.Drawing.Point(143, 348)
@@ -1069,7 +1070,6 @@ Partial Class frmCreateLoan
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
         Me.BackColor = System.Drawing.Color.White
         Me.ClientSize = New System.Drawing.Size(513, 651)
-        Me.Controls.Add(Me.rblumpsum)
         Me.Controls.Add(Me.txtNoofdayspanalty)
         Me.Controls.Add(Me.Label33)
         Me.Controls.Add(Me.Label32)
