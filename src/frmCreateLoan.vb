@@ -181,7 +181,7 @@ Partial Public Class frmCreateLoan
 
         If Asc(e.KeyChar) = 13 Then
             Sk_FrmSelection = New Sk_FrmSelectionJK
-            If Me.TxtPartyName.Text.Trim = "" Or Not SK_Strvalidate(Me.TxtSalesMan, Me.TextBox2, "Pcode", "pname", "[Party]", G_con, "") Then
+            If Me.TxtSalesMan.Text.Trim = "" Or Not SK_Strvalidate(Me.TxtSalesMan, Me.TextBox2, "Pcode", "pname", "[Party]", G_con, "") Then
 
                 ' TextBox2 is the hidden target for the chosen salesperson; the list holds
                 ' accounttype 30 parties.
@@ -640,18 +640,22 @@ Partial Public Class frmCreateLoan
                     ' The id is read before clearLoanForm runs, so the user log records the loan
                     ' that was removed.
                     Dim user As String = Me.TxtLoanId.Text.Trim
+                    Err.Clear()
                     ' Journal detail rows go first, then their JOURNAL headers, then the loan row,
                     ' so no detail rows are left pointing at a removed journal. The first two
                     ' comma-separated entries of lblJrNo are taken as the journal numbers. Single
                     ' quotes are doubled to keep each value inside its SQL literal.
                     str = "delete from JOURNALDETAIL where mno in ('" & arr(0).Replace("'", "''") & "','" & arr(1).Replace("'", "''") & "')"
                     G_con.Execute(str)
+                    If Err.Number <> 0 Then MessageBox.Show("Loan Not Deleted. " & Err.Description) : Exit Sub
                     str = "delete from JOURNAL where mno in ('" & arr(0).Replace("'", "''") & "','" & arr(1).Replace("'", "''") & "')"
                     G_con.Execute(str)
+                    If Err.Number <> 0 Then MessageBox.Show("Loan Not Deleted. " & Err.Description) : Exit Sub
                     ' Val reads only leading digits, so a non-numeric id gives 0.
                     str = "delete from loanAllotment where loanid=" & Val(Me.TxtLoanId.Text.Trim)
 
                     G_con.Execute(str)
+                    If Err.Number <> 0 Then MessageBox.Show("Loan Not Deleted. " & Err.Description) : Exit Sub
                     Call Common.WriteUserlog("Generate Loan Delete", user, "ACCOUNTS", "", "", "", "", "", Nothing, 3, 0, lblConStr.Text.Trim)
                     MessageBox.Show("Loan Deleted Successfully.")
                     Call clearLoanForm(Me)
@@ -720,7 +724,7 @@ Partial Public Class frmCreateLoan
     Private Sub cmdpenalty_LostFocus(sender As Object, e As EventArgs) Handles cmdpenalty.LostFocus
         On Error Resume Next
 
-        Me.CmdInterest.DroppedDown = False
+        Me.cmdpenalty.DroppedDown = False
     End Sub
 
     Private Sub TxtLoanAmt_TextChanged(sender As Object, e As EventArgs) Handles TxtLoanAmt.TextChanged
