@@ -42,7 +42,7 @@ Public Class frmLoanCloser
             lblloanamout.Text = Format(Val(dtab.Rows(0).Item("LoanAmount")), "########0.00")
             Lblinterest.Text = dtab.Rows(0).Item("InterestType")
             Lbltype.Text = dtab.Rows(0).Item("LoanType")
-            Lblsalesperson.Text = dtab.Rows(0).Item("Salesman")
+            Lblsalesperson.Text = dtab.Rows(0).Item("Salesman").ToString
             lbldocument.Text = dtab.Rows(0).Item("Documents")
             ' Address, phone and district come through left joins, so they can be DBNull and are
             ' checked before use.
@@ -91,6 +91,7 @@ Public Class frmLoanCloser
         ' Placeholders are bound by position, so the four parameters below must be added in this
         ' column order.
         cmdtext = "INSERT INTO LoanCloser (CloseID,DocumentRemarks,Remarks,CloseDate) Values(?,?,?,?)"
+        On Error GoTo 0
         daptr = New OleDb.OleDbDataAdapter(cmdtext, lblConStr.Text.ToString.Trim)
         daptr.SelectCommand.Parameters.AddWithValue("@CloseID", Val(txtloanidcloser.Text))
         daptr.SelectCommand.Parameters.AddWithValue("@DocumentRemarks", txtdocumentRelatedRemarks.Text.Trim)
@@ -103,8 +104,8 @@ Public Class frmLoanCloser
         daptr.SelectCommand.Parameters.AddWithValue("@LoanID", Val(txtloanidcloser.Text))
         daptr.Fill(dtab)
         daptr.Dispose()
-        ' Under On Error Resume Next, this log call still runs if the insert above raised an
-        ' error.
+        ' An error from the insert above is passed to the caller, so this log call runs only
+        ' after a successful insert.
         Common.WriteUserlog("Loan Closer Entry", strloanno, "ACCOUNTS", "", "", "", "", "", Nothing, 1, 0, lblConStr.Text.Trim)
 
     End Sub
@@ -115,10 +116,16 @@ Public Class frmLoanCloser
 
     Private Sub btncloseLoan_Click(sender As Object, e As EventArgs) Handles btncloseLoan.Click
         On Error Resume Next
+        If txtloanidcloser.Text = "" Or lbldate.Text = "" Then
+            MsgBox("Please Find The Loan ID ???", MsgBoxStyle.Information)
+            txtloanidcloser.Focus()
+            Exit Sub
+        End If
         Dim result As MsgBoxResult = MsgBox("Are You Sure To Close Loan" + vbCr + "Loan Closing..", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "Close Loan")
         If result = MsgBoxResult.Yes Then
-            ' The print prompt follows whether or not the insert ran.
+            ' The print prompt is skipped if the insert raised an error.
             Call Sk_DocumentRelatedRemarks()
+            If Err.Number <> 0 Then MsgBox(Err.Description) : Exit Sub
             result = MsgBox("Print ???" + vbCr + "Are You Sure ?", MsgBoxStyle.YesNo + MsgBoxStyle.Question, "Close Loan")
             If result = MsgBoxResult.Yes Then
                 WindowsPrintingCustomDLL("LOANCLOSER", Val(txtloanidcloser.Text), "", 0, 0, 0, "", "", lblConStr.Text.Trim)
