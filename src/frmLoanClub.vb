@@ -26,9 +26,8 @@ Partial Public Class frmLoanClub
         End Try
     End Sub
     Private Sub btnfind_Click(sender As Object, e As EventArgs) Handles btnfind.Click
-        ' Any failing step, including the queries, is passed over. A failure here leaves the grid
-        ' partly filled or empty with no message.
-        On Error Resume Next
+        ' Any failing step, including the queries, clears the grid and shows the error message.
+        On Error GoTo FindFailed
         ' The data source is dropped before Rows.Clear because clearing the rows of a data-bound
         ' DataGridView throws.
         dg.DataSource = Nothing
@@ -92,6 +91,10 @@ Partial Public Class frmLoanClub
                 dg.Rows(RowIndex).Cells(4).Value = Format(Val(row("dramount")) - Val(row("paid").ToString()), "#######0.00")
             Next
         End If
+        Exit Sub
+FindFailed:
+        dg.Rows.Clear()
+        MsgBox(Err.Description)
     End Sub
     Private Sub TxtRemarks_TextChanged(sender As Object, e As EventArgs) Handles TxtRemarks.TextChanged
 
@@ -154,15 +157,18 @@ Partial Public Class frmLoanClub
                             "1111111",
                             1)
         Catch ex As Exception
+            MsgBox(ex.Message)
+            Exit Sub
         End Try
         For i = 0 To dg.Rows.Count - 1
             If dg.Rows(i).Cells("Column7").Value = False Then Continue For
             ' Paid grows by the dues amount. For example, with a debit of 500 and 200 already
             ' paid, posting 300 makes paid 500. The row then fails "paid < dramount" and drops out
             ' of later Find results.
-            sqlStr = "update journaldetail set paid =paid+" & Val(dg.Rows(i).Cells("Column1").Value) & " where mno=?"
+            sqlStr = "update journaldetail set paid =paid+" & Val(dg.Rows(i).Cells("Column1").Value) & " where mno=? and pcode=? and dramount>0"
             cmd = New OleDbCommand(sqlStr, asCon)
             cmd.Parameters.AddWithValue("?", CStr(dg.Rows(i).Cells("Column8").Value))
+            cmd.Parameters.AddWithValue("?", Val(txtPcode.Text))
             cmd.ExecuteNonQuery()
             sqlStr = "update JOURNAL set NARRATION='THIS INTEREST JOURNAL HAS BEEN ADDED TO PRINCIPAL JOURNAL NO" & dummyJno.Text & "' where mno=?"
             cmd = New OleDbCommand(sqlStr, asCon)
@@ -222,6 +228,7 @@ Partial Public Class frmLoanClub
         End If
         MessageBox.Show("Interest Added To Pricipal Amount Successfully.")
         dg.Rows.Clear()
+        Dim postedSrNo As Double = Val(txtSrNo.Text)
         If btnClunLoan.Text = "&Add Interest To Principal Amount" Then
             txtSrNo.Text = SK_NewMultiIntSNo("srno", "LoanInterestClub", G_con, "", "")
             TxtPartyName.Focus()
@@ -232,8 +239,8 @@ Partial Public Class frmLoanClub
         Dim ans As MsgBoxResult
         ans = MsgBox("Print ???" & Chr(13) & "Are You Sure ?", vbQuestion + MsgBoxStyle.YesNo, "Loan Club")
         If ans = vbYes Then
-            ' Printing uses txtSrNo before the next assignment replaces it with a fresh number.
-            WindowsPrintingCustomDLL("LOANINTERESTCLUB", Val(txtSrNo.Text), "", 0, 0, 0, "", "", lblConStr.Text.Trim())
+            ' Printing uses the number saved before txtSrNo was replaced with a fresh number.
+            WindowsPrintingCustomDLL("LOANINTERESTCLUB", postedSrNo, "", 0, 0, 0, "", "", lblConStr.Text.Trim())
         End If
         ' Setting txtSrNo fires txtSrNo_TextChanged, which reloads the grid for the new number.
         txtSrNo.Text = SK_NewMultiIntSNo("srno", "LoanInterestClub", G_con, "", "")
