@@ -1,5 +1,6 @@
 Imports System.Data.OleDb
 Imports System.Data
+Imports System.Globalization
 Imports pmsEssGbNet
 Imports System.Windows.Forms
 
@@ -31,16 +32,19 @@ Public Class frmLoanPenalty
         Try
             ReturnVal = Cmd.ExecuteNonQuery()
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
+            Exit Sub
         End Try
 
 
         Strsql = "Delete from Penalty where Sno = " & Val(FRM.TxtSno.Text) & ""
         Cmd = New OleDbCommand(Strsql, asCon)
         Try
+            DeleteJournal(PenaltyJournalNo(Val(FRM.TxtSno.Text)))
             ReturnVal = Cmd.ExecuteNonQuery()
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
+            Exit Sub
         End Try
 
         Common.WriteUserlog("Loan Penalty Delete", FRM.TxtSno.Text.Trim, "ACCOUNTS", "", "", "", "", "", Nothing, 3, 0, FRM.lblConStr.Text.Trim)
@@ -87,19 +91,27 @@ Public Class frmLoanPenalty
         Next
         ' Only checked rows count toward the journal amount. The Penalty header below stores the
         ' on-screen total of all listed rows, so the two can differ when some rows are unchecked.
+        If frm.btnaccept.Text = "&Modify" Then
+            DeleteJournal(PenaltyJournalNo(Val(TxtSno.Text.Trim)))
+        End If
         ReceiveJNo = CreateJournalForPenalty(Val(txtPenaltyAc.Text), Val(TextBox2.Text), Totalamt)
+        Cmd = New OleDbCommand("Delete From PenaltyDetail where Sno = ?", asCon)
+        Cmd.Parameters.AddWithValue("?", Val(TxtSno.Text.Trim))
+        ReturnVal = Cmd.ExecuteNonQuery
 
         For introw = 0 To Me.dg.RowCount - 1
             If dg.Rows(introw).Cells(0).Value = False Then
                 Continue For
             End If
 
-            StrSql = "INSERT INTO PenaltyDetail(Sno,PrincipalAmount,InterestAmount,PenaltyAmount,DueDate,LoanDate) Values(" & Val(TxtSno.Text.Trim) & "," & dg.Rows(introw).Cells("Column2").Value & "," & dg.Rows(introw).Cells("Column3").Value & "," & dg.Rows(introw).Cells("Column5").Value & ",#" & dg.Rows(introw).Cells("Column4").Value & "#,#" & dg.Rows(introw).Cells("Column1").Value & "#)"
+            StrSql = "INSERT INTO PenaltyDetail(Sno,PrincipalAmount,InterestAmount,PenaltyAmount,DueDate,LoanDate) Values(" & Val(TxtSno.Text.Trim) & "," & dg.Rows(introw).Cells("Column2").Value & "," & dg.Rows(introw).Cells("Column3").Value & "," & dg.Rows(introw).Cells("Column5").Value & ",#" & ToJetDate(dg.Rows(introw).Cells("Column4").Value) & "#,#" & ToJetDate(dg.Rows(introw).Cells("Column1").Value) & "#)"
             Cmd = New OleDbCommand(StrSql, asCon)
             Try
                 ReturnVal = Cmd.ExecuteNonQuery
             Catch ex As Exception
-
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
+                DeleteJournal(ReceiveJNo)
+                Exit Sub
             End Try
 
         Next
@@ -120,7 +132,9 @@ Public Class frmLoanPenalty
         Try
             ReturnVal = Cmd.ExecuteNonQuery
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical)
+            DeleteJournal(ReceiveJNo)
+            Exit Sub
         End Try
 
         ' The button caption is the mode flag: "&Accept" for a new record, "&Modify" for a
@@ -406,6 +420,26 @@ Public Class frmLoanPenalty
         Return penaltyAmt
     End Function
 
+    Private Function PenaltyJournalNo(ByVal sno As Double) As Object
+        Dim cmdJ As New OleDbCommand("Select JRLNo From Penalty where Sno = ?", asCon)
+        cmdJ.Parameters.AddWithValue("?", sno)
+        Return cmdJ.ExecuteScalar()
+    End Function
+
+    Private Sub DeleteJournal(ByVal jno As Object)
+        If Val(Convert.ToString(jno)) = 0 Then Exit Sub
+        For Each table In {"JournalDetail", "Journal"}
+            Using cmdJ As New OleDbCommand("Delete From " & table & " Where Val(MNO) = ?", asCon)
+                cmdJ.Parameters.AddWithValue("?", Val(Convert.ToString(jno)))
+                cmdJ.ExecuteNonQuery()
+            End Using
+        Next
+    End Sub
+
+    Private Function ToJetDate(ByVal value As Object) As String
+        Return Date.ParseExact(value.ToString(), "dd/MM/yyyy", CultureInfo.CurrentCulture).ToString("MM/dd/yyyy", CultureInfo.InvariantCulture)
+    End Function
+
     Private Sub cbAll_CheckedChanged_1(sender As Object, e As EventArgs) Handles cbAll.CheckedChanged
 
         Dim status As Boolean = cbAll.Checked
@@ -451,6 +485,9 @@ Public Class frmLoanPenalty
 
             Me.TxtPartyName.Text = ActualVouchertable.Rows(0)("pname")
             Me.TextBox2.Text = Pcode
+            Dim cmdAc As New OleDbCommand("Select PenaltyAc From LoanAllotment where LoanID = ?", asCon)
+            cmdAc.Parameters.AddWithValue("?", Val(ActualVouchertable.Rows(0)("LoanId").ToString()))
+            Me.txtPenaltyAc.Text = Val(Convert.ToString(cmdAc.ExecuteScalar()))
             Me.txtpenaltydate.Text = Format(ActualVouchertable.Rows(0)("SDate"), "dd/MM/yyyy")
 
             Me.txttotalpenaltyamt.Text = ActualVouchertable.Rows(0)("TotalAmount")
