@@ -70,6 +70,10 @@ Module mdlTaxDetails
                 drw.Item(3) = ProductPos.ToString
                 Dim tblTaxIndvidual As New DataTable
                 tblTaxIndvidual = pmsReturnDataFromDatatable(tblPartyList, "pcode=" & StrsChild(1).ToString, "")
+                If tblTaxIndvidual.Rows.Count = 0 Then
+                    .Rows.Remove(drw)
+                    Continue For
+                End If
                 ' Column names embed the party name with "." turned into "@" and spaces removed.
                 ' For pcode 12 and name "G.S.T 5" this gives "12_SALE_AMT_G@S@T5".
                 TxPName = Replace(tblTaxIndvidual.Rows(0)("pname"), ".", "@")
@@ -187,6 +191,7 @@ Err:
 
                     Catch ex As Exception
                         transtax.Rollback()
+                        Return 0
                     End Try
                 Next
                 transtax.Commit()
