@@ -40,6 +40,9 @@ Partial Public Class pmsCalvotix
         ' previous grid on screen.
         If flg = False Then
             MsgBox("Data not available on the date : " & Format(dtPick.Value, "dd/MM/yyyy"), MsgBoxStyle.Exclamation, "Web Order Manipulation")
+            If asCon.State = ConnectionState.Open Then
+                asCon.Close()
+            End If
             Exit Sub
         End If
         btnSave.Text = "&Modify"
@@ -178,6 +181,7 @@ Partial Public Class pmsCalvotix
         da.Dispose()
         lblTotalParty.Text = "Total Parties: " & dtFday.Rows.Count
 
+        dtP.Clear()
         cmdStr = "Select * from PRODUCT order by pname"
 
         da = New OleDbDataAdapter(cmdStr, asCon)
@@ -382,10 +386,10 @@ Partial Public Class pmsCalvotix
                 dvc = dtfR.DefaultView
                 ' Column totals are summed from the loaded order lines by headname, not from the
                 ' grid cells.
-                dvc.RowFilter = "headname='" & colHeadName & "'"
+                dvc.RowFilter = "headname='" & Replace(colHeadName, "'", "''") & "'"
                 If dvc.Count > 0 Then
                     total = 0.0
-                    total = dvc.ToTable.Compute("sum(totQty) ", "headname='" & colHeadName & "'")
+                    total = dvc.ToTable.Compute("sum(totQty) ", "headname='" & Replace(colHeadName, "'", "''") & "'")
                     dg.Rows(sRowTot).Cells(j).Value = total.ToString
                 End If
             Next
