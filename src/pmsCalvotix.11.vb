@@ -36,6 +36,7 @@ Partial Public Class pmsCalvotix
         End If
         '----------------GET ALL PARTY (USED IN COLS NAME)
         dtParties = jk_GetPartyCodeWithName(asDate, asCon, True)
+        If dtParties Is Nothing Then Exit Sub
         '------------COLUMN INIT------------    
         'row, manj indicater, factory code,vehicle code
         Dim tmpColVal As New DataGridViewColumn
@@ -167,6 +168,7 @@ Partial Public Class pmsCalvotix
         asDa.Dispose()
         lblTotalParty.Text = "Total Parties: " & dtParties.Rows.Count
         '----------------------------------------------------------------GET PRODUCT TABLE
+        dtP.Clear()
         asSql = "Select * from PRODUCT order by pname"
         asDa = New OleDb.OleDbDataAdapter(asSql, asCon)
         asDa.Fill(dtP)
@@ -252,7 +254,7 @@ Partial Public Class pmsCalvotix
             Dim dv As New DataView
             '------------------------------------------------------ SAVED ORDER TABLE
             asPno1 = dtOrderUnion.Rows(chk)("pno1")
-            asPcode = dtOrderUnion.Rows(chk)("pcode")
+            asPcode = CInt(Val(dtOrderUnion.Rows(chk)("pcode").ToString))
             dv.RowFilter = ""
             dv = dtWebordersaved.DefaultView
             ' This filter is set on the table's shared DefaultView. Every other user of
@@ -283,7 +285,7 @@ Partial Public Class pmsCalvotix
             dvPrdOrd.RowFilter = ""
             dvPrdOrd = dtOrderUnion.DefaultView
             dvPrdOrd.RowFilter = "PNO1=" & prdcode.ToString
-            Dim asChk1 As Integer = 0
+            Dim asChk1 As Integer = dg.Rows.Count - 1
             Dim dv1 As New DataView
             ' A product with no order rows gets no grid row.
             If dvPrdOrd.Count > 0 Then
@@ -339,7 +341,7 @@ Partial Public Class pmsCalvotix
                             Dim dvQty As New DataView
                             DvQty.RowFilter = ""
                             dvQty = dtWebordersaved.DefaultView
-                            DvQty.RowFilter = "pno1=" & prdcode.ToString & "and pcode=" & gCoCode.ToString
+                            DvQty.RowFilter = "pno1=" & prdcode.ToString & "and pcode=" & gColCode.ToString
                             Dim asFCode As Integer = 0
                             Dim asFName As String = ""
                             Dim asVCode As Integer = 0
@@ -482,7 +484,7 @@ Partial Public Class pmsCalvotix
             Return dtparty
         Catch ex As Exception
             If Not asCon Is Nothing Then
-                If asCon.State = ConnectionState.Closed Then asCon.Close()
+                If asCon.State = ConnectionState.Open Then asCon.Close()
             End If
             ' Any failure returns Nothing instead of a table, so a caller must check for Nothing
             ' before reading Rows.
