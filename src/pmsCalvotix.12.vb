@@ -434,7 +434,7 @@ Partial Public Class pmsCalvotix
         Dim excelWorkSheet As Microsoft.Office.Interop.Excel.Worksheet = excelWorkBook.Worksheets(1)
 
         excelApp.Visible = True
-        Dim excelCellrange As Microsoft.Office.Interop.Excel.Range = excelWorkSheet.Range(excelWorkSheet.Cells(3, 1).value, excelWorkSheet.Cells(dg.Rows.Count + 3, dg.Columns.Count))
+        Dim excelCellrange As Microsoft.Office.Interop.Excel.Range = excelWorkSheet.Range(excelWorkSheet.Cells(3, 1), excelWorkSheet.Cells(dg.Rows.Count + 3, dg.Columns.Count))
 
         Dim col As Integer
         For col = 0 To dg.Columns.Count - 1
@@ -643,7 +643,7 @@ Partial Public Class pmsCalvotix
         cbOrdType.Enabled = False
         cbOrdType.Visible = True
         If asconn IsNot Nothing Then
-            If asconn.State = ConnectionState.Closed Then asconn.Close()
+            If asconn.State = ConnectionState.Open Then asconn.Close()
         End If
         ij = Nothing
         ik = Nothing
