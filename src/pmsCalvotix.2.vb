@@ -22,7 +22,7 @@ Partial Public Class pmsCalvotix
         ' orderin.
         btnMakeOrder.Enabled = True
         Dim ad As New OleDbDataAdapter
-        Dim asCon As New OleDbConnection
+        asCon = New OleDbConnection
 
         asCon.ConnectionString = asConStr
         asCon.Open()
@@ -279,7 +279,7 @@ Partial Public Class pmsCalvotix
                                 ' with several order rows for this product counts them all.
                                 totalRow = totalRow + dv.Item(ihh).Item("totQty")
                                 'if match show data
-                                dg.Rows(curRow).Cells(ic).Value = dv.Item(ihh).Item("totQty")
+                                dg.Rows(curRow).Cells(ic).Value = Val("" & dg.Rows(curRow).Cells(ic).Value) + dv.Item(ihh).Item("totQty")
                                 '=========================================================================
                                 'fill the factory and vehicle
                                 '=========================================================================
@@ -334,6 +334,7 @@ Partial Public Class pmsCalvotix
 
         strs = Nothing
         ad = Nothing
+        asCon.Close()
         asCon = Nothing
         dtProduct = Nothing
         dc = Nothing
@@ -404,7 +405,7 @@ Partial Public Class pmsCalvotix
     Private Sub pmsCalvotix_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         On Error Resume Next
         If Not asCon Is Nothing Then
-            If asCon.State = ConnectionState.Closed Then
+            If asCon.State <> ConnectionState.Closed Then
                 asCon.Close()
             End If
         End If
@@ -487,7 +488,7 @@ Partial Public Class pmsCalvotix
             For ic As Integer = 0 To dtV.Rows.Count - 1
                 tsmi = New ToolStripMenuItem
                 tsmi.Text = dtV.Rows(ic).Item("vehiclename")
-                tsmi.Tag = dtV.Rows(ic).Item("sno")
+                tsmi.Tag = dtV.Rows(ic).Item("vehicleno")
                 tsmi.Name = "MNUVEH_" & ic.ToString & "_" & dtV.Rows(ic).Item("vehicleno")
                 tsmi.Image = My.Resources.vehicle
                 Dim t As ToolStripItem() = cmsVehicle.Items.Find("MNUVEH_" & ic.ToString & "_" & dtV.Rows(ic).Item("vehicleno").ToString, True)
