@@ -29,7 +29,7 @@ Partial Public Class pmsCalvotix
         Dim ilCol As Int32
         Dim ilPcode As Integer
         Dim slTstr() As String
-        Dim reorder As Int32
+        Dim reorder As Double
 
         'OrderId wise & coloumn wise 
         For ilCol = 3 To dg.Columns.Count - 1 Step 3
@@ -415,7 +415,7 @@ Partial Public Class pmsCalvotix
         Next
 
         If asCon IsNot Nothing Then
-            If asCon.State = ConnectionState.Closed Then
+            If asCon.State <> ConnectionState.Closed Then
                 asCon.Close()
             End If
         End If
