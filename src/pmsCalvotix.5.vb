@@ -351,7 +351,7 @@ Partial Public Class pmsCalvotix
             End If
         Next
         If (asCon Is Nothing) = False Then
-            If asCon.State = ConnectionState.Closed Then
+            If asCon.State <> ConnectionState.Closed Then
                 asCon.Close()
             End If
         End If
