@@ -84,6 +84,8 @@ Partial Public Class pmsCalvotix
         ' vehicle in Tag. The Name of column i is the numeric code saved as pcode.
         For i = 3 To dg.Columns.Count - 1 Step 3
             If dg.Columns(i).HeaderText <> "FACTORY" Or dg.Columns(i).HeaderText <> "VEHICLE" Then
+                arr.Clear()
+                narArr.Clear()
                 For j = 0 To dg.Rows.Count - 2
                     Dim qty As Integer = 0
                     Dim narr As String = ""
@@ -257,7 +259,7 @@ Partial Public Class pmsCalvotix
 
         If asCon Is Nothing Then
         Else
-            If asCon.State = ConnectionState.Closed Then
+            If asCon.State <> ConnectionState.Closed Then
                 asCon.Close()
             End If
         End If
