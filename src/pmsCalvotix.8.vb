@@ -31,7 +31,7 @@ Partial Public Class pmsCalvotix
             End If
 
 
-            If dg.Columns(ci).HeaderText = "FACTORY" And dg.Columns(ci).HeaderText = "VEHICLE" Then
+            If dg.Columns(ci).HeaderText = "FACTORY" Or dg.Columns(ci).HeaderText = "VEHICLE" Then
                 ''skip
             Else
 
@@ -79,7 +79,7 @@ Partial Public Class pmsCalvotix
                         Dim ltMakeInvComp As Integer = 0
 
 
-                        For crw As Integer = 0 To dg.Rows.Count - 2
+                        For crw As Integer = 1 To dg.Rows.Count - 2
 
                             If Val(alTripNo(Pi)) = Val(dg.Rows(crw).Cells(ci + 1).Tag) Then
                                 'SELECTED PARTY NO
@@ -403,9 +403,10 @@ Partial Public Class pmsCalvotix
             dr.Close()
             cmd.Dispose()
         Catch ex As Exception
-            ' Any failure, including a failed open, reports False, the same result as "no entry
-            ' for this date".
+            ' Any failure, including a failed open, is passed on to the caller, so it is not
+            ' taken as "no entry for this date".
             jk_CheckForDate = False
+            Throw
         End Try
     End Function
 
@@ -451,6 +452,7 @@ Partial Public Class pmsCalvotix
             cmd.Dispose()
         Catch ex As Exception
             jk_CheckForDate_PartyWise = False
+            Throw
         End Try
     End Function
 End Class
