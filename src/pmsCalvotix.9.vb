@@ -157,6 +157,7 @@ Partial Public Class pmsCalvotix
         ' jk_GetPartyCodeWithName.
         lblTotalParty.Text = "Total Parties: " & jkPartyCodeDataTable.Rows.Count
 
+        dtP.Clear()
         strFetchParty = "Select * from PRODUCT order by pname"
         da = New OleDbDataAdapter(strFetchParty, asCon)
         da.Fill(dtP)
@@ -217,9 +218,8 @@ Partial Public Class pmsCalvotix
             Dim dv1 As New DataView
             If dvfilter.Count > 0 Then
 
-                ' A new grid row is started only when this product's name differs from the
-                ' previous one. Otherwise quantities go into localRow, which is still 0.
-                If (lastProduct = "" Or lastProduct <> dvfilter(0)("pname")) Then
+                ' localRow is still 0 here, so every product code starts its own grid row.
+                If localRow = 0 Then
                     dg.Rows.Add()
                     localRow = dg.Rows.Count - 1
                     lastProduct = dvfilter(0)("pname")
