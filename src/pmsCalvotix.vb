@@ -67,6 +67,7 @@ Partial Public Class pmsCalvotix
         Dim cnS As New OleDbConnection
         cnS.ConnectionString = asConStr
         cnS.Open()
+        Try
         ' The date goes between # marks in month/day/year order, the date-literal form of this OLE
         ' DB SQL dialect, so the query text does not follow the local date format.
         als = "Select * from weborder where fordate=#" + Format(dtPick.Value.Date, "MM/dd/yyyy") + "#"
@@ -321,6 +322,7 @@ Partial Public Class pmsCalvotix
         dtaS.Fill(dtWebOrderDetail)
 
         Dim oldPname As String = ""
+        Dim oldPno As Integer = 0
 
         ' This blank first row is row 0, where asAddCheckBox places the select-all and per-order
         ' checkboxes.
@@ -341,9 +343,9 @@ Partial Public Class pmsCalvotix
 
             If dvProduct.Count > 0 Then
 
-                ' A grid row is started only when the product name changes. Products come in pname
+                ' A grid row is started when the product changes. Products come in pname
                 ' order, so repeated lines for one product share a row.
-                If oldPname = "" Or oldPname <> dvProduct.Item(0)("pname") Then
+                If oldPname = "" Or oldPname <> dvProduct.Item(0)("pname") Or oldPno <> pnoS Then
 
 
                     dg.Rows.Add()
@@ -368,6 +370,7 @@ Partial Public Class pmsCalvotix
                     dg.Rows(Row).Cells(0).Value = oldPname
                     dg.Rows(Row).Cells(1).Value = pnoS
                     dg.Rows(Row).Cells(2).Value = "0"
+                    oldPno = pnoS
                 End If
 
                 Dim diT As Double = 0
@@ -460,9 +463,12 @@ Partial Public Class pmsCalvotix
 
         als = Nothing
         dtaS = Nothing
-        cnS = Nothing
         dtProdOrder = Nothing
         cmN = Nothing
+        Finally
+            cnS.Dispose()
+            cnS = Nothing
+        End Try
     End Sub
 
 End Class
