@@ -80,7 +80,7 @@ Partial Public Class asClsConvertOrderToSale
             negativebilling = 0
         End If
         Dim multidiscount As Object
-        If Convert.ToInt16(dataTable_New2.Rows(0)("multidiscount")) > 1 Then
+        If Convert.ToInt16(dataTable_New2.Rows(0)("multidiscount")) <> 0 Then
             multidiscount = 1
         Else
             multidiscount = 0
@@ -123,7 +123,7 @@ Partial Public Class asClsConvertOrderToSale
             ' The counter is the invoice number with the series prefix removed, e.g. series "A"
             ' and "A125" give 125. The remainder must be numeric, or the conversion to Long
             ' throws.
-            egTmpInSern = invnos.Replace(seriesName, "")
+            egTmpInSern = If(String.IsNullOrEmpty(seriesName), invnos, invnos.Replace(seriesName, ""))
 
             seriesInvSern = seriesName
             egInvSern = egTmpInSern.ToString
@@ -417,7 +417,7 @@ Partial Public Class asClsConvertOrderToSale
                                 asTotalQty = Val(asTotalQty) + Val(tempQty1)
 
                                 If autoscheme = 2 Then
-                                    asCmpD = Sk_PartyProductScheme(asCon, asChkPrCode, asIPCode, tempQty1, Now.Date, 0, 0)
+                                    asCmpD = Sk_PartyProductScheme(asCon, partyCodeNo, asIPCode, tempQty1, Now.Date, 0, 0)
                                 Else
                                     asCmpD = IIf(IsDBNull(rsstocktable1.Rows(im)("Scheme")), "", rsstocktable1.Rows(im)("Scheme"))
 
@@ -432,13 +432,13 @@ Partial Public Class asClsConvertOrderToSale
                                         tempschper = Fix(Val(tempschper))
                                         tempQty1 = Val(tempQty1) - Val(tempschper)
                                     Else
-                                        ' The scheme text is "buy+free" and must contain a "+", or
-                                        ' reading the second part throws. Example "10+2" with 25
+                                        ' The scheme text is "buy+free"; without a "+" it has no
+                                        ' free part. Example "10+2" with 25
                                         ' units: 25 / 12 gives 2 whole sets, so 20 paid and 4
                                         ' free; the 1 unit left over is added to the paid part,
                                         ' giving 21 billed and 4 free, still 25 in all.
                                         If asCmpD <> "0" And asCmpD <> "" Then
-                                            asCmpDArr = Split(asCmpD, "+")
+                                            asCmpDArr = Split(asCmpD & "+", "+")
                                             cmpar1 = Val(asCmpDArr(0))
                                             cmpar2 = Val(asCmpDArr(1))
                                             If Val(tempQty1) > Val(cmpar1) Then
@@ -633,12 +633,12 @@ Partial Public Class asClsConvertOrderToSale
 
                     asSqlQry = "Select debit from party where pcode=1"
                     asSaleCredit = CDbl(as_GetValue(asSqlQry, asCon))
-                    asSqlQry = "Select credit from party where pcode=1"
+                    asSqlQry = "Select credit from party where pcode=" & partyCodeNo
                     asSaldir1 = CDbl(as_GetValue(asSqlQry, asCon))
 
-                    asSaleCreditb = asSaldir1 - labelNetAmount
+                    asSaleCreditb = asSaldir1
 
-                    asSaldir1b -= labelNetAmount
+                    asSaldir1b = asSaleCredit
 
                     asSqlQry = "Update party set credit=" & asSaleCreditb.ToString & " where pcode=" & partyCodeNo
                     asRunInsertUpdateQuery(asSqlQry, asCon)
@@ -656,7 +656,7 @@ Partial Public Class asClsConvertOrderToSale
                     asRunInsertUpdateQuery(asSqlQry, asCon)
                     asSqlQry = ""
 
-                    asSqlQry = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & moneynno & "','Dr',1," & labelNetAmount & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#)"
+                    asSqlQry = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & moneynno & "','Dr',1," & labelNetAmount & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
                     asRunInsertUpdateQuery(asSqlQry, asCon)
 
                     asSqlQry = ""
