@@ -46,7 +46,7 @@ Partial Public Class asClsConvertOrderToSale
         Else
             negativebilling = 0
         End If
-        If Convert.ToInt16(asDtParameter.Rows(0)("multidiscount")) > 1 Then
+        If Convert.ToInt16(asDtParameter.Rows(0)("multidiscount")) <> 0 Then
             asMultiDiscount = 1
         Else
             asMultiDiscount = 0
@@ -88,7 +88,7 @@ Partial Public Class asClsConvertOrderToSale
             ' The series name is stripped from the generated number to leave the numeric counter.
             ' For example, series "A" and "A125" give 125. Any other leftover text makes the
             ' assignment to Long throw.
-            asInvseriescurrentno = asInvnovalue.Replace(seriesName, "")
+            asInvseriescurrentno = If(String.IsNullOrEmpty(seriesName), asInvnovalue, asInvnovalue.Replace(seriesName, ""))
             asSeriesn = Replace(seriesName, "'", "''")
             asInvNoAuto = asInvseriescurrentno.ToString
 
@@ -373,7 +373,7 @@ Partial Public Class asClsConvertOrderToSale
 
                                 asAvailableFree = Val(asAvailableFree) + Val(asBillingFreequantity)
                                 If Val(asAutoSchemeSaleFrom) = 2 Then
-                                    asProductScheme = Sk_PartyProductScheme(asCon, asSchemePartyCode, asProductCode, asBillingFreequantity, Now.Date, 0, 0)
+                                    asProductScheme = Sk_PartyProductScheme(asCon, asOrderSno, asProductCode, asBillingFreequantity, Now.Date, 0, 0)
                                 Else
                                     asProductScheme = IIf(IsDBNull(asdt1.Rows(asStockIn)("Scheme")) = True, "", asdt1.Rows(asStockIn)("Scheme"))
                                 End If
@@ -389,10 +389,9 @@ Partial Public Class asClsConvertOrderToSale
                                         asBillingFreequantity = Val(asBillingFreequantity) - Val(asQunatitySchemeItem)
                                     Else
                                         If asProductScheme <> "0" And asProductScheme <> "" Then
-                                            ' The scheme text must hold a '+'. Without it
-                                            ' arschname has a single element and reading index 1
-                                            ' throws.
-                                            arschname = Split(asProductScheme, "+")
+                                            ' The scheme text holds a '+'. Without it the
+                                            ' scheme has no free part.
+                                            arschname = Split(asProductScheme & "+", "+")
                                             ars = Val(arschname(0))
                                             ars2 = Val(arschname(1))
                                             If Val(asBillingFreequantity) > Val(ars) Then
@@ -589,11 +588,11 @@ Partial Public Class asClsConvertOrderToSale
                     asStr = "Select debit from party where pcode=1"
                     ascredit = as_GetValue(asStr, asCon)
 
-                    asStr = "Select credit from party where pcode=1"
+                    asStr = "Select credit from party where pcode=" & asOrderSno
                     asdebit = as_GetValue(asStr, asCon)
 
-                    asTotalCeditAfteramountinsert = asdebit - as3
-                    asTotalDebitAfteramountinsert = asTotalDebitAfteramountinsert - as3
+                    asTotalCeditAfteramountinsert = asdebit
+                    asTotalDebitAfteramountinsert = ascredit
 
                     asStr = "Update party set credit=" & asTotalCeditAfteramountinsert.ToString & " where pcode=" & asOrderSno
                     asRunInsertUpdateQuery(asStr, asCon)
@@ -611,7 +610,7 @@ Partial Public Class asClsConvertOrderToSale
                     asRunInsertUpdateQuery(asStr, asCon)
 
                     asStr = ""
-                    asStr = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & asStrMno & "','Dr',1," & as3 & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#)"
+                    asStr = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & asStrMno & "','Dr',1," & as3 & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
                     asRunInsertUpdateQuery(asStr, asCon)
 
                     asStr = ""
