@@ -134,7 +134,7 @@ Public Class LoanTests
     End Function
 
     ' L3: a party's unpaid interest journal is posted to principal as one journal and a
-    ' LoanInterestClub batch, which reloads by its number.
+    ' LoanInterestClub batch, which reloads by its number; only the party's own line is paid.
     <Fact>
     Public Sub AddInterestToPrincipal()
         Using db As New TestDb()
@@ -142,6 +142,7 @@ Public Class LoanTests
             AddLoan(db, 1, 11, 2, 1, "Percent", 12, 10000, #1/1/2026#)
             db.Exec("INSERT INTO JOURNALDETAIL (MNO, MDATE, ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT, MNO2, PAID) VALUES ('950', ?, 'Dr', 11, 100, 0, 1, 0)", #2/1/2026#)
             db.Exec("INSERT INTO JOURNALDETAIL (MNO, MDATE, ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT, MNO2, PAID) VALUES ('950', ?, 'Cr', 21, 0, 100, 2, 0)", #2/1/2026#)
+            db.Exec("INSERT INTO JOURNALDETAIL (MNO, MDATE, ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT, MNO2, PAID) VALUES ('950', ?, 'Dr', 12, 40, 0, 3, 0)", #2/1/2026#)
             db.Exec("INSERT INTO JOURNAL (MNO, MDATE, NARRATION) VALUES ('950', ?, 'INTEREST')", #2/1/2026#)
             Call New xmlUtility().pmsLoanClub(db.ConStr)
             Dim f As frmLoanClub = Application.OpenForms.OfType(Of frmLoanClub)().Single()
@@ -156,7 +157,7 @@ Public Class LoanTests
                 Using New Dialogs(DialogResult.No)
                     f.btnClunLoan.PerformClick()
                 End Using
-                Assert.Equal(100.0, CDbl(db.Table("SELECT paid FROM JOURNALDETAIL WHERE MNO = '950' AND PCODE = 11").Rows(0)(0)))
+                Assert.Equal({"11 100", "21 0", "12 0"}, TestDb.Lines(db.Table("SELECT PCODE, paid FROM JOURNALDETAIL WHERE MNO = '950' ORDER BY MNO2")))
                 Assert.Equal(1, db.Table("SELECT * FROM LoanInterestClub WHERE srno = 1 AND NoOfItems = 1 AND ClubFrom = 1").Rows.Count)
                 Dim club As DataTable = db.Table("SELECT MNO, ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT FROM JOURNALDETAIL WHERE MNO NOT IN ('950', '901') ORDER BY MNO2")
                 Assert.Equal(2, club.Rows.Count)
@@ -172,12 +173,13 @@ Public Class LoanTests
     End Sub
 
     ' L4: overdue interest added to principal draws a penalty (Rs 2 a day after 5 grace days);
-    ' Accept posts its journal and Penalty/PenaltyDetail, which reload by number and Delete removes.
+    ' Accept posts its journal and Penalty/PenaltyDetail (its dates as dates), which reload by
+    ' number and Delete removes with the journal.
     <Fact>
     Public Sub PenaltyOnOverdueInterest()
         Using db As New TestDb()
             AddCompanyAndParties(db)
-            AddLoan(db, 1, 11, 2, 1, "Percent", 12, 10000, #1/1/2026#)
+            AddLoan(db, 1, 11, 2, 1, "Percent", 12, 10000, #1/5/2026#)
             db.Exec("UPDATE LoanAllotment SET PenaltyDay = 5, FineCalcType = 2, FineCalcOn = 1, FinePerAmt = 2 WHERE LoanID = 1")
             db.Exec("INSERT INTO LoanInterest (srno, IntDate, FromDate, ToDate, NoOfItems) VALUES (1, ?, ?, ?, 1)", #3/1/2026#, #2/1/2026#, #3/1/2026#)
             db.Exec("INSERT INTO LoanInterestDetail (srno, LoanID, CreateDate, InterestAmount, FinalInterest, JRLNo) VALUES (1, 1, ?, 100, 100, '950')", #3/1/2026#)
@@ -199,7 +201,7 @@ Public Class LoanTests
                 Dim pen As DataTable = db.Table("SELECT * FROM Penalty")
                 Assert.Equal(1, pen.Rows.Count)
                 Assert.Equal(30.0, CDbl(pen.Rows(0)("TotalAmount")))
-                Assert.Equal(1, db.Table("SELECT * FROM PenaltyDetail WHERE Sno = 1 AND PenaltyAmount = 30").Rows.Count)
+                Assert.Equal({"30 05-01-2026 00:00:00 05-01-2026 00:00:00"}, TestDb.Lines(db.Table("SELECT PenaltyAmount, DueDate, LoanDate FROM PenaltyDetail WHERE Sno = 1")))
                 Assert.Equal(30.0, CDbl(db.Table("SELECT DRAMOUNT FROM JOURNALDETAIL WHERE MNO = ? AND PCODE = 11", CStr(pen.Rows(0)("JRLNo"))).Rows(0)(0)))
                 f.TxtSno.Text = "1"
                 Assert.Equal("RAMESH", f.TxtPartyName.Text)
@@ -209,6 +211,7 @@ Public Class LoanTests
                 End Using
                 Assert.Equal(0, db.Table("SELECT * FROM Penalty").Rows.Count)
                 Assert.Equal(0, db.Table("SELECT * FROM PenaltyDetail").Rows.Count)
+                Assert.Equal(0, db.Table("SELECT * FROM JOURNALDETAIL WHERE MNO = ?", CStr(pen.Rows(0)("JRLNo"))).Rows.Count)
             Finally
                 f.Close()
             End Try

@@ -46,6 +46,22 @@ Public Class OrderToSaleTests
         End Using
     End Sub
 
+    ' O3 cash bill: with cash as the default, the receipt adds the bill to the party's own credit
+    ' and to the cash party's debit, and both receipt lines carry the invoice date.
+    <Fact>
+    Public Sub CashBillPostsItsReceipt()
+        Using db As New TestDb()
+            AddOrders(db)
+            AddTaxPartyAndGodown(db)
+            db.Exec("UPDATE parameter SET defaultcashcredit = ?", True)
+            db.Exec("UPDATE party SET credit = 100 WHERE pcode = 11")
+            db.Exec("UPDATE party SET debit = 1000 WHERE pcode = 1")
+            Assert.Equal("A1", New asClsConvertOrderToSale().asConvertOrderToSale_New_Normal("1", db.Connection(), #1/10/2026#, #1/12/2026#, "A", -1, db.Connection()))
+            Assert.Equal({"1 1410 0", "11 0 510"}, TestDb.Lines(db.Table("SELECT pcode, debit, credit FROM party WHERE pcode IN (1, 11) ORDER BY pcode")))
+            Assert.Equal({"Cr 11 410 12-01-2026 00:00:00", "Dr 1 410 12-01-2026 00:00:00"}, TestDb.Lines(db.Table("SELECT acctype, pcode, cramount + dramount, mdate FROM moneydetail ORDER BY acctype")))
+        End Using
+    End Sub
+
     ' What every converter leaves: its invoices (number, party, gross), their lines (product,
     ' quantity, rate, godown), every order line released, one user-log row per invoice and a
     ' product row per line.

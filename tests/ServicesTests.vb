@@ -81,8 +81,8 @@ Public Class ServicesTests
         Assert.Equal("LIC124669104", New xmlUtility().asDecryptOTP("LIC1", "123456"))
     End Sub
 
-    ' M2: a queued SMS file is read into one row per SMSMAIL node, typed by its file name; the
-    ' optional mail children fill the mail columns.
+    ' M2: every queued file is read into one row per SMSMAIL node, typed by its file name (IEMAIL
+    ' before MAIL); the optional mail children fill the mail columns.
     <Fact>
     Public Sub QueuedSmsAndMailAreRead()
         Dim dir As String = Path.Combine(Application.StartupPath, "OPERATION", "SMSMAIL")
@@ -90,7 +90,11 @@ Public Class ServicesTests
         Try
             File.WriteAllText(Path.Combine(dir, "SMS1.xml"), "<PMSSMS><SMSMAIL><M>9876543210</M><T>EMI due</T><D>15/12/2026</D></SMSMAIL>" &
                               "<SMSMAIL><M>a@b.in</M><T>x</T><D>15/12/2026</D><S>Bill</S><B>Body</B><F>Thanks</F><A>bill.pdf</A></SMSMAIL></PMSSMS>")
+            File.WriteAllText(Path.Combine(dir, "IEMAIL1.xml"), "<PMSSMS><SMSMAIL><M>c@d.in</M><T>y</T><D>15/12/2026</D></SMSMAIL></PMSSMS>")
             Dim t As DataTable = New EmailSender().asReadXMLFileForSMS()
+            Assert.Equal("IEMAIL|c@d.in", String.Join("|", t.Select("Type <> 'SMS'").Single().ItemArray.Take(2)))
+            t.DefaultView.RowFilter = "Type = 'SMS'"
+            t = t.DefaultView.ToTable()
             Assert.Equal(2, t.Rows.Count)
             Assert.Equal("SMS|9876543210|EMI due|", String.Join("|", t.Rows(0)("Type"), t.Rows(0)("MobileNo"), t.Rows(0)("SMSText"), t.Rows(0)("MailSubject")))
             Assert.Equal("SMS|a@b.in|Bill|bill.pdf", String.Join("|", t.Rows(1)("Type"), t.Rows(1)("MobileNo"), t.Rows(1)("MailSubject"), t.Rows(1)("AttAddress")))

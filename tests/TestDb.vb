@@ -132,6 +132,8 @@ Public Class TestDb
         pmsCommonNet4.Common.PartyTableAll = New DataTable
         pmsCommonNet4.Common.pmsfrmtax = New pmsCommonNet4.pmsFrmTaxDetails
         pmsCommonNet4.Common.G_Con5_TaxDB.Close()
+        ' The loan forms leave the shared G_con open on this database.
+        If pmsCommonNet4.PmsLoanV4Global.G_con.State = 1 Then pmsCommonNet4.PmsLoanV4Global.G_con.Close()
         Try
             Directory.Delete(Folder, True)
         Catch
