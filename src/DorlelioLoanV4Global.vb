@@ -1119,7 +1119,6 @@ L1:     If Err.Number = "-2147217887" Then
                 Exit Do
             End If
         Loop
-        L = L
 
         asnewsno = asNewNo + L.ToString
         asNumberText = ""

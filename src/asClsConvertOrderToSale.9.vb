@@ -131,7 +131,6 @@ Partial Public Class asClsConvertOrderToSale
             dr = cmd.ExecuteReader
         Loop
         dr.Close()
-        fullname = fullname
         ' Sno is the table name, series and number run together. It is the same key the probe loop
         ' searches for, so the next call's loop sees this number as taken and moves past it.
         Dim MultyFullName As String = firstname1 + asSeriesNameDefault + fullname.ToString

@@ -38,7 +38,6 @@ Partial Public Class asMakeEMI
         EMIINT_PER = Format((EMIINT / Val(TxtEmiNo.Text)), "#######0.00####")
         PER_EMIAMT = EMIINT_PER
 
-        PER_EMIAMT = PER_EMIAMT
 
 
         ' Principal part of the first instalment is the instalment minus the interest share, to
@@ -256,7 +255,6 @@ Partial Public Class asMakeEMI
         EMIINT_PER = Format((EMIINT / Val(TxtEmiNo.Text)), "#######0.00####")
         PER_EMIAMT = EMIINT_PER
 
-        PER_EMIAMT = PER_EMIAMT
 
 
         EMI_AMT_LESS = Format((Val(TxtEmiAmtGen.Text) - PER_EMIAMT), "#######0.00")

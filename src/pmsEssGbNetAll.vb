@@ -1834,7 +1834,6 @@ L0:
 
             Loop
 
-            JK_MissingStrSnoOnlyAll_G10092018 = JK_MissingStrSnoOnlyAll_G10092018
 
 
         Catch ex As Exception
