@@ -353,7 +353,6 @@ Partial Public Class asClsConvertOrderToSale
             PartyAC1 = PartyAC
             BillOn = "Mrp"
 
-            Dim BillOn2 As Object
             Dim Product1 As Object = 0
             Product1 = Product
             Str0 = "select stock." & LTrim(RTrim(BillOn)) & " as BillMy from stock where (pno1=" & LTrim(RTrim(Str$(Product1))) & " and batchno=?)"

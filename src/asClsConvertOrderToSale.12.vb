@@ -13,7 +13,7 @@ Partial Public Class asClsConvertOrderToSale
 
         Dim AutoScheme, nearexpirydays, negativebillin, MultiDiscFlag, MabDate As Object
         Dim Rate, Code, Qty, Batchbase, TotDisc, RsDisc, SchemeType, TOtTax, conRate As Object
-        Dim Qtyy, VariableQty, Temp1, StopFlag, Disc1, Sce, Sc As Object
+        Dim Qtyy, VariableQty, Temp1, StopFlag, Disc1, Sce As Object
         Dim TotResc, sctot, Ex, Tot, Result, Gr, vatamount, TMAmt, PTRAmt As Object
         Dim netAmt, DiscRs, Tax, Excise, RsDiscTotal, ExtraDisc, Margin, Margin1, DBTotal1, DBTotal As Object
         Dim Query, Rtype As String

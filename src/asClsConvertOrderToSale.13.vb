@@ -31,7 +31,7 @@ Partial Public Class asClsConvertOrderToSale
         Dim adddate As Object
         Dim asNearExpiry As Object
         Dim asTaxper, asrowcount, asBillingQuantity, asBillingProductCode, asBillingBatchno, asBillingORMRP, asMRP, asBillingSaleRate As Object
-        Dim asStockQuantity, asFreeAvailable, asBillingFreequantity, asSchemeItem, asQunatitySchemeItem, asProductScheme, asSchemePartyCode As Object
+        Dim asStockQuantity, asFreeAvailable, asBillingFreequantity, asSchemeItem, asQunatitySchemeItem, asProductScheme As Object
         Dim arschname, ars, ars2, arsquantity, arsmul, arsq, arsqty, asarsfreequantity, arsextraQty As Object
         Dim asBillQty, asSchemeQty, asNetAmt, asSaleamt, asAmtalldiscount1, asAmtdiscount, asDiscratestr, asAmtdiscountstr, asTaxPerValue, asprdtdisc As Object
         Dim asProductTax, asProductTaxStr, asprdtschme, asProductTotal, asTotalAmt, asproquantity, asproquantity1, asproductfq, asproductfq2, asproquantity2 As Object

@@ -49,7 +49,6 @@ Namespace pmsCommonNet4
             Dim is_last As Object
             Dim db_BatQty As Object
             Dim scheme_ As Object
-            Dim csno As Object = Nothing
             Dim schArr As Object
             Dim qty_ As Object
             Dim sch_qty_ As Object

@@ -46,7 +46,6 @@ Partial Public Class asClsConvertOrderToSale
         Dim tempFree As Object
         Dim tempschper As Object
         Dim asCmpD As Object
-        Dim asChkPrCode As Object
         Dim asCmpDArr As Object
         Dim cmpar1 As Object
         Dim cmpar2 As Object
