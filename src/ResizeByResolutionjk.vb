@@ -59,9 +59,9 @@ Module ResizeByResolutionjk
 
         i = 0
         strSQL = "select * from parameter2 where UCASE(FieldName1)='" & "FULLSCREEN" & "'"
-        ' Cursor type 3 is adOpenStatic. A static cursor reports a real RecordCount, while a
-        ' forward-only one reports -1, which the count test below would treat as no row.
-        rd.Open(strSQL, cn, 3)
+        ' A static cursor reports a real RecordCount, while a forward-only one reports -1, which
+        ' the count test below would treat as no row.
+        rd.Open(strSQL, cn, ADODB.CursorTypeEnum.adOpenStatic)
         i = rd.RecordCount
         ' Only the first matching row is read.
         If i > 0 Then
