@@ -580,19 +580,19 @@ Partial Public Class asClsConvertOrderToSale
                         asStrMno = "1"
                     End If
 
-                    Dim asdebit As Double = 0
-                    Dim ascredit As Double = 0
+                    Dim asPartyCredit As Double = 0
+                    Dim asCashDebit As Double = 0
                     Dim asTotalCeditAfteramountinsert As Double = 0
                     Dim asTotalDebitAfteramountinsert As Double = 0
 
                     asStr = "Select debit from party where pcode=1"
-                    ascredit = as_GetValue(asStr, asCon)
+                    asCashDebit = as_GetValue(asStr, asCon)
 
                     asStr = "Select credit from party where pcode=" & asOrderSno
-                    asdebit = as_GetValue(asStr, asCon)
+                    asPartyCredit = as_GetValue(asStr, asCon)
 
-                    asTotalCeditAfteramountinsert = asdebit
-                    asTotalDebitAfteramountinsert = ascredit
+                    asTotalCeditAfteramountinsert = asPartyCredit
+                    asTotalDebitAfteramountinsert = asCashDebit
 
                     asStr = "Update party set credit=" & asTotalCeditAfteramountinsert.ToString & " where pcode=" & asOrderSno
                     asRunInsertUpdateQuery(asStr, asCon)

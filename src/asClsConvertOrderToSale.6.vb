@@ -625,23 +625,23 @@ Partial Public Class asClsConvertOrderToSale
                         moneynno = "1"
                     End If
 
-                    Dim asSaldir1 As Double = 0
-                    Dim asSaleCredit As Double = 0
-                    Dim asSaleCreditb As Double = 0
-                    Dim asSaldir1b As Double = 0
+                    Dim asPartyCredit As Double = 0
+                    Dim asCashDebit As Double = 0
+                    Dim asNewPartyCredit As Double = 0
+                    Dim asNewCashDebit As Double = 0
 
                     asSqlQry = "Select debit from party where pcode=1"
-                    asSaleCredit = CDbl(as_GetValue(asSqlQry, asCon))
+                    asCashDebit = CDbl(as_GetValue(asSqlQry, asCon))
                     asSqlQry = "Select credit from party where pcode=" & partyCodeNo
-                    asSaldir1 = CDbl(as_GetValue(asSqlQry, asCon))
+                    asPartyCredit = CDbl(as_GetValue(asSqlQry, asCon))
 
-                    asSaleCreditb = asSaldir1
+                    asNewPartyCredit = asPartyCredit
 
-                    asSaldir1b = asSaleCredit
+                    asNewCashDebit = asCashDebit
 
-                    asSqlQry = "Update party set credit=" & asSaleCreditb.ToString & " where pcode=" & partyCodeNo
+                    asSqlQry = "Update party set credit=" & asNewPartyCredit.ToString & " where pcode=" & partyCodeNo
                     asRunInsertUpdateQuery(asSqlQry, asCon)
-                    asSqlQry = "Update party set debit=" & asSaldir1b.ToString & " where pcode=1"
+                    asSqlQry = "Update party set debit=" & asNewCashDebit.ToString & " where pcode=1"
                     asRunInsertUpdateQuery(asSqlQry, asCon)
 
                     ' The party credit leg and the pcode 1 debit leg share the receipt number and

@@ -528,21 +528,21 @@ Partial Public Class asClsConvertOrderToSale
                     End If
 
                     'update cash credit
-                    Dim ExistCash As Double = 0
-                    Dim totCash As Double = 0
+                    Dim partyCredit As Double = 0
+                    Dim cashDebit As Double = 0
                     Dim newCredit As Double = 0
                     Dim newDebit As Double = 0
 
                     ' Party 1 is the cash party. The customer gets Cr entries and party 1 gets Dr
                     ' entries for the rounded invoice total.
                     aQry = "Select debit from party where pcode=1"
-                    totCash = as_GetValue(aQry, asCon)
+                    cashDebit = as_GetValue(aQry, asCon)
 
                     aQry = "Select credit from party where pcode=" & mPcode
-                    ExistCash = as_GetValue(aQry, asCon)
+                    partyCredit = as_GetValue(aQry, asCon)
 
-                    newCredit = ExistCash
-                    newDebit = totCash
+                    newCredit = partyCredit
+                    newDebit = cashDebit
 
                     '(1)update party credit
                     aQry = "Update party set credit=" & newCredit.ToString & " where pcode=" & mPcode
