@@ -1441,15 +1441,15 @@ Namespace pmsCommonNet4
                             lsMoneyNo = "1"
                         End If
 
-                        Dim cashCredit As Double = 0
+                        Dim partyCredit As Double = 0
                         Dim cashDebit As Double = 0
                         Dim newCredit As Double = 0
                         Dim newDebit As Double = 0
                         sqlquery = "Select debit from party where pcode=1"
                         cashDebit = as_GetValue(sqlquery, asCon)
-                        sqlquery = "Select credit from party where pcode=1"
-                        cashCredit = as_GetValue(sqlquery, asCon)
-                        newCredit = as_GetValue("Select credit from party where pcode=" & sNoOrder, asCon)
+                        sqlquery = "Select credit from party where pcode=" & sNoOrder
+                        partyCredit = as_GetValue(sqlquery, asCon)
+                        newCredit = partyCredit
                         newDebit = cashDebit
 
                         sqlquery = "Update party set credit=" & newCredit.ToString() & " where pcode=" & sNoOrder
