@@ -274,11 +274,11 @@ Partial Public Class asClsConvertOrderToSale
                                         freeqty = Fix(Val(freeqty))
                                         asq = Val(asq) - Val(freeqty)
                                     Else
-                                        If (asscheme <> "0" And asscheme <> "" And InStr(asscheme, "+") > 0) Then
+                                        If (asscheme <> "0" And asscheme <> "") Then
                                             Dim sparray As Object
                                             Dim schFreeQTY As Object
                                             Dim NormalQTY As Object
-                                            sparray = Split(asscheme, "+")
+                                            sparray = Split(asscheme & "+", "+")
                                             schFreeQTY = Val(sparray(0))
                                             NormalQTY = Val(sparray(1))
                                             Dim totalqtyscheme As Object

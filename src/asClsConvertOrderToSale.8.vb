@@ -296,10 +296,10 @@ Partial Public Class asClsConvertOrderToSale
                                 Else
                                     If asClaimPer <> "0" And asClaimPer <> "" Then
                                         Dim asTempArr As Object
-                                        asTempArr = Split(asClaimPer, "+")
+                                        asTempArr = Split(asClaimPer & "+", "+")
                                         Dim asTempFreeQty, asTempFreeRate As Object
                                         asTempFreeQty = Val(asTempArr(0))
-                                        asTempFreeRate = If(UBound(asTempArr) > 0, Val(asTempArr(1)), 0)
+                                        asTempFreeRate = Val(asTempArr(1))
 
                                         If Val(asSaleQty) > Val(asTempFreeQty) Then
                                             Dim mainFQty, AvgRate As Object
