@@ -59,6 +59,8 @@ Public Class OrderToSaleTests
             Assert.Equal("A1", New asClsConvertOrderToSale().asConvertOrderToSale_New_Normal("1", db.Connection(), #1/10/2026#, #1/12/2026#, "A", -1, db.Connection()))
             Assert.Equal({"1 1410 0", "11 0 510"}, TestDb.Lines(db.Table("SELECT pcode, debit, credit FROM party WHERE pcode IN (1, 11) ORDER BY pcode")))
             Assert.Equal({"Cr 11 410 12-01-2026 00:00:00", "Dr 1 410 12-01-2026 00:00:00"}, TestDb.Lines(db.Table("SELECT acctype, pcode, cramount + dramount, mdate FROM moneydetail ORDER BY acctype")))
+            ' The user log is written in the background; the test waits for it before its database goes.
+            Assert.Equal(2, db.WaitForRows(2, "SELECT * FROM UserLogProduct").Rows.Count)
         End Using
     End Sub
 
