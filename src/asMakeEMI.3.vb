@@ -14,10 +14,9 @@ Partial Public Class asMakeEMI
 
     ''' <summary>
     ''' Query text is upper-cased before it runs, so any quoted values in it reach the database in
-    ''' capitals.
+    ''' capitals. A failing statement raises its error to the caller.
     ''' </summary>
     Private Function KE_ExecuteNonQuery(query As String, G_con1 As OleDbConnection) As Object
-        On Error Resume Next
         Dim lSuccess As String = ""
         Dim cmd As New OleDbCommand(UCase(query), G_con1)
         cmd.ExecuteNonQuery()

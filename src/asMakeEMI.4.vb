@@ -8,10 +8,9 @@ Partial Public Class asMakeEMI
     ''' default of 0.
     ''' </summary>
     Private Function rKEmiRecordAdd() As Integer
-        ' Under On Error Resume Next a failing statement is skipped and the next one runs. A
-        ' failed query therefore does not stop the later deletes, inserts, the SMS or the success
-        ' message.
-        On Error Resume Next
+        ' A failing statement shows its error and ends the save before the SMS and the success
+        ' message; the function then returns 0.
+        On Error GoTo errVB6
         If LTrim(RTrim(TxtEmiSno.Text)) = "" Then
             MsgBox("Please Enter EMI Serial No.", MsgBoxStyle.Information)
             TxtEmiSno.Focus()
@@ -70,6 +69,12 @@ Partial Public Class asMakeEMI
         If cmbInterestAc.SelectedIndex < 0 Then
             MsgBox("You Must Select Account Name For Interest!", MsgBoxStyle.Information)
             cmbInterestAc.Focus()
+            Exit Function
+        End If
+        ' Journal mode credits each instalment's principal to cmbAc.
+        If CheckBox1.Checked = True And cmbAc.SelectedIndex < 0 Then
+            MsgBox("You Must Select Account Name For Principal Amount!", MsgBoxStyle.Information)
+            cmbAc.Focus()
             Exit Function
         End If
         ' The fee journal credits cmbProcFeeAc and each instalment journal credits cmbInterestAc,
@@ -208,8 +213,6 @@ Partial Public Class asMakeEMI
                     iday = emimonthvar.Substring(0, 2)
                     imonth = emimonthvar.Substring(3, 2)
                     iyear = emimonthvar.Substring(6, 4)
-                    ' After the loop MyDate1 holds the due date of the last dated row. The journal
-                    ' loop below uses it as CLEARDATE for every instalment.
                     MyDate1 = New Date(iyear, imonth, iday)
                     emimonthvar = "#" & Format(MyDate1, "MM/dd/yyyy") & "#"
                 Else
@@ -301,7 +304,7 @@ Partial Public Class asMakeEMI
                 SqlStr = "DELETE FROM [MONEYDETAIL] WHERE MNO='" & Val(txtProcFeeMNO.Text).ToString & "'"
                 KE_ExecuteNonQuery(SqlStr, cn2)
                 txtProcFeeMNO.Text = ""
-                SqlStr = "UPDATE EMI SET PROCFEEMNO='' WHERE EMINO=" & eminovar
+                SqlStr = "UPDATE EMI SET PROCFEEMNO='',PROCFEEJRL='' WHERE EMINO=" & eminovar
                 KE_ExecuteNonQuery(SqlStr, cn2)
             End If
             If Val(txtProcFeeJRL.Text) > 0 Then
@@ -309,8 +312,8 @@ Partial Public Class asMakeEMI
                 KE_ExecuteNonQuery(SqlStr, cn2)
                 SqlStr = "DELETE FROM [JOURNALDETAIL] WHERE MNO='" & Val(txtProcFeeJRL.Text).ToString & "'"
                 KE_ExecuteNonQuery(SqlStr, cn2)
-                txtProcFeeMNO.Text = ""
-                SqlStr = "UPDATE EMI SET PROCFEEMNO='' WHERE EMINO=" & eminovar
+                txtProcFeeJRL.Text = ""
+                SqlStr = "UPDATE EMI SET PROCFEEJRL='' WHERE EMINO=" & eminovar
                 KE_ExecuteNonQuery(SqlStr, cn2)
             End If
         End If
@@ -321,6 +324,8 @@ Partial Public Class asMakeEMI
         ' its old entries are deleted; otherwise a new number is taken.
         For i = 0 To Dg.Rows.Count - 1
             MyContra = 1
+            ' Each instalment's journal is cleared on its own due date.
+            If IsDate(Dg(1, i).Value) Then MyDate1 = CDate(Dg(1, i).Value)
             Dim MNO1 As Integer = 0
             If IsDBNull(Dg.Rows(i).Cells(6).Value) Then
             Else
@@ -413,7 +418,7 @@ Partial Public Class asMakeEMI
 
 errVB6:
         MsgBox(Err.Description)
-        Resume Next
+        If Not IsNothing(cn2) Then cn2.Close()
         SqlStr = Nothing
         recCount = 0
         newDT = Nothing

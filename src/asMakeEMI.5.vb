@@ -295,7 +295,7 @@ Partial Public Class asMakeEMI
 
         If cn.State = ConnectionState.Open Then
             If Not IsNothing(cn) Then
-                If cn.State = ConnectionState.Closed Then
+                If cn.State = ConnectionState.Open Then
                     cn.Close()
                 End If
             End If
@@ -303,7 +303,8 @@ Partial Public Class asMakeEMI
 
     End Sub
     Private Sub rkEmiRecordDelete()
-        On Error Resume Next
+        ' A failing statement shows its error and ends the delete without the success message.
+        On Error GoTo errVB6
 
         Dim asSql As String = ""
 
@@ -333,7 +334,7 @@ Partial Public Class asMakeEMI
         If totPaid > 0 Then
             MsgBox("Sorry! Can not DELETE current EMI as some of Installments was/were paid.")
             If Not IsNothing(cn) Then
-                If cn.State = ConnectionState.Closed Then
+                If cn.State = ConnectionState.Open Then
                     cn.Close()
                 End If
             End If
@@ -375,7 +376,7 @@ Partial Public Class asMakeEMI
 
         If cn.State = ConnectionState.Open Then
             If Not IsNothing(cn) Then
-                If cn.State = ConnectionState.Closed Then
+                If cn.State = ConnectionState.Open Then
                     cn.Close()
                 End If
             End If
@@ -390,6 +391,11 @@ Partial Public Class asMakeEMI
         TxtEmiSno.Text = ""
         TxtEmiSno.Text = asEmino.ToString()
         TxtLoanAmt.Focus()
+        Exit Sub
+
+errVB6:
+        MsgBox(Err.Description)
+        If Not IsNothing(cn) Then cn.Close()
     End Sub
 
     ''' <summary>

@@ -648,8 +648,8 @@ Partial Public Class asMakeEMI
     End Sub
 
     Private Sub BtnAccept_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles BtnAccept.Click
-        ' With On Error Resume Next, an error inside rKEmiRecordAdd skips the assignment and
-        ' RESULT stays 0. Printing and hiding are then skipped, but the user log below still runs.
+        ' rKEmiRecordAdd returns 0 when the save is refused or fails. Printing and hiding are then
+        ' skipped, but the user log below still runs.
         On Error Resume Next
         Dim RESULT As Integer = 0
 

@@ -156,9 +156,12 @@ Partial Public Class asMakeEMI
         Dim dblPeriods As Double = dblEMINo
         ' Reducing-balance instalment P*r*(1+r)^n/((1+r)^n-1), with r as the monthly rate in
         ' percent divided by 100. For example, 100000 at 12% for 12 instalments gives r = 0.01 and
-        ' about 8884.88, shown as 8885. A zero rate makes the denominator zero, so the result is
-        ' not a finite number.
-        dblEMIAmount = dblPrincipal * (dblRate / 100 * (((1 + dblRate / 100) ^ dblPeriods) / (((1 + dblRate / 100) ^ dblPeriods) - 1)))
+        ' about 8884.88, shown as 8885. An interest-free plan divides the loan by the instalments.
+        If dblRate = 0 Then
+            dblEMIAmount = dblPrincipal / dblPeriods
+        Else
+            dblEMIAmount = dblPrincipal * (dblRate / 100 * (((1 + dblRate / 100) ^ dblPeriods) / (((1 + dblRate / 100) ^ dblPeriods) - 1)))
+        End If
         TxtEmiAmtGen.Text = Format(dblEMIAmount, "#######0")
         dblEMI = Nothing
         dblIntRate = Nothing

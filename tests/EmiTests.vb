@@ -29,6 +29,11 @@ Public Class EmiTests
                                                    Assert.Equal("1", emi.TxtEmiSno.Text)
                                                    Assert.Equal(1, db.Table("SELECT * FROM xxx WHERE sno = 'EMI1'").Rows.Count)
                                                    emi.DtpEmiDate.Value = #1/15/2026#
+                                                   ' An interest-free plan: the loan divided by the instalments.
+                                                   emi.txtInterest.Text = "0"
+                                                   emi.TxtEmiNo.Text = "3"
+                                                   emi.btnGenEmi.PerformClick()
+                                                   Assert.Equal("3000", emi.TxtEmiAmtGen.Text)
                                                    emi.txtInterest.Text = "12"
                                                    emi.TxtEmiNo.Text = "3"
                                                    emi.txtProcFee.Text = "500"
@@ -67,15 +72,18 @@ Public Class EmiTests
             Dim first As DataTable = db.Table("SELECT ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT FROM JOURNALDETAIL WHERE MNO = ? ORDER BY MNO2, PCODE", CStr(detail.Rows(0)("JRLNO")))
             Assert.Equal({"DR 11", "CR 42", "CR 51"}, first.Rows.Cast(Of DataRow)().Select(Function(r) r("ACCTYPE") & " " & r("PCODE")).ToArray())
             Assert.Equal(CDbl(detail.Rows(0)("EMIAMOUNT")), CDbl(first.Rows(0)("DRAMOUNT")))
+            ' Each instalment's journal is cleared on its own due date.
+            Assert.Equal({#1/15/2026#, #3/15/2026#}, {0, 2}.Select(Function(n) CDate(db.Table("SELECT CLEARDATE FROM JOURNAL WHERE MNO = ?", CStr(detail.Rows(n)("JRLNO"))).Rows(0)(0))))
             Assert.StartsWith("P-EMI- INVNO: S7, TYPE: SALE,", CStr(db.Table("SELECT NARRATION FROM JOURNAL WHERE MNO = ?", CStr(detail.Rows(0)("JRLNO"))).Rows(0)(0)))
             Assert.Equal(0, db.Table("SELECT * FROM xxx").Rows.Count)
             Assert.Equal(1, db.WaitForRows(1, "SELECT * FROM USERLOG WHERE Rtype = 'EMI GENERATION'").Rows.Count)
         End Using
     End Sub
 
-    ' E2: the stand-alone EMI: party from the name list, a MANUAL daily schedule saved in the
-    ' other mode (interest journals only), reloaded by number with its start date, modified
-    ' keeping its dates, deleted with its postings; Reject releases the number the form holds.
+    ' E2: the stand-alone EMI: party from the name list, a MANUAL daily schedule saved with a fee
+    ' in the other mode (interest journals only), reloaded by number with its start date, modified
+    ' keeping its dates and without the fee, deleted with its postings; Reject releases the number
+    ' the form holds.
     <Fact>
     Public Sub StandAloneEmiSavesReloadsModifiesDeletesAndRejects()
         Using db As New TestDb()
@@ -95,9 +103,18 @@ Public Class EmiTests
                 f.txtInterest.Text = "1000"
                 f.TxtEmiNo.Text = "3"
                 f.cmbInterestAc.SelectedIndex = 1
-                f.CheckBox1.Checked = False
                 f.btnGenEmi.PerformClick()
                 Assert.Equal({"15-01-2026|3333|333.33|2999.67|6000", "16-01-2026|3333|333.33|2999.67|3000", "17-01-2026|3334|333.34|3000.66|0"}, Grid(f))
+                ' Journal mode needs the principal account.
+                f.cmbAc.SelectedIndex = -1
+                Using d As New Dialogs(DialogResult.OK)
+                    f.BtnAccept.PerformClick()
+                    Assert.Contains(d.Seen, Function(m) m.EndsWith("You Must Select Account Name For Principal Amount!"))
+                End Using
+                Assert.Equal(0, db.Table("SELECT * FROM EMI").Rows.Count)
+                f.CheckBox1.Checked = False
+                f.txtProcFee.Text = "500"
+                f.cmbProcFeeAc.SelectedIndex = 0
                 Using New Dialogs(DialogResult.No)
                     f.BtnAccept.PerformClick()
                 End Using
@@ -107,7 +124,7 @@ Public Class EmiTests
                 Assert.Equal(3, detail.Rows.Count)
                 Dim interest As DataTable = db.Table("SELECT ACCTYPE, PCODE, DRAMOUNT, CRAMOUNT FROM JOURNALDETAIL WHERE MNO = ? ORDER BY MNO2", CStr(detail.Rows(0)("JRLNO")))
                 Assert.Equal({"DR 11 333.33", "CR 42 333.33"}, interest.Rows.Cast(Of DataRow)().Select(Function(r) r("ACCTYPE") & " " & r("PCODE") & " " & (CDbl(r("DRAMOUNT")) + CDbl(r("CRAMOUNT")))).ToArray())
-                Assert.Equal(0, db.Table("SELECT * FROM MONEY").Rows.Count)
+                Assert.Equal(1, db.Table("SELECT * FROM MONEY").Rows.Count)
 
                 f.TxtEmiSno.Text = "1"
                 Assert.Equal("&Modify", f.BtnAccept.Text)
@@ -115,10 +132,14 @@ Public Class EmiTests
                 Assert.Equal(3, f.Dg.Rows.Count)
                 Assert.Equal(#1/15/2026#, f.DtpEmiDate.Value.Date)
                 f.txtremarks.Text = "SECOND"
+                ' The fee taken off: its entries go and the plan keeps no link to them.
+                f.txtProcFee.Text = "0"
                 Using New Dialogs(DialogResult.No)
                     f.BtnAccept.PerformClick()
                 End Using
-                Dim saved As DataRow = db.Table("SELECT REMARKS, EMISTARTDATE FROM EMI WHERE EMINO = 1").Rows(0)
+                Dim saved As DataRow = db.Table("SELECT REMARKS, EMISTARTDATE, PROCFEEMNO, PROCFEEJRL FROM EMI WHERE EMINO = 1").Rows(0)
+                Assert.Equal({"", ""}, {saved("PROCFEEMNO").ToString(), saved("PROCFEEJRL").ToString()})
+                Assert.Equal(0, db.Table("SELECT * FROM MONEY").Rows.Count)
                 Assert.Equal("SECOND", CStr(saved("REMARKS")))
                 Assert.Equal(#1/15/2026#, CDate(saved("EMISTARTDATE")).Date)
                 Assert.Equal({#1/15/2026#, #1/16/2026#, #1/17/2026#}, db.Table("SELECT EMIMONTH FROM EMIDETAIL ORDER BY MONTHNO").Rows.Cast(Of DataRow)().Select(Function(r) CDate(r(0))))
@@ -129,7 +150,7 @@ Public Class EmiTests
                     f.BtnDelete.PerformClick()
                 End Using
                 Assert.Equal(0, db.Table("SELECT * FROM EMI").Rows.Count + db.Table("SELECT * FROM EMIDETAIL").Rows.Count + db.Table("SELECT * FROM JOURNALDETAIL").Rows.Count)
-                Assert.Equal(3, db.WaitForRows(3, "SELECT * FROM USERLOG WHERE Recno = '1'").Rows.Count)
+                Assert.Equal(4, db.WaitForRows(4, "SELECT * FROM USERLOG WHERE Recno = '1'").Rows.Count)
 
             Finally
                 f.Close()
