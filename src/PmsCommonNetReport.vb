@@ -191,7 +191,7 @@ Public Class PmsCommonNetReport
                 D12 = row("phone1").ToString
                 D13 = row("Salesman").ToString
                 D14 = row("districtname").ToString
-                D8 = row("LoanType")
+                D8 = row("LoanType").ToString
                 I2 = row("pcode")
                 I3 = row("SalesManNo")
                 D4 = Val(row("LoanAmount").ToString)
@@ -200,8 +200,8 @@ Public Class PmsCommonNetReport
                 D6 = Val(row("InterestRate").ToString)
                 D15 = row("lStyle")
                 D9 = row("Lclosed")
-                D11 = row("Documents")
-                D3 = row("Narration")
+                D11 = row("Documents").ToString
+                D3 = row("Narration").ToString
                 ' temp1 columns are generic, and this report maps them as follows. dinteger holds
                 ' LoanID and ddate1 the loan date. dstring to dstring5 hold the name, address,
                 ' phone, salesman, district and loan type. dinteger1 and dlong hold the party and
@@ -739,12 +739,12 @@ f:
 
             For Each row As DataRow In lodat.Rows
                 I5 = Val(row("CloseID").ToString)
-                D8 = row("LoanType")
+                D8 = row("LoanType").ToString
                 D1 = row("pname")
                 I2 = row("pcode")
                 D4 = Val(row("LoanAmount").ToString)
                 D2 = row("CloseDate")
-                D7 = row("DocumentRemarks")
+                D7 = row("DocumentRemarks").ToString
                 D9 = row("Remarks")
                 D6 = Val(row("FinalInterest").ToString)
 
@@ -912,12 +912,12 @@ f:
 
             For Each row As DataRow In lodat.Rows
                 I5 = Val(row("CloseID").ToString)
-                D8 = row("LoanType")
+                D8 = row("LoanType").ToString
                 D1 = row("pname")
                 I2 = row("pcode")
                 D4 = Val(row("LoanAmount").ToString)
                 D2 = row("CloseDate")
-                D7 = row("DocumentRemarks")
+                D7 = row("DocumentRemarks").ToString
                 D9 = row("Remarks")
                 D6 = Val(row("FinalInterest").ToString)
 

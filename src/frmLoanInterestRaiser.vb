@@ -240,6 +240,7 @@ Partial Public Class frmLoanInterestRaiser
             End If
             If r.Item("LoanTenure") = 0 Then
                 r.Item("LoanTenure") = 1
+                fd = fromDate
             Else
                 fd = r.Item("InterestDuesDate")
             End If
@@ -338,7 +339,7 @@ Partial Public Class frmLoanInterestRaiser
     End Function
 
     Public Sub ModfyJournal(ByVal asCon As OleDbConnection)
-        On Error Resume Next
+        On Error GoTo ModifyFailed
         Dim prevSR As Long = 0, i As Integer = 0
         prevSR = txtSrNo.Text
 
@@ -391,9 +392,12 @@ Partial Public Class frmLoanInterestRaiser
             End Using
 
         Next
+        Exit Sub
+ModifyFailed:
+        MsgBox(Err.Description)
     End Sub
     Public Sub CreateJournal(ByVal asCon As OleDbConnection)
-        On Error Resume Next
+        On Error GoTo RaiseFailed
 
         Dim prevSR As Long = 0, i As Integer = 0
         prevSR = txtSrNo.Text
@@ -479,7 +483,9 @@ Partial Public Class frmLoanInterestRaiser
             Common.WindowsPrintingCustomDLL("LOANINTERESTCLUB", Val(txtSrNo.Text), "", 0, 0, 0, "", "", lblConStr.Text.Trim)
         End If
         txtSrNo.Text = SK_NewMultiIntSNo("srno", "LoanInterest", G_con, "", "")
-
+        Exit Sub
+RaiseFailed:
+        MsgBox(Err.Description)
     End Sub
     Private Sub btnRaiseInterest_Click(sender As System.Object, e As System.EventArgs) Handles btnRaiseInterest.Click
         On Error Resume Next

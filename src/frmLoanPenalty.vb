@@ -245,9 +245,9 @@ Public Class frmLoanPenalty
             Dim LoanFineType As Integer = tmpTable.Rows(0)("FineCalcType")
 
             If LoanFineType = 1 Then
-                Me.lblamountday.Text = "Amt/Day"
-            ElseIf LoanFineType = 2 Then
                 Me.lblamountday.Text = "% / Annum"
+            ElseIf LoanFineType = 2 Then
+                Me.lblamountday.Text = "Amt/Day"
             ElseIf LoanFineType = 3 Then
                 Me.lblamountday.Text = "Lump Sum Amount"
             End If

@@ -122,6 +122,23 @@ Public Class LoanTests
         End Using
     End Sub
 
+    ' A daily loan without a tenure gets a period a day from the start of the range, also after
+    ' another daily loan.
+    <Fact>
+    Public Sub DailyLoanWithoutTenureAfterAnother()
+        Using db As New TestDb()
+            AddCompanyAndParties(db)
+            AddLoan(db, 1, 11, 1, 30, "Percent", 12, 10000, #1/1/2026#)
+            AddLoan(db, 2, 12, 1, 0, "Amount", 10, 10000, #1/2/2026#)
+            Dim f As frmLoanInterestRaiser = RaiserFinds(#1/1/2026#, #1/4/2026#, db)
+            Try
+                Assert.Equal({"1", "2", "2", "2", "2"}, f.dg.Rows.Cast(Of DataGridViewRow)().Select(Function(r) CStr(r.Cells(1).Value)))
+            Finally
+                f.Close()
+            End Try
+        End Using
+    End Sub
+
     ' The interest raiser, opened as the host does, listing the CC loans' periods of a range.
     Private Shared Function RaiserFinds(ByVal fromDate As Date, ByVal toDate As Date, ByVal db As TestDb) As frmLoanInterestRaiser
         Call New xmlUtility().pmsOpenLoanInterestRaiser(db.ConStr)
@@ -189,6 +206,7 @@ Public Class LoanTests
             Dim f As frmLoanPenalty = Application.OpenForms.OfType(Of frmLoanPenalty)().Single()
             Try
                 PickIn(f.TxtPartyName, "RAMESH")
+                Assert.Equal("Amt/Day", f.lblamountday.Text)
                 f.txtpenaltydate.Text = "20/03/2026"
                 f.btnok.PerformClick()
                 Assert.Equal(1, f.dg.Rows.Count)
@@ -318,6 +336,15 @@ Public Class LoanTests
                     Assert.NotNull(register(db.ConStr))
                 End Using
                 Assert.Equal(1L, CLng(db.Table("SELECT COUNT(*) FROM temp1").Rows(0)(0)))
+            Next
+            ' A closed loan without document remarks or loan type, after one with them.
+            db.Exec("UPDATE LoanAllotment SET LoanType = NULL WHERE LoanID = 3")
+            db.Exec("INSERT INTO LoanCloser (CloseID, CloseDate) VALUES (3, ?)", #7/1/2026#)
+            For Each register As Func(Of String, Object) In New Func(Of String, Object)() {AddressOf report.pmsLoanPenalty, AddressOf report.pmsLoanCloseRegister}
+                Using New Dialogs(DialogResult.OK, Function(d) PickRange(d, "11"))
+                    register(db.ConStr)
+                End Using
+                Assert.Equal({"1 CC Loan RETURNED", "3  "}, TestDb.Lines(db.Table("SELECT dinteger, dstring, dstring2 FROM temp1 ORDER BY dinteger")))
             Next
         End Using
     End Sub
