@@ -976,7 +976,7 @@ L0:
         Dim ChkJKSnoForRejSql As String = String.Empty
 
         If Not IsNothing(currSno) Then
-            ChkJKSnoForRejSql = currSno.Text
+            ChkJKSnoForRejSql = P_Sno
         Else
             ChkJKSnoForRejSql = P_Sno
         End If
@@ -1215,7 +1215,7 @@ L3:
         Dim tbl_jk As String = String.Empty
 
 
-        tbl_jk = tbl.ToLower & R_Col
+        tbl_jk = tbl_.ToLower & R_Col
 
         Dim tran_jk As OleDbTransaction
 

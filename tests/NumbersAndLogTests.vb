@@ -1,9 +1,9 @@
 Imports pmsCommonNet4
 
 Public Class NumbersAndLogTests
-    Private Shared Function NextJournalNo(ByVal pool As pmsEssGbNetAll) As String
+    Private Shared Function NextJournalNo(ByVal pool As pmsEssGbNetAll, Optional ByVal table As String = "journal") As String
         Dim box As New TextBox()
-        pool.JK_NewMultiSeriesNo_All(box, "", Format(Today, "dd/MM/yyyy"), "0", "journal", "mno", "mdate", False, 0, "1111111", 1)
+        pool.JK_NewMultiSeriesNo_All(box, "", Format(Today, "dd/MM/yyyy"), "0", table, "mno", "mdate", False, 0, "1111111", 1)
         Return box.Text
     End Function
 
@@ -22,6 +22,12 @@ Public Class NumbersAndLogTests
             pool.JK_AcceptAll(first, "journal", "1111111")
             Dim second As String = NextJournalNo(pool)
             Assert.Equal(Val(first) + 1, Val(second))
+            ' Rejected from a window whose number box is empty, the number loses its lock too.
+            pool.JK_RejectAll(second, "journal", "1111111", 1, New TextBox())
+            Assert.Equal(0, db.Table("SELECT * FROM XXX").Rows.Count)
+            ' A table name in brackets: the lock is found and released on accept.
+            pool.JK_AcceptAll(NextJournalNo(pool, "[journal]"), "[journal]", "1111111")
+            Assert.Equal(0, db.Table("SELECT * FROM XXX").Rows.Count)
         End Using
     End Sub
 
