@@ -6,9 +6,8 @@ Partial Public Class pmsCalvotix
 
     Private Function asMakeOrderFactoryWise() As ArrayList
 
-        ' Any failing statement is skipped and execution continues with the next one, so a failed
-        ' query or conversion does not stop the run.
-        On Error Resume Next
+        ' A failing statement shows its error and ends the run, which then returns Nothing.
+        On Error GoTo MakeFailed
 
         Dim alCustindIdWise As New ArrayList
         Dim alList As New ArrayList
@@ -68,8 +67,8 @@ Partial Public Class pmsCalvotix
 
             msg = "Web order found converted in ORDER For Date: " & Format(dtPick.Value.Date, "dd/MM/yyyy") & ". Do you want to OVERWRITE?" & vbCrLf & "Note: If you click YES, old ORDER will be OVERWRITTEN."
             If MsgBox(msg, vbYesNo + vbQuestion, "Confirm Overwrite") = vbNo Then
-                ' Nothing means the user declined or the overwrite was refused. An empty list
-                ' means nothing was saved.
+                ' Nothing means the user declined, the overwrite was refused or a statement
+                ' failed. An empty list means nothing was saved.
                 Return Nothing
             End If
 
@@ -431,6 +430,9 @@ Partial Public Class pmsCalvotix
             dtPick.Value = Now.Date
         End If
         Return alRowIndex
+MakeFailed:
+        MsgBox(Err.Description)
+        Return Nothing
 
     End Function
 

@@ -13,9 +13,8 @@ Partial Public Class pmsCalvotix
     ''' empty list means nothing was saved.
     ''' </summary>
     Private Function asMakeOrderPartyWise() As ArrayList
-        ' Any failing statement is skipped and the next one runs, so a failed insert neither stops
-        ' the loop nor keeps the order out of the returned list.
-        On Error Resume Next
+        ' A failing statement shows its error and ends the run, which then returns Nothing.
+        On Error GoTo MakeFailed
         Dim Cnt As Integer
         Dim gl1 As ArrayList
         gl1 = New ArrayList
@@ -366,6 +365,9 @@ Partial Public Class pmsCalvotix
             dtPick.Value = Now.Date
         End If
         Return lb2
+MakeFailed:
+        MsgBox(Err.Description)
+        Return Nothing
     End Function
     ''' <summary>
     ''' Returns saleRate from the first matching web order detail row, or 0 when none matches. The

@@ -6,12 +6,11 @@ Partial Public Class pmsCalvotix
     ''' <summary>
     ''' Replaces that day's orders with one OrderIn per distinct key in the grid's factory cell
     ''' Tags. It returns "narration|PMS|factory|PMS|sno|PMS|itemcount" strings, or Nothing if the
-    ''' user declines or the day's orders are already invoiced.
+    ''' user declines, the day's orders are already invoiced or a statement fails.
     ''' </summary>
     Private Function asMakeOrderFactoryWise_1() As ArrayList
-        ' With On Error Resume Next, any failing query, insert or cast is skipped and the next
-        ' statement runs, so no error reaches the caller.
-        On Error Resume Next
+        ' A failing statement shows its error and ends the run, which then returns Nothing.
+        On Error GoTo MakeFailed
         Dim arr As New ArrayList
         Dim narArr As New ArrayList
         Dim mycol As Integer = 0
@@ -274,6 +273,9 @@ Partial Public Class pmsCalvotix
             dtPick.Value = Now.Date
         End If
         Return arr1
+MakeFailed:
+        MsgBox(Err.Description)
+        Return Nothing
     End Function
 
 End Class
