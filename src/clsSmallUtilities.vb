@@ -1081,6 +1081,8 @@ Public Class clsSmallUtilities
                 ocon.Close()
             End If
             e.Result = tbl1
+        Else
+            ocon.Close()
         End If
         vcmd = Nothing
 
