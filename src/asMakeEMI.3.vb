@@ -20,7 +20,7 @@ Partial Public Class asMakeEMI
         Dim lSuccess As String = ""
         Dim cmd As New OleDbCommand(UCase(query), G_con1)
         cmd.ExecuteNonQuery()
-        If Err.Number = 0 Then lSuccess = "Record Added Successfully"
+        lSuccess = "Record Added Successfully"
         KE_ExecuteNonQuery = lSuccess
         Exit Function
         lSuccess = vbNullString

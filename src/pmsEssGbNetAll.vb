@@ -973,16 +973,8 @@ L0:
             JK_CmdSP.Dispose()
         End Try
 
-        Dim ChkJKSnoForRejSql As String = String.Empty
-
-        If Not IsNothing(currSno) Then
-            ChkJKSnoForRejSql = P_Sno
-        Else
-            ChkJKSnoForRejSql = P_Sno
-        End If
-
         Dim chk As Integer = 0
-        If SK_StrSnoExistDAOAll(tbl_11_2 & ChkJKSnoForRejSql, "sno", "XXX", rejWndId, "windowid") = True Then
+        If SK_StrSnoExistDAOAll(tbl_11_2 & P_Sno, "sno", "XXX", rejWndId, "windowid") = True Then
             If rejWndId.Trim = "" Then
                 strsql_1 = "Delete * from xxx  where ucase(sno) = ? and ucase(CL) = ?"
             Else

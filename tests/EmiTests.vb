@@ -35,7 +35,6 @@ Public Class EmiTests
                                                    emi.btnGenEmi.PerformClick()
                                                    Assert.Equal("3000", emi.TxtEmiAmtGen.Text)
                                                    emi.txtInterest.Text = "12"
-                                                   emi.TxtEmiNo.Text = "3"
                                                    emi.txtProcFee.Text = "500"
                                                    emi.cmbProcFeeAc.SelectedIndex = 0
                                                    emi.cmbInterestAc.SelectedIndex = 1
