@@ -110,7 +110,7 @@ Module Common
         ' is always 'Programmer'. The four ? are bound by position, so the parameters must be
         ' added in the order Rtype, Recno, Cname, ValueText.
         SettingString = "INSERT INTO USERLOG(Username , Udate , Utime , Rtype , Recno, Cname,ValueText, UserLogNumber,EntryMode,RemarksStyle)" & _
-                        "VALUES('Programmer',#" & Format(Date.Now, "MM/dd/yyyy") & "#,#" & Format(Date.Now, "hh:mm:ss tt") & "#,?,?,?,?," & LastVal.ToString() & "," & EntryMode & "," & RemarksStyle.ToString() & " )"
+                        "VALUES('Programmer',#" & Format(Date.Now, "MM\/dd\/yyyy") & "#,#" & Format(Date.Now, "hh:mm:ss tt") & "#,?,?,?,?," & LastVal.ToString() & "," & EntryMode & "," & RemarksStyle.ToString() & " )"
 
         DT = 0
         Using MYCOMM = New OleDbCommand()
@@ -385,7 +385,7 @@ L0:
         mDv = dtSale.DefaultView
         ' DataView filters take # date literals in MM/dd/yyyy whatever the culture, so the cutoff
         ' is formatted that way. Rows dated exactly cdt2 are kept.
-        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM/dd/yyyy") & "#"
+        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM\/dd\/yyyy") & "#"
         mDv.Sort = "invdate asc"
 
         For i As Integer = 0 To mDv.Count - 1
@@ -418,7 +418,7 @@ L0:
 
         mDv = New DataView
         mDv = dtPack.DefaultView
-        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM/dd/yyyy") & "#"
+        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM\/dd\/yyyy") & "#"
         mDv.Sort = "invdate asc"
         For i As Integer = 0 To mDv.Count - 1
             TempRow = dt2.NewRow()
@@ -442,7 +442,7 @@ L0:
 
         mDv = New DataView
         mDv = dtTout.DefaultView
-        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM/dd/yyyy") & "#"
+        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM\/dd\/yyyy") & "#"
         mDv.Sort = "invdate asc"
         For i As Integer = 0 To mDv.Count - 1
             TempRow = dt2.NewRow()
@@ -467,7 +467,7 @@ L0:
 
         mDv = New DataView
         mDv = dtCredit.DefaultView
-        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM/dd/yyyy") & "#"
+        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM\/dd\/yyyy") & "#"
         mDv.Sort = "invdate asc"
         For i As Integer = 0 To mDv.Count - 1
             TempRow = dt2.NewRow()
@@ -493,7 +493,7 @@ L0:
 
         mDv = New DataView
         mDv = dtMoney.DefaultView
-        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM/dd/yyyy") & "#"
+        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM\/dd\/yyyy") & "#"
         mDv.Sort = "invdate asc"
 
         For i As Integer = 0 To mDv.Count - 1
@@ -528,7 +528,7 @@ L0:
 
         mDv = New DataView
         mDv = dtJournal.DefaultView
-        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM/dd/yyyy") & "#"
+        mDv.RowFilter = "invdate<=#" & Format((cdt2), "MM\/dd\/yyyy") & "#"
         mDv.Sort = "invdate asc"
 
         Dim myJBal As Double

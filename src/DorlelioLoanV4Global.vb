@@ -1127,7 +1127,7 @@ L1:     If Err.Number = "-2147217887" Then
 
         sqlstr1 = ""
         sqlstr1 = "Insert into xxx ([Sno],[Name],[No],[CL],[Date],[Time])" & _
-               "values(?,?,?,?,'" & Format(asToday, "MM/dd/yyyy") & "','" & asTime & "')"
+               "values(?,?,?,?,'" & Format(asToday, "MM\/dd\/yyyy") & "','" & asTime & "')"
         Using com As New System.Data.OleDb.OleDbCommand
             com.Connection = asCon
             com.CommandText = sqlstr1

@@ -69,8 +69,8 @@ Public Class PmsCommonNetReport
         ' Jet reads #...# date literals month first whatever the locale, so the SQL range is
         ' formatted MM/dd/yyyy. The heading below uses dd/MM/yy only for display. Both are built
         ' after the dialog, so they use cdt1 and cdt2 as they stand then.
-        Dim pfr As String = Format(cdt1, "MM/dd/yyyy")
-        Dim pto As String = Format(cdt2, "MM/dd/yyyy")
+        Dim pfr As String = Format(cdt1, "MM\/dd\/yyyy")
+        Dim pto As String = Format(cdt2, "MM\/dd\/yyyy")
         docino = cdt1
         nodoc = cdt2
         Dim csql As String
@@ -288,8 +288,8 @@ f:
             End If
         End If
 
-        Dim pfr As String = Format(cdt1, "MM/dd/yyyy")
-        Dim pto As String = Format(cdt2, "MM/dd/yyyy")
+        Dim pfr As String = Format(cdt1, "MM\/dd\/yyyy")
+        Dim pto As String = Format(cdt2, "MM\/dd\/yyyy")
         docino = cdt1
         nodoc = cdt2
         Dim csql As String
@@ -467,8 +467,8 @@ f:
             End If
         End If
 
-        Dim pfr As String = Format(cdt1, "MM/dd/yyyy")
-        Dim pto As String = Format(cdt2, "MM/dd/yyyy")
+        Dim pfr As String = Format(cdt1, "MM\/dd\/yyyy")
+        Dim pto As String = Format(cdt2, "MM\/dd\/yyyy")
         docino = cdt1
         nodoc = cdt2
         Dim csql As String
@@ -641,8 +641,8 @@ f:
             End If
         End If
 
-        Dim pfr As String = Format(cdt1, "MM/dd/yyyy")
-        Dim pto As String = Format(cdt2, "MM/dd/yyyy")
+        Dim pfr As String = Format(cdt1, "MM\/dd\/yyyy")
+        Dim pto As String = Format(cdt2, "MM\/dd\/yyyy")
         docino = cdt1
         nodoc = cdt2
         Dim csql As String
@@ -816,8 +816,8 @@ f:
             End If
         End If
 
-        Dim pfr As String = Format(cdt1, "MM/dd/yyyy")
-        Dim pto As String = Format(cdt2, "MM/dd/yyyy")
+        Dim pfr As String = Format(cdt1, "MM\/dd\/yyyy")
+        Dim pto As String = Format(cdt2, "MM\/dd\/yyyy")
         docino = cdt1
         nodoc = cdt2
         Dim csql As String
@@ -993,8 +993,8 @@ f:
             End If
         End If
 
-        Dim pfr As String = Format(cdt1, "MM/dd/yyyy")
-        Dim pto As String = Format(cdt2, "MM/dd/yyyy")
+        Dim pfr As String = Format(cdt1, "MM\/dd\/yyyy")
+        Dim pto As String = Format(cdt2, "MM\/dd\/yyyy")
         docino = cdt1
         nodoc = cdt2
         Dim csql As String

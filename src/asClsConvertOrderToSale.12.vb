@@ -66,7 +66,7 @@ Partial Public Class asClsConvertOrderToSale
         ' method is formatted MM/dd/yyyy.
         Strsql = "Select distinct orderin.pcode, orderindetail.vehicleno from " & _
                  "orderin inner join orderindetail on orderin.sno=orderindetail.sno " & _
-                 "where orderin.date =#" & Format(asDate, "MM/dd/yyyy") & "#  and orderin.sno in (" & asSnoList & ") "
+                 "where orderin.date =#" & Format(asDate, "MM\/dd\/yyyy") & "#  and orderin.sno in (" & asSnoList & ") "
 
         asPartyTable = asFillDataTable(Strsql, asCon)
         For i1 = 0 To asPartyTable.Rows.Count - 1
@@ -79,7 +79,7 @@ Partial Public Class asClsConvertOrderToSale
 
             ' This loads all of the party's orders on asDate, not only the selected ones. Its
             ' first row supplies the salesperson, and the table is reused later for invmaxno.
-            Strsql = "select * from orderin where pcode =" & partyCode & " and date=#" & Format(asDate, "MM/dd/yyyy") & "#"
+            Strsql = "select * from orderin where pcode =" & partyCode & " and date=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
             asPartyTable1 = asFillDataTable(Strsql, asCon)
 
             Dim invSeries As String = ""
@@ -115,16 +115,16 @@ Partial Public Class asClsConvertOrderToSale
             ' counted as 0. 2 takes services and goods with an unknown rate. Only lines with
             ' quantity still pending (quantity > releaseqty) are picked.
             If CatType = -1 Then
-                Strsql = "Select orderindetail.* from orderin inner join orderindetail on orderin.sno=orderindetail.sno  where orderin.pcode=" & partyCode & " AND orderindetail.vehicleno=" & asPartyTable.Rows(i1).Item("vehicleno") & " and quantity>releaseqty   and orderin.[date]=#" & Format(asDate, "MM/dd/yyyy") & "#"
+                Strsql = "Select orderindetail.* from orderin inner join orderindetail on orderin.sno=orderindetail.sno  where orderin.pcode=" & partyCode & " AND orderindetail.vehicleno=" & asPartyTable.Rows(i1).Item("vehicleno") & " and quantity>releaseqty   and orderin.[date]=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
             ElseIf CatType = 1 Then
                 Strsql = "Select orderindetail.* from ((orderin inner join orderindetail on orderin.sno=orderindetail.sno) " & _
                 " left join product on orderindetail.pno1=product.pno1) " & _
                 " where orderin.pcode=" & partyCode & " and orderindetail.vehicleno=" & asPartyTable.Rows(i1).Item("vehicleno") & " AND orderindetail.quantity>orderindetail.releaseqty and " & _
-                " iif(Product.gstProdCategory is null,0,Product.gstProdCategory) in (1,0)  and orderin.[date]=#" & Format(asDate, "MM/dd/yyyy") & "#"
+                " iif(Product.gstProdCategory is null,0,Product.gstProdCategory) in (1,0)  and orderin.[date]=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
             ElseIf CatType = 2 Then
                 Strsql = "Select orderindetail.* from ((orderin inner join orderindetail on orderin.sno=orderindetail.sno) " & _
                 " left join product on orderindetail.pno1=product.pno1) " & _
-                " where orderin.pcode=" & partyCode & " and orderindetail.vehicleno=" & asPartyTable.Rows(i1).Item("vehicleno") & " AND orderindetail.quantity>orderindetail.releaseqty and Product.gstProdCategory in (2,3)   and orderin.[date]=#" & Format(asDate, "MM/dd/yyyy") & "#"
+                " where orderin.pcode=" & partyCode & " and orderindetail.vehicleno=" & asPartyTable.Rows(i1).Item("vehicleno") & " AND orderindetail.quantity>orderindetail.releaseqty and Product.gstProdCategory in (2,3)   and orderin.[date]=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
             End If
 
             ' gstprodcategory=0 for goods
@@ -188,40 +188,40 @@ Partial Public Class asClsConvertOrderToSale
                     If negativebillin = 0 Then
                         ' AND binds tighter than OR, so the second branch also returns batches of
                         ' the product that have no expiry date, whatever their batch number.
-                        Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And batchno='" & narrationSql & "' And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And ExpDate is Null"
+                        Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And batchno='" & narrationSql & "' And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And ExpDate is Null"
                     Else
                         If SchemeType = 1 Then
                             If asSelectParameter_dt.Rows(0).Item("negativebilling") = False Then
-                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And batchno='" & narrationSql & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And Quantity > (0) And ExpDate is Null"
+                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And batchno='" & narrationSql & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And Quantity > (0) And ExpDate is Null"
                             Else
-                                Strsql = "Select * From Stock Where (Pno1 = (" & Val(Parray) & ") And batchno='" & narrationSql & "'  And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "#) Or " & _
+                                Strsql = "Select * From Stock Where (Pno1 = (" & Val(Parray) & ") And batchno='" & narrationSql & "'  And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "#) Or " & _
                                          "(Pno1 = (" & Val(Parray) & ") and batchno='" & narrationSql & "'  And ExpDate is Null)"
                             End If
                         Else
                             If asSelectParameter_dt.Rows(0).Item("negativebilling") = False Then
-                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And batchno='" & narrationSql & "' And Quantity >= (" & Val(Code) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And Quantity >= (" & Val(Code) & ") And ExpDate Is Null"
+                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And batchno='" & narrationSql & "' And Quantity >= (" & Val(Code) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And Quantity >= (" & Val(Code) & ") And ExpDate Is Null"
                             Else
-                                Strsql = "Select * From Stock Where (Pno1 = (" & Val(Parray) & ") And batchno='" & narrationSql & "' And ExpDate > #" & Format(MabDate, "MM/dd/yyyy") & "#) Or " & _
+                                Strsql = "Select * From Stock Where (Pno1 = (" & Val(Parray) & ") And batchno='" & narrationSql & "' And ExpDate > #" & Format(MabDate, "MM\/dd\/yyyy") & "#) Or " & _
                                          "(Pno1 = (" & Val(Parray) & ") and batchno='" & narrationSql & "' And ExpDate Is Null)"
                             End If
                         End If
                     End If
                 Else
                     If negativebillin = 0 Then
-                        Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And ExpDate is Null Order BY entdate"
+                        Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And ExpDate is Null Order BY entdate"
                     Else
                         If SchemeType = 1 Then
                             If asSelectParameter_dt.Rows(0).Item("negativebilling") = False Then
-                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
+                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
                             Else
-                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or " & _
+                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or " & _
                                          "Pno1 = (" & Val(Parray) & ")  And ExpDate is Null Order BY entdate"
                             End If
                         Else
                             If asSelectParameter_dt.Rows(0).Item("negativebilling") = False Then
-                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And Quantity >= (" & Val(Code) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And Quantity >= (" & Val(Code) & ") And ExpDate Is Null Order BY entdate"
+                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And Quantity >= (" & Val(Code) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And Quantity >= (" & Val(Code) & ") And ExpDate Is Null Order BY entdate"
                             Else
-                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And ExpDate > #" & Format(MabDate, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And ExpDate Is Null Order BY entdate"
+                                Strsql = "Select * From Stock Where Pno1 = (" & Val(Parray) & ") And ExpDate > #" & Format(MabDate, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(Parray) & ") And ExpDate Is Null Order BY entdate"
                             End If
                         End If
                     End If
@@ -536,7 +536,7 @@ Partial Public Class asClsConvertOrderToSale
 
                     ' The party is credited and the account with pcode 1 is debited, each for the
                     ' rounded invoice total under the same receipt number.
-                    Strsql = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & msno & "','Cr'," & allPartyCode & "," & TOtAmt & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#," & TOtAmt & "," & TOtAmt & ")"
+                    Strsql = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & msno & "','Cr'," & allPartyCode & "," & TOtAmt & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#," & TOtAmt & "," & TOtAmt & ")"
                     asRunInsertUpdateQuery(Strsql, asCon)
 
                     Strsql = ""
@@ -544,7 +544,7 @@ Partial Public Class asClsConvertOrderToSale
                     asRunInsertUpdateQuery(Strsql, asCon)
 
                     Strsql = ""
-                    Strsql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & msno & "','Dr',1," & TOtAmt & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                    Strsql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & msno & "','Dr',1," & TOtAmt & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(Strsql, asCon)
 
                     Strsql = ""
@@ -557,7 +557,7 @@ Partial Public Class asClsConvertOrderToSale
 
                     'insert into money
                     Strsql = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) " & _
-                            "values('" & msno & "',0,'C',#" & Format(asInvDate, "MM/dd/yyyy") & "#,2,'" & Replace(asMoneyRemarks, "'", "''") & "',0,1," & msno & ")"
+                            "values('" & msno & "',0,'C',#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,2,'" & Replace(asMoneyRemarks, "'", "''") & "',0,1," & msno & ")"
                     asRunInsertUpdateQuery(Strsql, asCon)
 
                     'insert into adjustvalue table
@@ -612,7 +612,7 @@ Partial Public Class asClsConvertOrderToSale
                 ' The header is written after its lines. GROSS holds the rounded total, while
                 ' TOTAL holds the amount before tax and discount.
                 Strsql = "INSERT INTO " & Query & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, ROUNDEDOFF,SALESPERSONNO,ORDERNO,INVMODE,BILLINGON,Phone1,bstno,GSTINTYPE,statecode,address2,invtype) " & _
-                        "VALUES('" & asinvNoSql & "','" & invSeries & "'," & invNo & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#,#" & Format(Now(), "hh:mm tt") & "#," & allPartyCode & "," & TOtAmt & "," & ItemCount.ToString & "," & asRS & "," & vInvTotal & ",'CONVERTED FROM APP ORDER -" & Replace(headercode, "'", "''") & "'," & asInvOrderDefaultCashCredit & "," & vInvTax & "," & TotDiscount & ",''," & roundOff & "," & asrpname & " ,'" & partyCode & "','A','SaleRate','" & Replace(partyPhone, "'", "''") & "','" & Replace(BStNo, "'", "''") & "'," & GstInType.ToString & ",'" & Replace(statecode, "'", "''") & "','" & Replace(partyAddress, "'", "''") & "'," & geninvin.ToString & ")"
+                        "VALUES('" & asinvNoSql & "','" & invSeries & "'," & invNo & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,#" & Format(Now(), "hh:mm tt") & "#," & allPartyCode & "," & TOtAmt & "," & ItemCount.ToString & "," & asRS & "," & vInvTotal & ",'CONVERTED FROM APP ORDER -" & Replace(headercode, "'", "''") & "'," & asInvOrderDefaultCashCredit & "," & vInvTax & "," & TotDiscount & ",''," & roundOff & "," & asrpname & " ,'" & partyCode & "','A','SaleRate','" & Replace(partyPhone, "'", "''") & "','" & Replace(BStNo, "'", "''") & "'," & GstInType.ToString & ",'" & Replace(statecode, "'", "''") & "','" & Replace(partyAddress, "'", "''") & "'," & geninvin.ToString & ")"
                 asRunInsertUpdateQuery(Strsql, asCon)
 
                 Strsql = ""
@@ -636,11 +636,11 @@ Partial Public Class asClsConvertOrderToSale
                     asOldInvoiceMaxDate = asPartyTable1.Rows(0).Item("maxinvdate")
                     If asOldInvoiceMaxDate > asInvDate Then
                     Else
-                        Strsql = "Update invmaxno set sno='" & invNo & "', MAXINVDATE=#" & Format(asInvDate, "MM/dd/yyyy") & "# where seriesn='" & invSeries & "' and itype='" & "SALE" & "'"
+                        Strsql = "Update invmaxno set sno='" & invNo & "', MAXINVDATE=#" & Format(asInvDate, "MM\/dd\/yyyy") & "# where seriesn='" & invSeries & "' and itype='" & "SALE" & "'"
                         asRunInsertUpdateQuery(Strsql, asCon)
                     End If
                 Else
-                    Strsql = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('" & "SALE" & "','" & invSeries & "'," & invNo & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                    Strsql = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('" & "SALE" & "','" & invSeries & "'," & invNo & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(Strsql, asCon)
                 End If
 

@@ -65,7 +65,7 @@ Partial Public Class asClsConvertOrderToSale
         ' vehicleno is in the DISTINCT list, so an order whose lines carry different vehicle
         ' numbers comes back once per number. Each such row gets its own pass and its own invoice
         ' number, and later passes see only the lines still unreleased.
-        asStr = "Select distinct orderin.sno,orderin.pcode, orderindetail.vehicleno from orderin inner join orderindetail on orderin.sno=orderindetail.sno where orderin.date =#" & Format(asDate, "MM/dd/yyyy") & "#  and orderin.sno in (" & String.Join(",", asParty.Select(Function(asPartyItem) CStr(Val(asPartyItem)))) & ") "
+        asStr = "Select distinct orderin.sno,orderin.pcode, orderindetail.vehicleno from orderin inner join orderindetail on orderin.sno=orderindetail.sno where orderin.date =#" & Format(asDate, "MM\/dd\/yyyy") & "#  and orderin.sno in (" & String.Join(",", asParty.Select(Function(asPartyItem) CStr(Val(asPartyItem)))) & ") "
 
         asDatatableParty = asFillDataTable(asStr, asCon)
         For asPartyRow As Integer = 0 To asDatatableParty.Rows.Count - 1
@@ -188,22 +188,22 @@ Partial Public Class asClsConvertOrderToSale
                         ' With no parentheses, AND binds before OR. Rows match either the ordered
                         ' batch with an expiry after today, or any batch of the product with no
                         ' expiry date at all.
-                        asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And batchno='" & asBillbatchnoSql & "' And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And ExpDate is Null"
+                        asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And batchno='" & asBillbatchnoSql & "' And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And ExpDate is Null"
 
                     Else
                         If asNearExpiry = 1 Then
 
                             If asDtParameter.Rows(0)("negativebilling") = False Then
-                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And batchno='" & asBillbatchnoSql & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And Quantity > (0) And ExpDate is Null"
+                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And batchno='" & asBillbatchnoSql & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And Quantity > (0) And ExpDate is Null"
 
                             Else
-                                asStr = "Select * From Stock Where (Pno1 = (" & Val(asProductCode) & ") And batchno='" & asBillbatchnoSql & "'  And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(asProductCode) & ") and batchno='" & asBillbatchnoSql & "'  And ExpDate is Null)"
+                                asStr = "Select * From Stock Where (Pno1 = (" & Val(asProductCode) & ") And batchno='" & asBillbatchnoSql & "'  And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(asProductCode) & ") and batchno='" & asBillbatchnoSql & "'  And ExpDate is Null)"
                             End If
                         Else
                             If asDtParameter.Rows(0)("negativebilling") = False Then
-                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And batchno='" & asBillbatchnoSql & "' And Quantity >= (" & Val(asQty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And Quantity >= (" & Val(asQty) & ") And ExpDate Is Null"
+                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And batchno='" & asBillbatchnoSql & "' And Quantity >= (" & Val(asQty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And Quantity >= (" & Val(asQty) & ") And ExpDate Is Null"
                             Else
-                                asStr = "Select * From Stock Where (Pno1 = (" & Val(asProductCode) & ") And batchno='" & asBillbatchnoSql & "' And ExpDate > #" & Format(adddate, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(asProductCode) & ") and batchno='" & asBillbatchnoSql & "' And ExpDate Is Null)"
+                                asStr = "Select * From Stock Where (Pno1 = (" & Val(asProductCode) & ") And batchno='" & asBillbatchnoSql & "' And ExpDate > #" & Format(adddate, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(asProductCode) & ") and batchno='" & asBillbatchnoSql & "' And ExpDate Is Null)"
                             End If
                         End If
                     End If
@@ -213,19 +213,19 @@ Partial Public Class asClsConvertOrderToSale
 
                         ' With no batch ordered, the largest stock rows are used first and ties go
                         ' to the earliest entdate.
-                        asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And ExpDate is Null Order BY Quantity DESC,entdate"
+                        asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And ExpDate is Null Order BY Quantity DESC,entdate"
                     Else
                         If asNearExpiry = 1 Then
                             If asDtParameter.Rows(0)("negativebilling") = False Then
-                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
+                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
                             Else
-                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ")  And ExpDate is Null Order BY entdate"
+                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ")  And ExpDate is Null Order BY entdate"
                             End If
                         Else
                             If asDtParameter.Rows(0)("negativebilling") = False Then
-                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And Quantity >= (" & Val(asQty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And Quantity >= (" & Val(asQty) & ") And ExpDate Is Null Order BY entdate"
+                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And Quantity >= (" & Val(asQty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And Quantity >= (" & Val(asQty) & ") And ExpDate Is Null Order BY entdate"
                             Else
-                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And ExpDate > #" & Format(adddate, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And ExpDate Is Null Order BY entdate"
+                                asStr = "Select * From Stock Where Pno1 = (" & Val(asProductCode) & ") And ExpDate > #" & Format(adddate, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductCode) & ") And ExpDate Is Null Order BY entdate"
                             End If
                         End If
                     End If
@@ -602,7 +602,7 @@ Partial Public Class asClsConvertOrderToSale
 
                     ' The Cr entry for the customer and the Dr entry for party code 1 share one
                     ' mno, and both carry the rounded total as3.
-                    asStr = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & asStrMno & "','Cr'," & asOrderSno & "," & as3 & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#," & as3 & "," & as3 & ")"
+                    asStr = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & asStrMno & "','Cr'," & asOrderSno & "," & as3 & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#," & as3 & "," & as3 & ")"
                     asRunInsertUpdateQuery(asStr, asCon)
 
                     asStr = ""
@@ -610,7 +610,7 @@ Partial Public Class asClsConvertOrderToSale
                     asRunInsertUpdateQuery(asStr, asCon)
 
                     asStr = ""
-                    asStr = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & asStrMno & "','Dr',1," & as3 & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                    asStr = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & asStrMno & "','Dr',1," & as3 & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(asStr, asCon)
 
                     asStr = ""
@@ -623,7 +623,7 @@ Partial Public Class asClsConvertOrderToSale
                     asMessate = Replace(asMessate, "'", "''")
 
                     Dim asCSNo As Long = 0
-                    asStr = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & asStrMno & "',0,'C',#" & Format(asInvDate, "MM/dd/yyyy") & "#,2,'" & asMessate & "',0,1," & asStrMno & ")"
+                    asStr = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & asStrMno & "',0,'C',#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,2,'" & asMessate & "',0,1," & asStrMno & ")"
                     asRunInsertUpdateQuery(asStr, asCon)
 
                     asStr = ""
@@ -682,7 +682,7 @@ Partial Public Class asClsConvertOrderToSale
                 End If
                 ' GROSS gets the rounded total, TOTAL gets the unrounded net sum, and ROUNDEDOFF
                 ' gets the difference between them. INVTIME uses a 12-hour clock.
-                asStr = "INSERT INTO " & asTable & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, ROUNDEDOFF,SALESPERSONNO,ORDERNO,INVMODE,BILLINGON,Phone1,bstno,GSTINTYPE,statecode,address2,invtype) VALUES('" & asInvnovalue & "','" & asSeriesn & "'," & asInvNoAuto & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & asOrderSno & "," & as3 & "," & astotproduct.ToString & "," & asMONEYVALUE & "," & astot & ",'CONVERTED FROM APP ORDER -" & Replace(astempstr1, "'", "''") & "'," & tag & "," & ast1 & "," & ast2 & ",''," & aschangeamt & "," & Val(asDefaultsalespersonno) & " ,'" & Replace(asOrderNo, "'", "''") & "','A','SaleRate','" & Replace(asmobileno, "'", "''") & "','" & Replace(asBstno, "'", "''") & "'," & agst.ToString & ",'" & Replace(astatecode, "'", "''") & "','" & Apaddress2 & "'," & asGstINType.ToString & ")"
+                asStr = "INSERT INTO " & asTable & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, ROUNDEDOFF,SALESPERSONNO,ORDERNO,INVMODE,BILLINGON,Phone1,bstno,GSTINTYPE,statecode,address2,invtype) VALUES('" & asInvnovalue & "','" & asSeriesn & "'," & asInvNoAuto & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & asOrderSno & "," & as3 & "," & astotproduct.ToString & "," & asMONEYVALUE & "," & astot & ",'CONVERTED FROM APP ORDER -" & Replace(astempstr1, "'", "''") & "'," & tag & "," & ast1 & "," & ast2 & ",''," & aschangeamt & "," & Val(asDefaultsalespersonno) & " ,'" & Replace(asOrderNo, "'", "''") & "','A','SaleRate','" & Replace(asmobileno, "'", "''") & "','" & Replace(asBstno, "'", "''") & "'," & agst.ToString & ",'" & Replace(astatecode, "'", "''") & "','" & Apaddress2 & "'," & asGstINType.ToString & ")"
                 asRunInsertUpdateQuery(asStr, asCon)
 
                 asStr = ""
@@ -710,7 +710,7 @@ Partial Public Class asClsConvertOrderToSale
                     ' The stored counter moves only when its date is not after this invoice date,
                     ' so a back-dated run never lowers it.
                     If asmaxinvdate <= asInvDate = True Then
-                        asStr = "Update invmaxno set sno='" & asInvNoAuto & "', MAXINVDATE=#" & Format(asInvDate, "MM/dd/yyyy") & "# where seriesn='" & asSeriesn & "' and itype='SALE'"
+                        asStr = "Update invmaxno set sno='" & asInvNoAuto & "', MAXINVDATE=#" & Format(asInvDate, "MM\/dd\/yyyy") & "# where seriesn='" & asSeriesn & "' and itype='SALE'"
                         asRunInsertUpdateQuery(asStr, asCon)
 
                     End If
@@ -721,7 +721,7 @@ Partial Public Class asClsConvertOrderToSale
                     asStr = asStr & "'" & "SALE" & "',"
                     asStr = asStr & "'" & asSeriesn & "',"
                     asStr = asStr & "" & asInvNoAuto & ","
-                    asStr = asStr & "#" & Format(asInvDate, "MM/dd/yyyy") & "#"
+                    asStr = asStr & "#" & Format(asInvDate, "MM\/dd\/yyyy") & "#"
                     asStr = asStr & ")"
                     asRunInsertUpdateQuery(asStr, asCon)
 

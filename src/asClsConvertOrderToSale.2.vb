@@ -33,7 +33,7 @@ Partial Public Class asClsConvertOrderToSale
         For asI = 0 To PCODE.Length - 1
             Dim asPC As Long = 0
             asPC = Val(PCODE(asI))
-            asQueryString = "select * from orderin where pcode =" & asPC.ToString & " and date=#" & Format(asDate, "MM/dd/yyyy") & "#"
+            asQueryString = "select * from orderin where pcode =" & asPC.ToString & " and date=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
             asTable = asFillDataTable(asQueryString, asCon)
             Dim IInvno As Integer = 0
 
@@ -122,37 +122,37 @@ Partial Public Class asClsConvertOrderToSale
                     Dim asTable3 As New DataTable
                     If asBNo.Trim <> "" Then
                         If asnegativebilling = 0 Then
-                            asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And batchno='" & asBNoSql & "' And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And ExpDate is Null"
+                            asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And batchno='" & asBNoSql & "' And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And ExpDate is Null"
                         Else
                             If asSaleFrom = 1 Then
                                 If asFTable.Rows(0).Item("negativebilling") = False Then
-                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And batchno='" & asBNoSql & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And Quantity > (0) And ExpDate is Null"
+                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And batchno='" & asBNoSql & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And Quantity > (0) And ExpDate is Null"
                                 Else
-                                    asQueryString = "Select * From Stock Where (Pno1 = (" & Val(asProduct_No1) & ") And batchno='" & asBNoSql & "'  And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(asProduct_No1) & ") and batchno='" & asBNoSql & "'  And ExpDate is Null)"
+                                    asQueryString = "Select * From Stock Where (Pno1 = (" & Val(asProduct_No1) & ") And batchno='" & asBNoSql & "'  And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(asProduct_No1) & ") and batchno='" & asBNoSql & "'  And ExpDate is Null)"
                                 End If
                             Else
                                 If asFTable.Rows(0).Item("negativebilling") = False Then
-                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And batchno='" & asBNoSql & "' And Quantity >= (" & Val(asQTY) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And Quantity >= (" & Val(asQTY) & ") And ExpDate Is Null"
+                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And batchno='" & asBNoSql & "' And Quantity >= (" & Val(asQTY) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And Quantity >= (" & Val(asQTY) & ") And ExpDate Is Null"
                                 Else
-                                    asQueryString = "Select * From Stock Where (Pno1 = (" & Val(asProduct_No1) & ") And batchno='" & asBNoSql & "' And ExpDate > #" & Format(asCurrDate, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(asProduct_No1) & ") and batchno='" & asBNoSql & "' And ExpDate Is Null)"
+                                    asQueryString = "Select * From Stock Where (Pno1 = (" & Val(asProduct_No1) & ") And batchno='" & asBNoSql & "' And ExpDate > #" & Format(asCurrDate, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(asProduct_No1) & ") and batchno='" & asBNoSql & "' And ExpDate Is Null)"
                                 End If
                             End If
                         End If
                     Else
                         If asnegativebilling = 0 Then
-                            asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And ExpDate is Null Order BY entdate"
+                            asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And ExpDate is Null Order BY entdate"
                         Else
                             If asSaleFrom = 1 Then
                                 If asFTable.Rows(0).Item("negativebilling") = False Then
-                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
+                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
                                 Else
-                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ")  And ExpDate is Null Order BY entdate"
+                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ")  And ExpDate is Null Order BY entdate"
                                 End If
                             Else
                                 If asFTable.Rows(0).Item("negativebilling") = False Then
-                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And Quantity >= (" & Val(asQTY) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And Quantity >= (" & Val(asQTY) & ") And ExpDate Is Null Order BY entdate"
+                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And Quantity >= (" & Val(asQTY) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And Quantity >= (" & Val(asQTY) & ") And ExpDate Is Null Order BY entdate"
                                 Else
-                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And ExpDate > #" & Format(asCurrDate, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And ExpDate Is Null Order BY entdate"
+                                    asQueryString = "Select * From Stock Where Pno1 = (" & Val(asProduct_No1) & ") And ExpDate > #" & Format(asCurrDate, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProduct_No1) & ") And ExpDate Is Null Order BY entdate"
                                 End If
                             End If
                         End If
@@ -413,7 +413,7 @@ Partial Public Class asClsConvertOrderToSale
                     asQueryString = "Update party set debit=" & asdebit1.ToString & " where pcode=1"
                     asRunInsertUpdateQuery(asQueryString, asCon)
 
-                    asQueryString = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & asmnonew & "','Cr'," & asPC & "," & asNetAmt & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#," & asNetAmt & "," & asNetAmt & ")"
+                    asQueryString = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & asmnonew & "','Cr'," & asPC & "," & asNetAmt & ",#" & Format(Now.Date, "MM\/dd\/yyyy") & "#," & asNetAmt & "," & asNetAmt & ")"
                     asRunInsertUpdateQuery(asQueryString, asCon)
 
                     asQueryString = ""
@@ -422,7 +422,7 @@ Partial Public Class asClsConvertOrderToSale
 
 
                     asQueryString = ""
-                    asQueryString = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & asmnonew & "','Dr',1," & asNetAmt & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#)"
+                    asQueryString = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & asmnonew & "','Dr',1," & asNetAmt & ",#" & Format(Now.Date, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(asQueryString, asCon)
 
                     asQueryString = ""
@@ -435,7 +435,7 @@ Partial Public Class asClsConvertOrderToSale
 
                     Dim monosno As Long = 0
 
-                    asQueryString = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & asmnonew & "',0,'C',#" & Format(Now.Date, "MM/dd/yyyy") & "#,2,'" & Replace(asmoneyrem, "'", "''") & "',0,1," & asmnonew & ")"
+                    asQueryString = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & asmnonew & "',0,'C',#" & Format(Now.Date, "MM\/dd\/yyyy") & "#,2,'" & Replace(asmoneyrem, "'", "''") & "',0,1," & asmnonew & ")"
 
                     asRunInsertUpdateQuery(asQueryString, asCon)
                     asQueryString = ""
@@ -450,7 +450,7 @@ Partial Public Class asClsConvertOrderToSale
                 asinvno1 = IIf(IsDBNull(asTable.Rows(0).Item("apporderno")), "", asTable.Rows(0).Item("apporderno"))
                 asQueryString = ""
                 asQueryString = "INSERT INTO " & InvMast & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, ROUNDEDOFF,SALESPERSONNO,ORDERNO)VALUES('" & invno & "','" & ISeriesName &
-                "'," & ISno & ",#" & Format(asDate, "MM/dd/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & asPC & "," & asNetAmt & "," & asnominalaccno.ToString & "," & asAdjustment & "," & asTotGrossAmt & ",'CONVERTED FROM APP ORDER -" & Replace(asinvno1, "'", "''") & "'," & IsDefaultCashCredit & "," & asTotTax & "," & asTotDis & ",''," & asNegAdj & ",0,'" & aspartysno & "')"
+                "'," & ISno & ",#" & Format(asDate, "MM\/dd\/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & asPC & "," & asNetAmt & "," & asnominalaccno.ToString & "," & asAdjustment & "," & asTotGrossAmt & ",'CONVERTED FROM APP ORDER -" & Replace(asinvno1, "'", "''") & "'," & IsDefaultCashCredit & "," & asTotTax & "," & asTotDis & ",''," & asNegAdj & ",0,'" & aspartysno & "')"
                 asRunInsertUpdateQuery(asQueryString, asCon)
                 asQueryString = ""
                 WriteOrderToSaleUserLog(invno, asCon, asNetAmt, asTotTax, asTotDis)
@@ -466,11 +466,11 @@ Partial Public Class asClsConvertOrderToSale
                 If asTable.Rows.Count > 0 Then
                     MAXINVDATE = asTable.Rows(0).Item("maxinvdate")
                     If MAXINVDATE <= asDate Then
-                        asQueryString = "Update invmaxno set sno='" & ISno & "', MAXINVDATE=#" & Format(asDate, "MM/dd/yyyy") & "# where seriesn='" & ISeriesName & "' and itype='SALE'"
+                        asQueryString = "Update invmaxno set sno='" & ISno & "', MAXINVDATE=#" & Format(asDate, "MM\/dd\/yyyy") & "# where seriesn='" & ISeriesName & "' and itype='SALE'"
                         asRunInsertUpdateQuery(asQueryString, asCon)
                     End If
                 Else
-                    asQueryString = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('SALE','" & ISeriesName & "'," & ISno & ",#" & Format(asDate, "MM/dd/yyyy") & "#)"
+                    asQueryString = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('SALE','" & ISeriesName & "'," & ISno & ",#" & Format(asDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(asQueryString, asCon)
                 End If
                 If asInvNo = "" Then

@@ -146,7 +146,7 @@ Namespace pmsCommonNet4
             Dim invoiceMain As New pmsEssGbNet4.Main
             Dim rsTempFifo As New DataTable
             ' Each distinct order and vehicle row gets its own invoice number and pass below.
-            sqlquery = "Select distinct orderin.sno,orderin.pcode, orderindetail.vehicleno from orderin inner join orderindetail on orderin.sno=orderindetail.sno where orderin.date =#" & Format(asDate, "MM/dd/yyyy") & "#  and orderin.sno in (" & orderSnoList & ") "
+            sqlquery = "Select distinct orderin.sno,orderin.pcode, orderindetail.vehicleno from orderin inner join orderindetail on orderin.sno=orderindetail.sno where orderin.date =#" & Format(asDate, "MM\/dd\/yyyy") & "#  and orderin.sno in (" & orderSnoList & ") "
             rsTempFifo = asFillDataTable(sqlquery, asCon)
 
             Dim sNoOrder As Long
@@ -319,22 +319,22 @@ Namespace pmsCommonNet4
                             ' batch when it is unexpired, plus every batch of the product that has
                             ' no expiry date, whatever its batch number. The filter at 329 and the
                             ' skip at 333 narrow that set back down.
-                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate is Null"
+                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate is Null"
                         Else
                             If releaseNotCheckFlg = 1 Then
                                 If paramTable.Rows(0).Item("negativebilling") = False Then
-                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate is Null"
+                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate is Null"
                                 Else
-                                    sqlquery = "Select * From Stock Where (Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "'  And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(productCodeStr) & ") and batchno='" & asSqlText(batchNoOfOrder) & "'  And ExpDate is Null)"
+                                    sqlquery = "Select * From Stock Where (Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "'  And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(productCodeStr) & ") and batchno='" & asSqlText(batchNoOfOrder) & "'  And ExpDate is Null)"
                                 End If
                             Else
                                 'if stock is more than orderqty
                                 If paramTable.Rows(0).Item("negativebilling") = False Then
                                     ' Only batches that hold the whole open quantity are returned,
                                     ' so this path never splits a line across batches.
-                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And Quantity >= (" & Val(qty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate Is Null"
+                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And Quantity >= (" & Val(qty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate Is Null"
                                 Else
-                                    sqlquery = "Select * From Stock Where (Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate > #" & Format(currentDate, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(productCodeStr) & ") and batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate Is Null)"
+                                    sqlquery = "Select * From Stock Where (Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate > #" & Format(currentDate, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(productCodeStr) & ") and batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate Is Null)"
                                 End If
                             End If
                         End If
@@ -342,22 +342,22 @@ Namespace pmsCommonNet4
                         If negpbill = 0 Then
                             ' Without negative billing, the batch with the most stock is used
                             ' first, and the oldest entry breaks ties.
-                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate is Null Order BY Quantity DESC,entdate"
+                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate is Null Order BY Quantity DESC,entdate"
                         Else
                             If releaseNotCheckFlg = 1 Then
                                 If paramTable.Rows(0).Item("negativebilling") = False Then
-                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
+                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
                                 Else
-                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ")  And ExpDate is Null Order BY entdate"
+                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ")  And ExpDate is Null Order BY entdate"
                                 End If
                             Else
                                 'if stock is more than orderqty
                                 If paramTable.Rows(0).Item("negativebilling") = False Then
-                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate Is Null Order BY entdate"
+                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate Is Null Order BY entdate"
                                 Else
                                     ' In negative billing the oldest entry is used first, and the
                                     ' higher quantity breaks ties.
-                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And ExpDate > #" & Format(currentDate, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate Is Null Order BY entdate ASC,Quantity DESC"
+                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And ExpDate > #" & Format(currentDate, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate Is Null Order BY entdate ASC,Quantity DESC"
                                 End If
                             End If
                         End If
@@ -1063,37 +1063,37 @@ Namespace pmsCommonNet4
 
                             If batchNoOfOrder.Trim() <> "" Then
                                 If negpbill = 0 Then
-                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate is Null"
+                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate is Null"
                                 Else
                                     If releaseNotCheckFlg = 1 Then
                                         If paramTable.Rows(0).Item("negativebilling") = False Then
-                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate is Null"
+                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate is Null"
                                         Else
-                                            sqlquery = "Select * From Stock Where (Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(productCodeStr) & ") And ExpDate is Null)"
+                                            sqlquery = "Select * From Stock Where (Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(productCodeStr) & ") And ExpDate is Null)"
                                         End If
                                     Else
                                         If paramTable.Rows(0).Item("negativebilling") = False Then
-                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And Quantity >= (" & Val(qty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate Is Null"
+                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And Quantity >= (" & Val(qty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate Is Null"
                                         Else
-                                            sqlquery = "Select * From Stock Where (Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(productCodeStr) & ")  And ExpDate Is Null)"
+                                            sqlquery = "Select * From Stock Where (Pno1 = (" & Val(productCodeStr) & ") And batchno='" & asSqlText(batchNoOfOrder) & "' And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(productCodeStr) & ")  And ExpDate Is Null)"
                                         End If
                                     End If
                                 End If
                             Else
                                 If negpbill = 0 Then
-                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate is Null Order BY entdate"
+                                    sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate is Null Order BY entdate"
                                 Else
                                     If releaseNotCheckFlg = 1 Then
                                         If paramTable.Rows(0).Item("negativebilling") = False Then
-                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
+                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
                                         Else
-                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ")  And ExpDate is Null Order BY entdate"
+                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ")  And ExpDate is Null Order BY entdate"
                                         End If
                                     Else
                                         If paramTable.Rows(0).Item("negativebilling") = False Then
-                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate Is Null Order BY entdate"
+                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And Quantity >= (" & Val(qty) & ") And ExpDate Is Null Order BY entdate"
                                         Else
-                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And ExpDate > #" & Format(currentDate, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate Is Null Order BY entdate"
+                                            sqlquery = "Select * From Stock Where Pno1 = (" & Val(productCodeStr) & ") And ExpDate > #" & Format(currentDate, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(productCodeStr) & ") And ExpDate Is Null Order BY entdate"
                                         End If
                                     End If
                                 End If
@@ -1459,7 +1459,7 @@ Namespace pmsCommonNet4
 
                         ' The Cr line to the customer uses the invoice date and marks the full net
                         ' total as adjusted and paid.
-                        sqlquery = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & lsMoneyNo & "','Cr'," & sNoOrder & "," & netTotal & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#," & netTotal & "," & netTotal & ")"
+                        sqlquery = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & lsMoneyNo & "','Cr'," & sNoOrder & "," & netTotal & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#," & netTotal & "," & netTotal & ")"
                         asRunInsertUpdateQuery(sqlquery, asCon)
                         sqlquery = ""
 
@@ -1468,7 +1468,7 @@ Namespace pmsCommonNet4
                         sqlquery = ""
 
                         ' The matching Dr line to party 1 carries the same invoice date.
-                        sqlquery = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & lsMoneyNo & "','Dr',1," & netTotal & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                        sqlquery = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & lsMoneyNo & "','Dr',1," & netTotal & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                         asRunInsertUpdateQuery(sqlquery, asCon)
                         sqlquery = ""
 
@@ -1482,7 +1482,7 @@ Namespace pmsCommonNet4
 
                         ' noofitem is 2 because exactly two detail lines are written above, one Cr
                         ' and one Dr. csno repeats the money number.
-                        sqlquery = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & lsMoneyNo & "',0,'C',#" & Format(asInvDate, "MM/dd/yyyy") & "#,2,'" & asSqlText(moneyRemarks) & "',0,1," & lsMoneyNo & ")"
+                        sqlquery = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & lsMoneyNo & "',0,'C',#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,2,'" & asSqlText(moneyRemarks) & "',0,1," & lsMoneyNo & ")"
                         asRunInsertUpdateQuery(sqlquery, asCon)
                         sqlquery = ""
 
@@ -1546,7 +1546,7 @@ Namespace pmsCommonNet4
 
                     ' GROSS takes the rounded net total and TOTAL takes the gross sum. The time is
                     ' written in 12-hour form with AM or PM. NOITEM counts the sale lines written.
-                    sqlquery = "INSERT INTO " & sqltable & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, ROUNDEDOFF,SALESPERSONNO,ORDERNO,INVMODE,BILLINGON,Phone1,bstno,GSTINTYPE,statecode,address2,invtype) VALUES('" & asSqlText(recInvno) & "','" & asSqlText(recinvSeriesname) & "'," & recinvNumber & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & sNoOrder & "," & netTotal & "," & NetItem.ToString() & "," & paidAmount & "," & totalGross & ",'CONVERTED FROM APP ORDER -" & asSqlText(appOrderNo) & "'," & WSR & "," & totalTax & "," & totalDiscount & ",''," & roundOffAmt & "," & salesPersonNo & " ,'" & asSqlText(sNoOrderStr) & "','A','SaleRate','" & asSqlText(phone1) & "','" & asSqlText(bstNo) & "'," & gstinType.ToString() & ",'" & asSqlText(stateCode) & "','" & asSqlText(address2) & "'," & invType.ToString() & ")"
+                    sqlquery = "INSERT INTO " & sqltable & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, ROUNDEDOFF,SALESPERSONNO,ORDERNO,INVMODE,BILLINGON,Phone1,bstno,GSTINTYPE,statecode,address2,invtype) VALUES('" & asSqlText(recInvno) & "','" & asSqlText(recinvSeriesname) & "'," & recinvNumber & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & sNoOrder & "," & netTotal & "," & NetItem.ToString() & "," & paidAmount & "," & totalGross & ",'CONVERTED FROM APP ORDER -" & asSqlText(appOrderNo) & "'," & WSR & "," & totalTax & "," & totalDiscount & ",''," & roundOffAmt & "," & salesPersonNo & " ,'" & asSqlText(sNoOrderStr) & "','A','SaleRate','" & asSqlText(phone1) & "','" & asSqlText(bstNo) & "'," & gstinType.ToString() & ",'" & asSqlText(stateCode) & "','" & asSqlText(address2) & "'," & invType.ToString() & ")"
                     asRunInsertUpdateQuery(sqlquery, asCon)
                     sqlquery = ""
 
@@ -1572,11 +1572,11 @@ Namespace pmsCommonNet4
                         invmaxdate = rs.Rows(0).Item("maxinvdate")
                         If invmaxdate > asInvDate Then
                         Else
-                            sqlquery = "Update invmaxno set sno='" & asSqlText(recinvNumber) & "', MAXINVDATE=#" & Format(asInvDate, "MM/dd/yyyy") & "# where seriesn='" & asSqlText(recinvSeriesname) & "' and itype='SALE'"
+                            sqlquery = "Update invmaxno set sno='" & asSqlText(recinvNumber) & "', MAXINVDATE=#" & Format(asInvDate, "MM\/dd\/yyyy") & "# where seriesn='" & asSqlText(recinvSeriesname) & "' and itype='SALE'"
                             asRunInsertUpdateQuery(sqlquery, asCon)
                         End If
                     Else
-                        sqlquery = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('SALE','" & asSqlText(recinvSeriesname) & "'," & recinvNumber & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                        sqlquery = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('SALE','" & asSqlText(recinvSeriesname) & "'," & recinvNumber & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                         asRunInsertUpdateQuery(sqlquery, asCon)
                     End If
 

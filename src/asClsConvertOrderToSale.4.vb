@@ -219,19 +219,19 @@ Partial Public Class asClsConvertOrderToSale
                     ' date literals are read month first, hence MM/dd/yyyy.
                     If asBatchNo.Trim <> "" Then
                         If negativeBilling = 0 Then
-                            asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And batchno='" & asBatchNo & "' And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And ExpDate is Null"
+                            asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And batchno='" & asBatchNo & "' And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And ExpDate is Null"
                         Else
                             If autoSchemeMode = 1 Then
                                 If dsTemp12.Rows(0).Item("negativebilling") = False Then
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And batchno='" & asBatchNo & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And Quantity > (0) And ExpDate is Null"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And batchno='" & asBatchNo & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And Quantity > (0) And ExpDate is Null"
                                 Else
-                                    asSql = "Select * From Stock Where (Pno1 = (" & Val(chkPno1) & ") And batchno='" & asBatchNo & "'  And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(chkPno1) & ") and batchno='" & asBatchNo & "'  And ExpDate is Null)"
+                                    asSql = "Select * From Stock Where (Pno1 = (" & Val(chkPno1) & ") And batchno='" & asBatchNo & "'  And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(chkPno1) & ") and batchno='" & asBatchNo & "'  And ExpDate is Null)"
                                 End If
                             Else
                                 If dsTemp12.Rows(0).Item("negativebilling") = False Then
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And batchno='" & asBatchNo & "' And Quantity >= (" & Val(aleQty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And Quantity >= (" & Val(aleQty) & ") And ExpDate Is Null"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And batchno='" & asBatchNo & "' And Quantity >= (" & Val(aleQty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And Quantity >= (" & Val(aleQty) & ") And ExpDate Is Null"
                                 Else
-                                    asSql = "Select * From Stock Where (Pno1 = (" & Val(chkPno1) & ") And batchno='" & asBatchNo & "' And ExpDate > #" & Format(Adays2, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(chkPno1) & ") and batchno='" & asBatchNo & "' And ExpDate Is Null)"
+                                    asSql = "Select * From Stock Where (Pno1 = (" & Val(chkPno1) & ") And batchno='" & asBatchNo & "' And ExpDate > #" & Format(Adays2, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(chkPno1) & ") and batchno='" & asBatchNo & "' And ExpDate Is Null)"
                                 End If
                             End If
                         End If
@@ -241,19 +241,19 @@ Partial Public Class asClsConvertOrderToSale
                         ' Without a batch number the rows come oldest entdate first, so the
                         ' earliest stock is used first.
                         If negativeBilling = 0 Then
-                            asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And ExpDate is Null Order BY entdate"
+                            asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And ExpDate is Null Order BY entdate"
                         Else
                             If autoSchemeMode = 1 Then
                                 If dsTemp12.Rows(0).Item("negativebilling") = False Then
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
                                 Else
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ")  And ExpDate is Null Order BY entdate"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ")  And ExpDate is Null Order BY entdate"
                                 End If
                             Else
                                 If dsTemp12.Rows(0).Item("negativebilling") = False Then
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And Quantity >= (" & Val(aleQty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And Quantity >= (" & Val(aleQty) & ") And ExpDate Is Null Order BY entdate"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And Quantity >= (" & Val(aleQty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And Quantity >= (" & Val(aleQty) & ") And ExpDate Is Null Order BY entdate"
                                 Else
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And ExpDate > #" & Format(Adays2, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And ExpDate Is Null Order BY entdate"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(chkPno1) & ") And ExpDate > #" & Format(Adays2, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(chkPno1) & ") And ExpDate Is Null Order BY entdate"
                                 End If
                             End If
                         End If
@@ -638,7 +638,7 @@ Partial Public Class asClsConvertOrderToSale
                     asRunInsertUpdateQuery(asSql, asCon)
 
 
-                    asSql = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & moneynoV & "','Cr'," & asPCode & "," & asFinalGrandTot & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#," & asFinalGrandTot & "," & asFinalGrandTot & ")"
+                    asSql = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & moneynoV & "','Cr'," & asPCode & "," & asFinalGrandTot & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#," & asFinalGrandTot & "," & asFinalGrandTot & ")"
                     asRunInsertUpdateQuery(asSql, asCon)
 
                     asSql = ""
@@ -648,7 +648,7 @@ Partial Public Class asClsConvertOrderToSale
                     asSql = ""
 
 
-                    asSql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & moneynoV & "','Dr',1," & asFinalGrandTot & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                    asSql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & moneynoV & "','Dr',1," & asFinalGrandTot & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(asSql, asCon)
 
                     asSql = ""
@@ -664,7 +664,7 @@ Partial Public Class asClsConvertOrderToSale
 
                     ' noofitem 2 matches the two moneydetail rows written above. csno repeats the
                     ' money number.
-                    asSql = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & moneynoV & "',0,'C',#" & Format(asInvDate, "MM/dd/yyyy") & "#,2,'" & Remark & "',0,1," & moneynoV & ")"
+                    asSql = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & moneynoV & "',0,'C',#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,2,'" & Remark & "',0,1," & moneynoV & ")"
                     asRunInsertUpdateQuery(asSql, asCon)
 
                     asSql = ""
@@ -722,7 +722,7 @@ Partial Public Class asClsConvertOrderToSale
                                         "NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT," &
                                         "ADDRESS1, ROUNDEDOFF,SALESPERSONNO,ORDERNO," &
                                         "INVMODE,BILLINGON,Phone1,bstno,GSTINTYPE,statecode,address2,invtype)" &
-                                        "VALUES('" & JetText(asInvStr) & "','" & seriesname_v & "'," & invno_v & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & asPCode &
+                                        "VALUES('" & JetText(asInvStr) & "','" & seriesname_v & "'," & invno_v & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & asPCode &
                                         "," & asFinalGrandTot & "," & asNoOfItems.ToString & "," & aleTaxPer & "," & asGrandTot & ",'CONVERTED FROM APP ORDER -" & JetText(appno) & "'," & AccTran & "," & asGrandNetAmt & "," &
                                         asGrandRdOff & ",''," & asRoundedOffAmt & ",0,'" & JetText(tempStr) & "','A','SaleRate','" & JetText(asPhone) & "','" & JetText(asbstno) & "'," & asgstintype.ToString & ",'" & JetText(asstatecode) & "','" & JetText(aaddress2) & "'," & asInternal.ToString & ")"
 
@@ -753,13 +753,13 @@ Partial Public Class asClsConvertOrderToSale
                     If Date.Compare(maxInvDate, asInvDate) <= 0 Then
 
                         asSql = "Update invmaxno set sno='" & invno_v & "', " &
-                                "MAXINVDATE=#" & Format(asInvDate, "MM/dd/yyyy") & "# where seriesn='" & seriesname_v & "' and itype='SALE'"
+                                "MAXINVDATE=#" & Format(asInvDate, "MM\/dd\/yyyy") & "# where seriesn='" & seriesname_v & "' and itype='SALE'"
                         asRunInsertUpdateQuery(asSql, asCon)
                     End If
 
                 Else
                     asSql = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('SALE','" & seriesname_v & "'," &
-                            "" & invno_v & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                            "" & invno_v & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(asSql, asCon)
                 End If
 

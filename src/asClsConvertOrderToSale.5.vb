@@ -153,21 +153,21 @@ Partial Public Class asClsConvertOrderToSale
                             ' batch, plus any batch of the product that has no expiry date,
                             ' whatever its batch number, when it holds the full outstanding
                             ' quantity.
-                            asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And batchno='" & m & "' And Quantity >= (" & Val(actQty) & ") And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate is Null"
+                            asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And batchno='" & m & "' And Quantity >= (" & Val(actQty) & ") And ExpDate > #" & Format(Date.Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate is Null"
                         Else
                             If billingMode = 1 Then
                                 If rsPara.Rows(0).Item("negativebilling") = False Then
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And batchno='" & m & "' And Quantity > (0) And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity > (0) And ExpDate is Null"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And batchno='" & m & "' And Quantity > (0) And ExpDate > #" & Format(Date.Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity > (0) And ExpDate is Null"
                                 Else
-                                    asSql = "Select * From Stock Where (Pno1 = (" & Val(pno1) & ") And batchno='" & m & "'  And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(pno1) & ") and batchno='" & m & "'  And ExpDate is Null)"
+                                    asSql = "Select * From Stock Where (Pno1 = (" & Val(pno1) & ") And batchno='" & m & "'  And ExpDate > #" & Format(Date.Now.Date, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(pno1) & ") and batchno='" & m & "'  And ExpDate is Null)"
                                 End If
                             Else
                                 If rsPara.Rows(0).Item("negativebilling") = False Then
                                     ' Without negative billing here, only batches that hold the
                                     ' full outstanding quantity qualify.
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And batchno='" & m & "' And Quantity >= (" & Val(actQty) & ") And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate Is Null"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And batchno='" & m & "' And Quantity >= (" & Val(actQty) & ") And ExpDate > #" & Format(Date.Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate Is Null"
                                 Else
-                                    asSql = "Select * From Stock Where (Pno1 = (" & Val(pno1) & ") And batchno='" & m & "' And ExpDate > #" & Format(dt, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(pno1) & ") and batchno='" & m & "' And ExpDate Is Null)"
+                                    asSql = "Select * From Stock Where (Pno1 = (" & Val(pno1) & ") And batchno='" & m & "' And ExpDate > #" & Format(dt, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(pno1) & ") and batchno='" & m & "' And ExpDate Is Null)"
                                 End If
                             End If
                         End If
@@ -176,19 +176,19 @@ Partial Public Class asClsConvertOrderToSale
                         If negativeStock = 0 Then
                             ' When no batch is named, batches come oldest first by entdate, and
                             ' the first one found is the one billed.
-                            asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate is Null Order BY entdate"
+                            asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate > #" & Format(Date.Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate is Null Order BY entdate"
                         Else
                             If billingMode = 1 Then
                                 If rsPara.Rows(0).Item("negativebilling") = False Then
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And Quantity > (0) And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And Quantity > (0) And ExpDate > #" & Format(Date.Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
                                 Else
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And Quantity > (0) And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ")  And ExpDate is Null Order BY entdate"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And Quantity > (0) And ExpDate > #" & Format(Date.Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(pno1) & ")  And ExpDate is Null Order BY entdate"
                                 End If
                             Else
                                 If rsPara.Rows(0).Item("negativebilling") = False Then
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate > #" & Format(Date.Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate Is Null Order BY entdate"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate > #" & Format(Date.Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And Quantity >= (" & Val(actQty) & ") And ExpDate Is Null Order BY entdate"
                                 Else
-                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And ExpDate > #" & Format(dt, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And ExpDate Is Null Order BY entdate"
+                                    asSql = "Select * From Stock Where Pno1 = (" & Val(pno1) & ") And ExpDate > #" & Format(dt, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(pno1) & ") And ExpDate Is Null Order BY entdate"
                                 End If
                             End If
                         End If
@@ -518,7 +518,7 @@ Partial Public Class asClsConvertOrderToSale
 
                     ' The customer Cr entry and the pcode 1 Dr entry share one mno. The Cr entry
                     ' is dated on the invoice date and the Dr entry on today's date.
-                    asSql = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & nMno & "','Cr'," & DefaultSaleRate & "," & nactamt & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#," & nactamt & "," & nactamt & ")"
+                    asSql = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & nMno & "','Cr'," & DefaultSaleRate & "," & nactamt & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#," & nactamt & "," & nactamt & ")"
                     asRunInsertUpdateQuery(asSql, asCon)
 
                     asSql = ""
@@ -528,7 +528,7 @@ Partial Public Class asClsConvertOrderToSale
 
                     asSql = ""
 
-                    asSql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & nMno & "','Dr',1," & nactamt & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                    asSql = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & nMno & "','Dr',1," & nactamt & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
 
                     asRunInsertUpdateQuery(asSql, asCon)
                     asSql = ""
@@ -546,7 +546,7 @@ Partial Public Class asClsConvertOrderToSale
                     Dim checkval As Long = 0
 
                     ' noofitem is 2, matching the two detail rows above.
-                    asSql = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & nMno & "',0,'C',#" & Format(asInvDate, "MM/dd/yyyy") & "#,2,'" & moneyremarks.Replace("'", "''") & "',0,1," & nMno & ")"
+                    asSql = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & nMno & "',0,'C',#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,2,'" & moneyremarks.Replace("'", "''") & "',0,1," & nMno & ")"
 
                     asRunInsertUpdateQuery(asSql, asCon)
                     asSql = ""
@@ -595,7 +595,7 @@ Partial Public Class asClsConvertOrderToSale
 
                 ' GROSS holds the rounded total and TOTAL the undiscounted, untaxed sum. ORDERNO
                 ' holds the raw list element.
-                asSql = "INSERT INTO " & SaleTable & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, ROUNDEDOFF,SALESPERSONNO,ORDERNO,INVMODE,BILLINGON,Phone1,bstno,GSTINTYPE,statecode,address2,invtype)VALUES('" & invno.Replace("'", "''") & "','" & nseriesname.Replace("'", "''") & "'," & nsno & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & DefaultSaleRate & "," & nactamt & "," & nItemCount.ToString & "," & webAmount & "," & itotalnet & ",'CONVERTED FROM APP ORDER -" & OrderNo.Replace("'", "''") & "'," & moneytype & "," & totaltax & "," & totdis & ",''," & netAmount & ",0,'" & asSql3.Replace("'", "''") & "','A','SaleRate','" & Phone1.Replace("'", "''") & "','" & bstno.Replace("'", "''") & "'," & gstintype.ToString & ",'" & statecode.Replace("'", "''") & "','" & address2.Replace("'", "''") & "'," & invtype.ToString & ")"
+                asSql = "INSERT INTO " & SaleTable & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, ROUNDEDOFF,SALESPERSONNO,ORDERNO,INVMODE,BILLINGON,Phone1,bstno,GSTINTYPE,statecode,address2,invtype)VALUES('" & invno.Replace("'", "''") & "','" & nseriesname.Replace("'", "''") & "'," & nsno & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & DefaultSaleRate & "," & nactamt & "," & nItemCount.ToString & "," & webAmount & "," & itotalnet & ",'CONVERTED FROM APP ORDER -" & OrderNo.Replace("'", "''") & "'," & moneytype & "," & totaltax & "," & totdis & ",''," & netAmount & ",0,'" & asSql3.Replace("'", "''") & "','A','SaleRate','" & Phone1.Replace("'", "''") & "','" & bstno.Replace("'", "''") & "'," & gstintype.ToString & ",'" & statecode.Replace("'", "''") & "','" & address2.Replace("'", "''") & "'," & invtype.ToString & ")"
                 asRunInsertUpdateQuery(asSql, asCon)
 
                 asSql = ""
@@ -617,11 +617,11 @@ Partial Public Class asClsConvertOrderToSale
                     ' The counter moves only when the stored max date is not later than this
                     ' invoice date. A backdated invoice therefore never lowers the series number.
                     If Not (maxInvDate > asInvDate) Then
-                        asSql = "Update invmaxno set sno='" & nsno & "', MAXINVDATE=#" & Format(asInvDate, "MM/dd/yyyy") & "# where seriesn='" & nseriesname.Replace("'", "''") & "' and itype='SALE'"
+                        asSql = "Update invmaxno set sno='" & nsno & "', MAXINVDATE=#" & Format(asInvDate, "MM\/dd\/yyyy") & "# where seriesn='" & nseriesname.Replace("'", "''") & "' and itype='SALE'"
                         asRunInsertUpdateQuery(asSql, asCon)
                     End If
                 Else
-                    asSql = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('SALE','" & nseriesname.Replace("'", "''") & "'," & nsno & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                    asSql = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('SALE','" & nseriesname.Replace("'", "''") & "'," & nsno & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(asSql, asCon)
                 End If
 

@@ -97,14 +97,14 @@ Partial Public Class asClsConvertOrderToSale
         ' asPartyCode holds comma separated order serial numbers, not party codes; Val turns each
         ' into a number. Each distinct customer and vehicle pair on those orders becomes one
         ' invoice.
-        asSqlQry = "Select distinct orderin.pcode, orderindetail.vehicleno from orderin inner join orderindetail on orderin.sno=orderindetail.sno where orderin.date =#" & Format(asDate, "MM/dd/yyyy") & "#  and orderin.sno in (" & String.Join(",", asChkPartyCodeArr.Select(Function(asSno) Val(asSno))) & ") "
+        asSqlQry = "Select distinct orderin.pcode, orderindetail.vehicleno from orderin inner join orderindetail on orderin.sno=orderindetail.sno where orderin.date =#" & Format(asDate, "MM\/dd\/yyyy") & "#  and orderin.sno in (" & String.Join(",", asChkPartyCodeArr.Select(Function(asSno) Val(asSno))) & ") "
         asTable_new = asFillDataTable(asSqlQry, asCon)
         For iii As Integer = 0 To asTable_new.Rows.Count - 1
             Dim partyCodeNo As Long = 0
             Dim str_partycode As String = ""
             str_partycode = asTable_new.Rows(iii)("pcode")
             partyCodeNo = asTable_new.Rows(iii)("pcode")
-            asSqlQry = "select * from orderin where pcode =" & str_partycode & " and date=#" & Format(asDate, "MM/dd/yyyy") & "#"
+            asSqlQry = "select * from orderin where pcode =" & str_partycode & " and date=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
             asTable = asFillDataTable(asSqlQry, asCon)
 
             Dim PartyGrSl As Integer = 0
@@ -151,12 +151,12 @@ Partial Public Class asClsConvertOrderToSale
 
             ' -1 takes all products, 1 categories 0 and 1 or no category, 2 categories 2 and 3.
             If CatType = -1 Then
-                asSqlQry = "Select orderindetail.* from orderin inner join orderindetail on orderin.sno=orderindetail.sno  where orderin.pcode=" & str_partycode & " AND orderindetail.vehicleno=" & asTable_new.Rows(iii)("vehicleno") & " and quantity>releaseqty   and orderin.[date]=#" & Format(asDate, "MM/dd/yyyy") & "#"
+                asSqlQry = "Select orderindetail.* from orderin inner join orderindetail on orderin.sno=orderindetail.sno  where orderin.pcode=" & str_partycode & " AND orderindetail.vehicleno=" & asTable_new.Rows(iii)("vehicleno") & " and quantity>releaseqty   and orderin.[date]=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
             ElseIf CatType = 1 Then 'non spirit only
-                asSqlQry = "Select orderindetail.* from ((orderin inner join orderindetail on orderin.sno=orderindetail.sno)  left join product on orderindetail.pno1=product.pno1)  where orderin.pcode=" & str_partycode & " and orderindetail.vehicleno=" & asTable_new.Rows(iii)("vehicleno") & " AND orderindetail.quantity>orderindetail.releaseqty and " & " iif(Product.gstProdCategory is null,0,Product.gstProdCategory) in (1,0)  and orderin.[date]=#" & Format(asDate, "MM/dd/yyyy") & "#"
+                asSqlQry = "Select orderindetail.* from ((orderin inner join orderindetail on orderin.sno=orderindetail.sno)  left join product on orderindetail.pno1=product.pno1)  where orderin.pcode=" & str_partycode & " and orderindetail.vehicleno=" & asTable_new.Rows(iii)("vehicleno") & " AND orderindetail.quantity>orderindetail.releaseqty and " & " iif(Product.gstProdCategory is null,0,Product.gstProdCategory) in (1,0)  and orderin.[date]=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
 
             ElseIf CatType = 2 Then 'spirit only
-                asSqlQry = "Select orderindetail.* from ((orderin inner join orderindetail on orderin.sno=orderindetail.sno)  left join product on orderindetail.pno1=product.pno1)  where orderin.pcode=" & str_partycode & " and orderindetail.vehicleno=" & asTable_new.Rows(iii)("vehicleno") & " AND orderindetail.quantity>orderindetail.releaseqty and Product.gstProdCategory in (2,3)   and orderin.[date]=#" & Format(asDate, "MM/dd/yyyy") & "#"
+                asSqlQry = "Select orderindetail.* from ((orderin inner join orderindetail on orderin.sno=orderindetail.sno)  left join product on orderindetail.pno1=product.pno1)  where orderin.pcode=" & str_partycode & " and orderindetail.vehicleno=" & asTable_new.Rows(iii)("vehicleno") & " AND orderindetail.quantity>orderindetail.releaseqty and Product.gstProdCategory in (2,3)   and orderin.[date]=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
             End If
 
             asTable1 = asFillDataTable(asSqlQry, asCon)
@@ -223,23 +223,23 @@ Partial Public Class asClsConvertOrderToSale
                         ' And binds tighter than Or, so the second branch matches any batch of the
                         ' product with no expiry date. Those rows are dropped at the batch check
                         ' in the loop whenever the ordered batch was found.
-                        asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And batchno='" & oldbatch.Replace("'", "''") & "' And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And ExpDate is Null"
+                        asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And batchno='" & oldbatch.Replace("'", "''") & "' And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And ExpDate is Null"
 
 
                     Else
                         If negativebillingMode = 1 Then
                             If dataTable_New2.Rows(0)("negativebilling") = False Then
-                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And batchno='" & oldbatch.Replace("'", "''") & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And Quantity > (0) And ExpDate is Null"
+                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And batchno='" & oldbatch.Replace("'", "''") & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And Quantity > (0) And ExpDate is Null"
                             Else
-                                asSqlQry = "Select * From Stock Where (Pno1 = (" & Val(asIPCode) & ") And batchno='" & oldbatch.Replace("'", "''") & "'  And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(asIPCode) & ") and batchno='" & oldbatch.Replace("'", "''") & "'  And ExpDate is Null)"
+                                asSqlQry = "Select * From Stock Where (Pno1 = (" & Val(asIPCode) & ") And batchno='" & oldbatch.Replace("'", "''") & "'  And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(asIPCode) & ") and batchno='" & oldbatch.Replace("'", "''") & "'  And ExpDate is Null)"
                             End If
                         Else
                             If dataTable_New2.Rows(0)("negativebilling") = False Then
-                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And batchno='" & oldbatch.Replace("'", "''") & "' And Quantity >= (" & Val(pendingQty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And Quantity >= (" & Val(pendingQty) & ") And ExpDate Is Null"
+                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And batchno='" & oldbatch.Replace("'", "''") & "' And Quantity >= (" & Val(pendingQty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And Quantity >= (" & Val(pendingQty) & ") And ExpDate Is Null"
 
 
                             Else
-                                asSqlQry = "Select * From Stock Where (Pno1 = (" & Val(asIPCode) & ") And batchno='" & oldbatch.Replace("'", "''") & "' And ExpDate > #" & Format(mrkp, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(asIPCode) & ") and batchno='" & oldbatch.Replace("'", "''") & "' And ExpDate Is Null)"
+                                asSqlQry = "Select * From Stock Where (Pno1 = (" & Val(asIPCode) & ") And batchno='" & oldbatch.Replace("'", "''") & "' And ExpDate > #" & Format(mrkp, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(asIPCode) & ") and batchno='" & oldbatch.Replace("'", "''") & "' And ExpDate Is Null)"
 
 
                             End If
@@ -253,21 +253,21 @@ Partial Public Class asClsConvertOrderToSale
                     If negativebilling = 0 Then
                         ' Without an ordered batch, only unexpired or undated batches are taken,
                         ' oldest entry date first.
-                        asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And ExpDate is Null Order BY entdate"
+                        asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And ExpDate is Null Order BY entdate"
 
                     Else
                         If negativebillingMode = 1 Then
 
                             If dataTable_New2.Rows(0)("negativebilling") = False Then
-                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
+                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
                             Else
-                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ")  And ExpDate is Null Order BY entdate"
+                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ")  And ExpDate is Null Order BY entdate"
                             End If
                         Else
                             If dataTable_New2.Rows(0)("negativebilling") = False Then
-                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And Quantity >= (" & Val(pendingQty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And Quantity >= (" & Val(pendingQty) & ") And ExpDate Is Null Order BY entdate"
+                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And Quantity >= (" & Val(pendingQty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And Quantity >= (" & Val(pendingQty) & ") And ExpDate Is Null Order BY entdate"
                             Else
-                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And ExpDate > #" & Format(mrkp, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And ExpDate Is Null Order BY entdate"
+                                asSqlQry = "Select * From Stock Where Pno1 = (" & Val(asIPCode) & ") And ExpDate > #" & Format(mrkp, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asIPCode) & ") And ExpDate Is Null Order BY entdate"
 
                             End If
                         End If
@@ -646,7 +646,7 @@ Partial Public Class asClsConvertOrderToSale
 
                     ' The party credit leg and the pcode 1 debit leg share the receipt number and
                     ' amount.
-                    asSqlQry = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & moneynno & "','Cr'," & partyCodeNo & "," & labelNetAmount & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#," & labelNetAmount & "," & labelNetAmount & ")"
+                    asSqlQry = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & moneynno & "','Cr'," & partyCodeNo & "," & labelNetAmount & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#," & labelNetAmount & "," & labelNetAmount & ")"
 
                     asRunInsertUpdateQuery(asSqlQry, asCon)
                     asSqlQry = ""
@@ -655,7 +655,7 @@ Partial Public Class asClsConvertOrderToSale
                     asRunInsertUpdateQuery(asSqlQry, asCon)
                     asSqlQry = ""
 
-                    asSqlQry = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & moneynno & "','Dr',1," & labelNetAmount & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                    asSqlQry = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & moneynno & "','Dr',1," & labelNetAmount & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(asSqlQry, asCon)
 
                     asSqlQry = ""
@@ -668,7 +668,7 @@ Partial Public Class asClsConvertOrderToSale
                     asNarrationStr2 = as_GetValue("Select iif(moneyremarks is null,'',moneyremarks) as moneyremarks from [message]", asCon)
 
                     Dim lrno As Long = 0
-                    asSqlQry = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & moneynno & "',0,'C',#" & Format(asInvDate, "MM/dd/yyyy") & "#,2,'" & asNarrationStr2.Replace("'", "''") & "',0,1," & moneynno & ")"
+                    asSqlQry = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & moneynno & "',0,'C',#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,2,'" & asNarrationStr2.Replace("'", "''") & "',0,1," & moneynno & ")"
 
                     asRunInsertUpdateQuery(asSqlQry, asCon)
 
@@ -724,7 +724,7 @@ Partial Public Class asClsConvertOrderToSale
 
                 End If
 
-                asSqlQry = "INSERT INTO " & sdmi & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, ROUNDEDOFF,SALESPERSONNO,ORDERNO,INVMODE,BILLINGON,Phone1,bstno,GSTINTYPE,statecode,address2,invtype) VALUES('" & invnos.Replace("'", "''") & "','" & seriesInvSern.Replace("'", "''") & "'," & egInvSern & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & partyCodeNo & "," & labelNetAmount & "," & numberOfBill.ToString & "," & auplabel3f & "," & labelGrossAmount & ",'CONVERTED FROM APP ORDER -" & apporderno.Replace("'", "''") & "'," & asDefCashCredit & "," & labelTaxAmount & "," & asDisAmount & ",''," & asNetTotalAmount & "," & salepersonnme11 & " ,'" & str_partycode & "','A','SaleRate','" & phone1.Replace("'", "''") & "','" & gstno.Replace("'", "''") & "'," & gsttyp.ToString & ",'" & stateCD.Replace("'", "''") & "','" & bilAddr2.Replace("'", "''") & "'," & invtyp.ToString & ")"
+                asSqlQry = "INSERT INTO " & sdmi & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, ROUNDEDOFF,SALESPERSONNO,ORDERNO,INVMODE,BILLINGON,Phone1,bstno,GSTINTYPE,statecode,address2,invtype) VALUES('" & invnos.Replace("'", "''") & "','" & seriesInvSern.Replace("'", "''") & "'," & egInvSern & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & partyCodeNo & "," & labelNetAmount & "," & numberOfBill.ToString & "," & auplabel3f & "," & labelGrossAmount & ",'CONVERTED FROM APP ORDER -" & apporderno.Replace("'", "''") & "'," & asDefCashCredit & "," & labelTaxAmount & "," & asDisAmount & ",''," & asNetTotalAmount & "," & salepersonnme11 & " ,'" & str_partycode & "','A','SaleRate','" & phone1.Replace("'", "''") & "','" & gstno.Replace("'", "''") & "'," & gsttyp.ToString & ",'" & stateCD.Replace("'", "''") & "','" & bilAddr2.Replace("'", "''") & "'," & invtyp.ToString & ")"
 
 
                 asRunInsertUpdateQuery(asSqlQry, asCon)
@@ -759,14 +759,14 @@ Partial Public Class asClsConvertOrderToSale
                     maxinvdate = CDate(asTable.Rows(0)("maxinvdate"))
 
                     If CDate(maxinvdate) <= asInvDate Then
-                        asSqlQry = "Update invmaxno set sno='" & egInvSern & "', MAXINVDATE=#" & Format(asInvDate, "MM/dd/yyyy") & "# where seriesn='" & seriesInvSern.Replace("'", "''") & "' and itype='SALE'"
+                        asSqlQry = "Update invmaxno set sno='" & egInvSern & "', MAXINVDATE=#" & Format(asInvDate, "MM\/dd\/yyyy") & "# where seriesn='" & seriesInvSern.Replace("'", "''") & "' and itype='SALE'"
                         asRunInsertUpdateQuery(asSqlQry, asCon)
 
                     End If
 
 
                 Else
-                    asSqlQry = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('SALE','" & seriesInvSern.Replace("'", "''") & "'," & egInvSern & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                    asSqlQry = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('SALE','" & seriesInvSern.Replace("'", "''") & "'," & egInvSern & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(asSqlQry, asCon)
                 End If
 

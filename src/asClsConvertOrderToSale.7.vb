@@ -54,7 +54,7 @@ Partial Public Class asClsConvertOrderToSale
         ' Builds one invoice per distinct customer and vehicle pair, so a customer with orders on
         ' two vehicles gets two invoices. Access reads #...# date literals in month/day/year
         ' order, hence the MM/dd/yyyy format in every query.
-        aQry = "Select distinct orderin.pcode, orderindetail.vehicleno from orderin inner join orderindetail on orderin.sno=orderindetail.sno where orderin.date =#" & Format(asDate, "MM/dd/yyyy") & "#  and orderin.sno in (" & mSnoList & ") "
+        aQry = "Select distinct orderin.pcode, orderindetail.vehicleno from orderin inner join orderindetail on orderin.sno=orderindetail.sno where orderin.date =#" & Format(asDate, "MM\/dd\/yyyy") & "#  and orderin.sno in (" & mSnoList & ") "
         rsSort = asFillDataTable(aQry, asCon)
         For i = 0 To rsSort.Rows.Count - 1
             Dim mPcode As Long = 0
@@ -65,7 +65,7 @@ Partial Public Class asClsConvertOrderToSale
 
             ' Loads every order of this customer on the date, not only the selected serial
             ' numbers.
-            aQry = "select * from orderin where pcode =" & mAsCode & " and date=#" & Format(asDate, "MM/dd/yyyy") & "#"
+            aQry = "select * from orderin where pcode =" & mAsCode & " and date=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
             rsOrderIn = asFillDataTable(aQry, asCon)
             j = 0
             Dim mInvNo As String = ""
@@ -108,17 +108,17 @@ Partial Public Class asClsConvertOrderToSale
             ' 2 takes GST categories 2 and 3.
             If CatType = -1 Then
                 'all products
-                aQry = "Select orderindetail.* from orderin inner join orderindetail on orderin.sno=orderindetail.sno  where orderin.pcode=" & mAsCode & " AND orderindetail.vehicleno=" & Val(rsSort.Rows(i)("vehicleno").ToString) & " and quantity>releaseqty   and orderin.[date]=#" & Format(asDate, "MM/dd/yyyy") & "#"
+                aQry = "Select orderindetail.* from orderin inner join orderindetail on orderin.sno=orderindetail.sno  where orderin.pcode=" & mAsCode & " AND orderindetail.vehicleno=" & Val(rsSort.Rows(i)("vehicleno").ToString) & " and quantity>releaseqty   and orderin.[date]=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
 
             ElseIf CatType = 1 Then
                 'only general
-                aQry = "Select orderindetail.* from ((orderin inner join orderindetail on orderin.sno=orderindetail.sno)  left join product on orderindetail.pno1=product.pno1)  where orderin.pcode=" & mAsCode & " and orderindetail.vehicleno=" & Val(rsSort.Rows(i)("vehicleno").ToString) & " AND orderindetail.quantity>orderindetail.releaseqty and  iif(Product.gstProdCategory is null,0,Product.gstProdCategory) in (1,0)  and orderin.[date]=#" & Format(asDate, "MM/dd/yyyy") & "#"
+                aQry = "Select orderindetail.* from ((orderin inner join orderindetail on orderin.sno=orderindetail.sno)  left join product on orderindetail.pno1=product.pno1)  where orderin.pcode=" & mAsCode & " and orderindetail.vehicleno=" & Val(rsSort.Rows(i)("vehicleno").ToString) & " AND orderindetail.quantity>orderindetail.releaseqty and  iif(Product.gstProdCategory is null,0,Product.gstProdCategory) in (1,0)  and orderin.[date]=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
 
 
             ElseIf CatType = 2 Then
                 'only gst
                 aQry = "Select orderindetail.* from ((orderin inner join orderindetail on orderin.sno=orderindetail.sno)  left join product on orderindetail.pno1=product.pno1)  where orderin.pcode=" & mAsCode & " and orderindetail.vehicleno=" & Val(rsSort.Rows(i)("vehicleno").ToString) & " AND orderindetail.quantity>orderindetail.releaseqty and Product.gstProdCategory in (2,3) " _
-                                                                      & "  and orderin.[date]=#" & Format(asDate, "MM/dd/yyyy") & "#"
+                                                                      & "  and orderin.[date]=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
             End If
 
             rsOrderInDetails1 = asFillDataTable(aQry, asCon)
@@ -182,19 +182,19 @@ Partial Public Class asClsConvertOrderToSale
                 'Added on 131116
                 If mbatchno.Trim() <> "" Then
                     If negBilling = 0 Then
-                        aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And batchno='" & mbatchno & "' And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And ExpDate is Null"
+                        aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And batchno='" & mbatchno & "' And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And ExpDate is Null"
                     Else
                         If mcode = 1 Then
                             If rsParameter.Rows(0)("negativebilling") = False Then
-                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And batchno='" & mbatchno & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And Quantity > (0) And ExpDate is Null"
+                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And batchno='" & mbatchno & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And Quantity > (0) And ExpDate is Null"
                             Else
-                                aQry = "Select * From Stock Where (Pno1 = (" & Val(mcode1) & ") And batchno='" & mbatchno & "'  And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(mcode1) & ") and batchno='" & mbatchno & "'  And ExpDate is Null)"
+                                aQry = "Select * From Stock Where (Pno1 = (" & Val(mcode1) & ") And batchno='" & mbatchno & "'  And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(mcode1) & ") and batchno='" & mbatchno & "'  And ExpDate is Null)"
                             End If
                         Else
                             If rsParameter.Rows(0)("negativebilling") = False Then
-                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And batchno='" & mbatchno & "' And Quantity >= (" & Val(mQuantity) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And Quantity >= (" & Val(mQuantity) & ") And ExpDate Is Null"
+                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And batchno='" & mbatchno & "' And Quantity >= (" & Val(mQuantity) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And Quantity >= (" & Val(mQuantity) & ") And ExpDate Is Null"
                             Else
-                                aQry = "Select * From Stock Where (Pno1 = (" & Val(mcode1) & ") And batchno='" & mbatchno & "' And ExpDate > #" & Format(mProcode, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(mcode1) & ") and batchno='" & mbatchno & "' And ExpDate Is Null)"
+                                aQry = "Select * From Stock Where (Pno1 = (" & Val(mcode1) & ") And batchno='" & mbatchno & "' And ExpDate > #" & Format(mProcode, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(mcode1) & ") and batchno='" & mbatchno & "' And ExpDate Is Null)"
                             End If
 
                         End If
@@ -204,21 +204,21 @@ Partial Public Class asClsConvertOrderToSale
                     If negBilling = 0 Then
                         ' Oldest stock entries come first, so the first usable batch by entry date
                         ' is the one billed.
-                        aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And ExpDate is Null Order BY entdate"
+                        aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And ExpDate is Null Order BY entdate"
                     Else
                         If mcode = 1 Then
                             If rsParameter.Rows(0)("negativebilling") = False Then
-                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
+                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
                             Else
-                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") " _
+                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") " _
                                      & " And ExpDate is Null Order BY entdate"
                             End If
                         Else
 
                             If rsParameter.Rows(0)("negativebilling") = False Then
-                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And Quantity >= (" & Val(mQuantity) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And Quantity >= (" & Val(mQuantity) & ") And ExpDate Is Null Order BY entdate"
+                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And Quantity >= (" & Val(mQuantity) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And Quantity >= (" & Val(mQuantity) & ") And ExpDate Is Null Order BY entdate"
                             Else
-                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And ExpDate > #" & Format(mProcode, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And ExpDate Is Null Order BY entdate"
+                                aQry = "Select * From Stock Where Pno1 = (" & Val(mcode1) & ") And ExpDate > #" & Format(mProcode, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(mcode1) & ") And ExpDate Is Null Order BY entdate"
                             End If
                         End If
                     End If
@@ -554,7 +554,7 @@ Partial Public Class asClsConvertOrderToSale
 
                     '(3)update moneydetail(cash)
                     aQry = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)" _
-                            & "values('" & mnoCash & "','Cr'," & mPcode & "," & totAmt & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#," & totAmt & "," & totAmt & ")"
+                            & "values('" & mnoCash & "','Cr'," & mPcode & "," & totAmt & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#," & totAmt & "," & totAmt & ")"
                     asRunInsertUpdateQuery(aQry, asCon)
 
                     '(4)
@@ -565,7 +565,7 @@ Partial Public Class asClsConvertOrderToSale
                     '(5)
                     aQry = ""
                     aQry = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)" _
-                            & "values('" & mnoCash & "','Dr',1," & totAmt & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                            & "values('" & mnoCash & "','Dr',1," & totAmt & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(aQry, asCon)
 
                     '(6)
@@ -581,7 +581,7 @@ Partial Public Class asClsConvertOrderToSale
                     Dim CSNO As Long = 0
 
                     aQry = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) " _
-                                & "values('" & mnoCash & "',0,'C',#" & Format(asInvDate, "MM/dd/yyyy") & "#,2,'" & moneyremarks & "',0,1," & mnoCash & ")"
+                                & "values('" & mnoCash & "',0,'C',#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,2,'" & moneyremarks & "',0,1," & mnoCash & ")"
                     asRunInsertUpdateQuery(aQry, asCon)
 
                     '(8)
@@ -609,7 +609,7 @@ Partial Public Class asClsConvertOrderToSale
                 aQry = "INSERT INTO " & tableNName & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, " _
                     & "NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, " _
                     & "ROUNDEDOFF,SALESPERSONNO,ORDERNO)" _
-                    & "VALUES('" & mInvNoSql & "','" & mSeriesSql & "'," & mInvNo1 & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & mPcode & "," & totAmt & "," & counter.ToString & "," & total_amt & "," & tamount & ",'CONVERTED FROM APP ORDER -" & mOrderDetail & "'," & discType & "," & ttaxamount & "," & tdisc1amount & ",''," & mRound & ",0,'" & mAsCode & "')"
+                    & "VALUES('" & mInvNoSql & "','" & mSeriesSql & "'," & mInvNo1 & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & mPcode & "," & totAmt & "," & counter.ToString & "," & total_amt & "," & tamount & ",'CONVERTED FROM APP ORDER -" & mOrderDetail & "'," & discType & "," & ttaxamount & "," & tdisc1amount & ",''," & mRound & ",0,'" & mAsCode & "')"
                 asRunInsertUpdateQuery(aQry, asCon)
 
                 aQry = ""
@@ -634,12 +634,12 @@ Partial Public Class asClsConvertOrderToSale
                 If rsOrderIn.Rows.Count > 0 Then
                     tMaxDate = rsOrderIn.Rows(0)("maxinvdate")
                     If tMaxDate <= asInvDate Then
-                        aQry = "Update invmaxno set sno='" & mInvNo1 & "', MAXINVDATE=#" & Format(asInvDate, "MM/dd/yyyy") & "# where seriesn='" & mSeriesSql & "' and itype='SALE'"
+                        aQry = "Update invmaxno set sno='" & mInvNo1 & "', MAXINVDATE=#" & Format(asInvDate, "MM\/dd\/yyyy") & "# where seriesn='" & mSeriesSql & "' and itype='SALE'"
                         asRunInsertUpdateQuery(aQry, asCon)
                     End If
                 Else
                     aQry = "insert into invmaxno (itype,seriesn,sno,maxinvdate)" _
-                        & "values('SALE','" & mSeriesSql & "'," & mInvNo1 & ",#" & Format(asInvDate, "MM/dd/yyyy") & "#)"
+                        & "values('SALE','" & mSeriesSql & "'," & mInvNo1 & ",#" & Format(asInvDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(aQry, asCon)
                 End If
 

@@ -39,7 +39,7 @@ Partial Public Class asClsConvertOrderToSale
 
         Dim asLastInvNo As Long = 0
 
-        asQueryString = "select orderin.*, party.statecode  from orderin left join party on orderin.pcode=party.pcode where orderin.sno in (" + asNumericSnoList(asPartyCode) + ") and orderin.date=#" & Format(asDate, "MM/dd/yyyy") & "#"
+        asQueryString = "select orderin.*, party.statecode  from orderin left join party on orderin.pcode=party.pcode where orderin.sno in (" + asNumericSnoList(asPartyCode) + ") and orderin.date=#" & Format(asDate, "MM\/dd\/yyyy") & "#"
         asProductTable = asFillDataTable(asQueryString, asCon)
 
         Dim ashdnNooforders As Integer = 0
@@ -144,34 +144,34 @@ Partial Public Class asClsConvertOrderToSale
 
                 If asBatchNo.Trim <> "" Then
                     If asNegativeBilling = 0 Then
-                        asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And batchno='" & asBatchNo & "' And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And ExpDate is Null"
+                        asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And batchno='" & asBatchNo & "' And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And ExpDate is Null"
                     ElseIf asSchemeCalculation = 1 Then
                         If asParameterTable.Rows(0).Item("negativebilling") = False Then
-                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And batchno='" & asBatchNo & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And Quantity > (0) And ExpDate is Null"
+                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And batchno='" & asBatchNo & "' And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And Quantity > (0) And ExpDate is Null"
                         Else
-                            asStockQueryString = "Select * From Stock Where (Pno1 = (" & Val(asProductPno) & ") And batchno='" & asBatchNo & "'  And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(asProductPno) & ") and batchno='" & asBatchNo & "'  And ExpDate is Null)"
+                            asStockQueryString = "Select * From Stock Where (Pno1 = (" & Val(asProductPno) & ") And batchno='" & asBatchNo & "'  And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(asProductPno) & ") and batchno='" & asBatchNo & "'  And ExpDate is Null)"
                         End If
                     Else
                         If asParameterTable.Rows(0).Item("negativebilling") = False Then
-                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And batchno='" & asBatchNo & "' And Quantity >= (" & Val(asPendingQty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And Quantity >= (" & Val(asPendingQty) & ") And ExpDate Is Null"
+                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And batchno='" & asBatchNo & "' And Quantity >= (" & Val(asPendingQty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And Quantity >= (" & Val(asPendingQty) & ") And ExpDate Is Null"
                         Else
-                            asStockQueryString = "Select * From Stock Where (Pno1 = (" & Val(asProductPno) & ") And batchno='" & asBatchNo & "' And ExpDate > #" & Format(asAllowClaim, "MM/dd/yyyy") & "#) Or (Pno1 = (" & Val(asProductPno) & ") and batchno='" & asBatchNo & "' And ExpDate Is Null)"
+                            asStockQueryString = "Select * From Stock Where (Pno1 = (" & Val(asProductPno) & ") And batchno='" & asBatchNo & "' And ExpDate > #" & Format(asAllowClaim, "MM\/dd\/yyyy") & "#) Or (Pno1 = (" & Val(asProductPno) & ") and batchno='" & asBatchNo & "' And ExpDate Is Null)"
                         End If
                     End If
                 Else
                     If asNegativeBilling = 0 Then
-                        asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And ExpDate is Null Order BY entdate"
+                        asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And ExpDate is Null Order BY entdate"
                     ElseIf asSchemeCalculation = 1 Then
                         If asParameterTable.Rows(0).Item("negativebilling") = False Then
-                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
+                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And Quantity > (0) And ExpDate is Null Order BY entdate"
                         Else
-                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ")  And ExpDate is Null Order BY entdate"
+                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And Quantity > (0) And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ")  And ExpDate is Null Order BY entdate"
                         End If
                     Else
                         If asParameterTable.Rows(0).Item("negativebilling") = False Then
-                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And Quantity >= (" & Val(asPendingQty) & ") And ExpDate > #" & Format(Now.Date, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And Quantity >= (" & Val(asPendingQty) & ") And ExpDate Is Null Order BY entdate"
+                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And Quantity >= (" & Val(asPendingQty) & ") And ExpDate > #" & Format(Now.Date, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And Quantity >= (" & Val(asPendingQty) & ") And ExpDate Is Null Order BY entdate"
                         Else
-                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And ExpDate > #" & Format(asAllowClaim, "MM/dd/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And ExpDate Is Null Order BY entdate"
+                            asStockQueryString = "Select * From Stock Where Pno1 = (" & Val(asProductPno) & ") And ExpDate > #" & Format(asAllowClaim, "MM\/dd\/yyyy") & "# Or Pno1 = (" & Val(asProductPno) & ") And ExpDate Is Null Order BY entdate"
                         End If
                     End If
                 End If
@@ -473,7 +473,7 @@ Partial Public Class asClsConvertOrderToSale
                     asQueryString = "Update party set debit=" & (asDebitAmt).ToString & " where pcode=1"
                     asRunInsertUpdateQuery(asQueryString, asCon)
 
-                    asQueryString = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & tmpMnoForCrNote & "'," & "'" & "Cr" & "'," & asLastInvNo & "," & asNetAmount & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#," & asNetAmount & "," & asNetAmount & ")"
+                    asQueryString = "insert into moneydetail(mno,acctype,pcode,cramount,mdate,padjustment,paid)values('" & tmpMnoForCrNote & "'," & "'" & "Cr" & "'," & asLastInvNo & "," & asNetAmount & ",#" & Format(Now.Date, "MM\/dd\/yyyy") & "#," & asNetAmount & "," & asNetAmount & ")"
                     asRunInsertUpdateQuery(asQueryString, asCon)
 
                     asQueryString = ""
@@ -481,7 +481,7 @@ Partial Public Class asClsConvertOrderToSale
                     asRunInsertUpdateQuery(asQueryString, asCon)
 
                     asQueryString = ""
-                    asQueryString = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & tmpMnoForCrNote & "'," & "'" & "Dr" & "',1," & asNetAmount & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#)"
+                    asQueryString = "insert into moneydetail(mno,acctype,pcode,dramount,mdate)values('" & tmpMnoForCrNote & "'," & "'" & "Dr" & "',1," & asNetAmount & ",#" & Format(Now.Date, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(asQueryString, asCon)
 
                     asQueryString = ""
@@ -492,7 +492,7 @@ Partial Public Class asClsConvertOrderToSale
                     Dim asMoneyRemarks As String = ""
                     asMoneyRemarks = as_GetValue("Select iif(moneyremarks is null,'',moneyremarks) as moneyremarks from [message]", asCon)
                     Dim asCsNoForMoney As Long = 0
-                    asQueryString = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & tmpMnoForCrNote & "',0,'C',#" & Format(Now.Date, "MM/dd/yyyy") & "#,2,'" & asMoneyRemarks & "',0,1," & tmpMnoForCrNote & ")"
+                    asQueryString = "Insert into [money](mno, numberd,mop,mdate,noofitem,narration,SalesPersonNo,fromwhere,csno) values('" & tmpMnoForCrNote & "',0,'C',#" & Format(Now.Date, "MM\/dd\/yyyy") & "#,2,'" & asMoneyRemarks & "',0,1," & tmpMnoForCrNote & ")"
                     asRunInsertUpdateQuery(asQueryString, asCon)
 
                     asQueryString = ""
@@ -522,7 +522,7 @@ Partial Public Class asClsConvertOrderToSale
 
                 asQueryString = "INSERT INTO " & asSaleFromTable & " (INVNO,SERIESNAME,CSNO,INVDATE,INVTIME,PCODE,GROSS, " & _
                                 "NOITEM,PAID,TOTAL,REMARKS,INVOICETYPE,PRODWISETAX,PRODWISEDISCOUNT,ADDRESS1, " & _
-                                "ROUNDEDOFF,SALESPERSONNO,ORDERNO,ORDERSHIFT,statecode,invtype)VALUES('" & asBillNo & "','" & asBILLSeriesN & "'," & asBillSno & ",#" & Format(asDate, "MM/dd/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & asLastInvNo & "," & asNetAmount & "," & asTotalItems.ToString & "," & asPayment & "," & asActualSaleAmount & ",'CONVERTED FROM APP ORDER -" & asAppOrderNo & "'," & asDiscountOnWhich & "," & asTaxAmt & "," & asDiscountToPass & ",''," & Format(asRoundOff, "#######.00") & ",0,'" & asOrderNo & "'," & asOrderShift.ToString & ",'" & asProductTable.Rows(asCount).Item("statecode").ToString & "'," & IIf(asCompanyState = asProductTable.Rows(asCount).Item("statecode").ToString, 1, 2) & ")"
+                                "ROUNDEDOFF,SALESPERSONNO,ORDERNO,ORDERSHIFT,statecode,invtype)VALUES('" & asBillNo & "','" & asBILLSeriesN & "'," & asBillSno & ",#" & Format(asDate, "MM\/dd\/yyyy") & "#,#" & Format(Now, "hh:mm tt") & "#," & asLastInvNo & "," & asNetAmount & "," & asTotalItems.ToString & "," & asPayment & "," & asActualSaleAmount & ",'CONVERTED FROM APP ORDER -" & asAppOrderNo & "'," & asDiscountOnWhich & "," & asTaxAmt & "," & asDiscountToPass & ",''," & Format(asRoundOff, "#######.00") & ",0,'" & asOrderNo & "'," & asOrderShift.ToString & ",'" & asProductTable.Rows(asCount).Item("statecode").ToString & "'," & IIf(asCompanyState = asProductTable.Rows(asCount).Item("statecode").ToString, 1, 2) & ")"
 
 
                 asRunInsertUpdateQuery(asQueryString, asCon)
@@ -544,11 +544,11 @@ Partial Public Class asClsConvertOrderToSale
                 If dt.Rows.Count > 0 Then
                     tempMaxDt = dt.Rows(0)("maxinvdate")
                     If tempMaxDt <= asDate Then
-                        asQueryString = "Update invmaxno set sno='" & asBillSno & "', MAXINVDATE=#" & Format(asDate, "MM/dd/yyyy") & "# where seriesn='" & asBILLSeriesN & "' and itype='SALE'"
+                        asQueryString = "Update invmaxno set sno='" & asBillSno & "', MAXINVDATE=#" & Format(asDate, "MM\/dd\/yyyy") & "# where seriesn='" & asBILLSeriesN & "' and itype='SALE'"
                         asRunInsertUpdateQuery(asQueryString, asCon)
                     End If
                 Else
-                    asQueryString = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('SALE','" & asBILLSeriesN & "'," & asBillSno & ",#" & Format(asDate, "MM/dd/yyyy") & "#)"
+                    asQueryString = "insert into invmaxno (itype,seriesn,sno,maxinvdate)values('SALE','" & asBILLSeriesN & "'," & asBillSno & ",#" & Format(asDate, "MM\/dd\/yyyy") & "#)"
                     asRunInsertUpdateQuery(asQueryString, asCon)
                 End If
 

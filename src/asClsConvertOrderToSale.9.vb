@@ -143,7 +143,7 @@ Partial Public Class asClsConvertOrderToSale
         lastname = ""
         ' The date is written as MM/dd/yyyy whatever the machine culture. The machine name goes
         ' into CL and the time of day into Time.
-        lastname = "Insert into xxx ([Sno],[Name],[No],[CL],[Date],[Time])values('" & Replace(MultyFullName, "'", "''") & "','" & TabelName & "','" & Replace(MultyFullName1, "'", "''") & "','" & asPCName & "','" & Format(TODAY_DATE, "MM/dd/yyyy") & "','" & NOW_DATE & "')"
+        lastname = "Insert into xxx ([Sno],[Name],[No],[CL],[Date],[Time])values('" & Replace(MultyFullName, "'", "''") & "','" & TabelName & "','" & Replace(MultyFullName1, "'", "''") & "','" & asPCName & "','" & Format(TODAY_DATE, "MM\/dd\/yyyy") & "','" & NOW_DATE & "')"
         cmd = New OleDbCommand(lastname, asCon)
         cmd.ExecuteNonQuery()
         Return asSeriesNameDefault.Trim & fullname.ToString.Trim & "::" & asSeriesNameDefault & "::" & fullname.ToString

@@ -183,10 +183,10 @@ Partial Public Class asMakeEMI
             ' EMISTARTDATE is built from a Date assigned to a String, so it is stored in the
             ' current culture's text form. PROCFEEMNO here is the old box value; it is rewritten
             ' after the fee posting.
-            SqlStr = "Update EMI set INVNO='" & invnovar & "',PCODE=" & pcodevar & ",PARTYNAME='" & partynamevar & "', MOBILENO='" & mobilenovar & "',LOANAMOUNT=" & loanamountvar & ",CREATEDATE=#" & Format(cdatevar, "MM/dd/yyyy") & "#,  EMISTARTDATE='" & emistartdatevar & "',RATEOFINTEREST=" & interestvar & ",NOIFEMI=" & noofemivar & ", EMIAMOUNTMONTHLY=" & (emiamountvar) & ",REMARKS='" & remarksvar & "',PROCESSINGFEE=" & Val(txtProcFee.Text) & ",EMIDUEDATEDAY=" & Val(txtDay.Text) & ", PROCFREEAC=" & ProcFeeAc.ToString & ", INTERESTAC=" & InterestAc.ToString & ",INTERESTAMOUNT=" & Val(lblInterest.Text) & ",TOTALEMIAMOUNT=" & Val(lblEMIAmount.Text) & ", EMIACCOUNT=" & EMIAccount & ",ISJOURNAL=" & isJournalValue & ", CALCULATIONON='" & Replace(cmbCalculationOn.Text, "'", "''") & "',PROCFEEMNO='" & Val(txtProcFeeMNO.Text).ToString & "', EMIType='" & EMIType & "' where EMINO=" & eminovar & ""
+            SqlStr = "Update EMI set INVNO='" & invnovar & "',PCODE=" & pcodevar & ",PARTYNAME='" & partynamevar & "', MOBILENO='" & mobilenovar & "',LOANAMOUNT=" & loanamountvar & ",CREATEDATE=#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,  EMISTARTDATE='" & emistartdatevar & "',RATEOFINTEREST=" & interestvar & ",NOIFEMI=" & noofemivar & ", EMIAMOUNTMONTHLY=" & (emiamountvar) & ",REMARKS='" & remarksvar & "',PROCESSINGFEE=" & Val(txtProcFee.Text) & ",EMIDUEDATEDAY=" & Val(txtDay.Text) & ", PROCFREEAC=" & ProcFeeAc.ToString & ", INTERESTAC=" & InterestAc.ToString & ",INTERESTAMOUNT=" & Val(lblInterest.Text) & ",TOTALEMIAMOUNT=" & Val(lblEMIAmount.Text) & ", EMIACCOUNT=" & EMIAccount & ",ISJOURNAL=" & isJournalValue & ", CALCULATIONON='" & Replace(cmbCalculationOn.Text, "'", "''") & "',PROCFEEMNO='" & Val(txtProcFeeMNO.Text).ToString & "', EMIType='" & EMIType & "' where EMINO=" & eminovar & ""
             KE_ExecuteNonQuery(SqlStr, cn2)
         Else
-            SqlStr = "insert into EMI(EMINO,INVTYPE,INVNO,PCODE,PARTYNAME,MOBILENO,LOANAMOUNT,CREATEDATE,EMISTARTDATE,RATEOFINTEREST, NOIFEMI,EMIAMOUNTMONTHLY,REMARKS,PROCESSINGFEE,EMIDUEDATEDAY,PROCFREEAC,INTERESTAC,INTERESTAMOUNT,TOTALEMIAMOUNT,EMIACCOUNT,ISJOURNAL,CALCULATIONON,PROCFEEMNO,EMIType) values(" & eminovar & ",'" & Replace(txtInvoiceType.Text, "'", "''") & "','" & invnovar & "'," & pcodevar & ",'" & partynamevar & "', '" & mobilenovar & "'," & loanamountvar & ",#" & Format(cdatevar, "MM/dd/yyyy") & "#,'" & emistartdatevar & "'," & interestvar & ", " & noofemivar & "," & emiamountvar & ",'" & remarksvar & "'," & Val(txtProcFee.Text) & "," & Val(txtDay.Text) & "," & ProcFeeAc & "," & InterestAc & "," & Val(lblInterest.Text) & "," & Val(lblEMIAmount.Text) & "," & EMIAccount.ToString & "," & isJournalValue.ToString & ",'" & Replace(cmbCalculationOn.Text, "'", "''") & "','" & Val(txtProcFeeMNO.Text).ToString & "','" & EMIType & "')"
+            SqlStr = "insert into EMI(EMINO,INVTYPE,INVNO,PCODE,PARTYNAME,MOBILENO,LOANAMOUNT,CREATEDATE,EMISTARTDATE,RATEOFINTEREST, NOIFEMI,EMIAMOUNTMONTHLY,REMARKS,PROCESSINGFEE,EMIDUEDATEDAY,PROCFREEAC,INTERESTAC,INTERESTAMOUNT,TOTALEMIAMOUNT,EMIACCOUNT,ISJOURNAL,CALCULATIONON,PROCFEEMNO,EMIType) values(" & eminovar & ",'" & Replace(txtInvoiceType.Text, "'", "''") & "','" & invnovar & "'," & pcodevar & ",'" & partynamevar & "', '" & mobilenovar & "'," & loanamountvar & ",#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'" & emistartdatevar & "'," & interestvar & ", " & noofemivar & "," & emiamountvar & ",'" & remarksvar & "'," & Val(txtProcFee.Text) & "," & Val(txtDay.Text) & "," & ProcFeeAc & "," & InterestAc & "," & Val(lblInterest.Text) & "," & Val(lblEMIAmount.Text) & "," & EMIAccount.ToString & "," & isJournalValue.ToString & ",'" & Replace(cmbCalculationOn.Text, "'", "''") & "','" & Val(txtProcFeeMNO.Text).ToString & "','" & EMIType & "')"
             KE_ExecuteNonQuery(SqlStr, cn2)
         End If
         newDT.Dispose()
@@ -214,7 +214,7 @@ Partial Public Class asMakeEMI
                     imonth = emimonthvar.Substring(3, 2)
                     iyear = emimonthvar.Substring(6, 4)
                     MyDate1 = New Date(iyear, imonth, iday)
-                    emimonthvar = "#" & Format(MyDate1, "MM/dd/yyyy") & "#"
+                    emimonthvar = "#" & Format(MyDate1, "MM\/dd\/yyyy") & "#"
                 Else
                     emimonthvar = "NULL"
                 End If
@@ -243,10 +243,10 @@ Partial Public Class asMakeEMI
                 txtProcFeeJRL.Text = MyJRL
                 ' NOOFITEM 2 matches the Dr and Cr detail rows added below. CSNO is the numeric
                 ' value of the number.
-                SqlStr = "INSERT INTO [MONEY](MNO,MDATE,MOP,NARRATION,NOOFITEM,CSNO)VALUES('" & MyMNO & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'C','PROCESSIG FEE FOR EMI NO: " & Replace(TxtEmiSno.Text, "'", "''") & "', 2," & Val(MyMNO) & ")"
+                SqlStr = "INSERT INTO [MONEY](MNO,MDATE,MOP,NARRATION,NOOFITEM,CSNO)VALUES('" & MyMNO & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'C','PROCESSIG FEE FOR EMI NO: " & Replace(TxtEmiSno.Text, "'", "''") & "', 2," & Val(MyMNO) & ")"
                 KE_ExecuteNonQuery(SqlStr, cn2)
 
-                SqlStr = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CSNO)VALUES('" & MyJRL & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'C','PROCESSIG FEE FOR EMI NO: " & Replace(TxtEmiSno.Text, "'", "''") & "',2," & Val(MyJRL) & ")"
+                SqlStr = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CSNO)VALUES('" & MyJRL & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'C','PROCESSIG FEE FOR EMI NO: " & Replace(TxtEmiSno.Text, "'", "''") & "',2," & Val(MyJRL) & ")"
                 KE_ExecuteNonQuery(SqlStr, cn2)
             Else
                 If Val(txtProcFeeMNO.Text) = 0 Then
@@ -255,7 +255,7 @@ Partial Public Class asMakeEMI
                 Else
                     MyMNO = Replace(txtProcFeeMNO.Text, "'", "''")
                 End If
-                SqlStr = "INSERT INTO [MONEY](MNO,MDATE,MOP,NARRATION,NOOFITEM,CSNO)VALUES('" & MyMNO & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'C','PROCESSIG FEE FOR EMI NO: " & Replace(TxtEmiSno.Text, "'", "''") & "', 2," & Val(MyMNO) & ")"
+                SqlStr = "INSERT INTO [MONEY](MNO,MDATE,MOP,NARRATION,NOOFITEM,CSNO)VALUES('" & MyMNO & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'C','PROCESSIG FEE FOR EMI NO: " & Replace(TxtEmiSno.Text, "'", "''") & "', 2," & Val(MyMNO) & ")"
                 KE_ExecuteNonQuery(SqlStr, cn2)
 
                 If Val(txtProcFeeJRL.Text) = 0 Then
@@ -264,7 +264,7 @@ Partial Public Class asMakeEMI
                 Else
                     MyJRL = Replace(txtProcFeeJRL.Text, "'", "''")
                 End If
-                SqlStr = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CSNO)VALUES('" & MyJRL & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'C','PROCESSIG FEE FOR EMI NO: " & Replace(TxtEmiSno.Text, "'", "''") & "',2," & Val(MyJRL) & ")"
+                SqlStr = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CSNO)VALUES('" & MyJRL & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'C','PROCESSIG FEE FOR EMI NO: " & Replace(TxtEmiSno.Text, "'", "''") & "',2," & Val(MyJRL) & ")"
                 KE_ExecuteNonQuery(SqlStr, cn2)
             End If
             ' Old detail rows are removed first so a repeated save does not add a second Dr/Cr
@@ -276,17 +276,17 @@ Partial Public Class asMakeEMI
 
             ' Both sides carry the fee, so each entry balances. Example: fee 500 posts cash Dr 500
             ' / Cr party 500, then journal Dr party 500 / Cr fee account 500.
-            SqlStr = "INSERT INTO MONEYDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT)VALUES('" & MyMNO & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'Dr',1," & Val(txtProcFee.Text) & ",0)"
+            SqlStr = "INSERT INTO MONEYDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT)VALUES('" & MyMNO & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'Dr',1," & Val(txtProcFee.Text) & ",0)"
             KE_ExecuteNonQuery(SqlStr, cn2)
-            SqlStr = "INSERT INTO MONEYDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT)VALUES('" & MyMNO & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'Cr'," & Val(txtPartyNo.Text) & ",0," & Val(txtProcFee.Text) & ")"
+            SqlStr = "INSERT INTO MONEYDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT)VALUES('" & MyMNO & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'Cr'," & Val(txtPartyNo.Text) & ",0," & Val(txtProcFee.Text) & ")"
             KE_ExecuteNonQuery(SqlStr, cn2)
 
             SqlStr = "DELETE FROM XXX WHERE SNO='MONEY" & MyMNO.ToString & "'"
             KE_ExecuteNonQuery(SqlStr, cn2)
 
-            SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT)VALUES('" & MyJRL & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'Dr'," & Val(txtPartyNo.Text) & "," & Val(txtProcFee.Text) & ",0)"
+            SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT)VALUES('" & MyJRL & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'Dr'," & Val(txtPartyNo.Text) & "," & Val(txtProcFee.Text) & ",0)"
             KE_ExecuteNonQuery(SqlStr, cn2)
-            SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT)VALUES('" & MyJRL & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'Cr'," & cmbProcFeeAc.SelectedValue & ",0," & Val(txtProcFee.Text) & ")"
+            SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT)VALUES('" & MyJRL & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'Cr'," & cmbProcFeeAc.SelectedValue & ",0," & Val(txtProcFee.Text) & ")"
             KE_ExecuteNonQuery(SqlStr, cn2)
 
             SqlStr = "DELETE FROM XXX WHERE SNO='JOURNAL" & MyJRL.ToString & "'"
@@ -359,15 +359,15 @@ Partial Public Class asMakeEMI
                 Else
                     Narration = "P-EMI- LOAN: " & TxtLoanAmt.Text & ",PARTY: " & txtpartyName.Text & ",NO: " & Dg.Rows(i).Cells(0).Value
                 End If
-                SqlStr = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CLEARDATE,CSNO)VALUES('" & MyContra & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'C','" & Replace(Narration, "'", "''") & "'," & isGoesTo.ToString & ",#" & Format(MyDate1, "MM/dd/yyyy") & "#," & MyContra.ToString & ")"
+                SqlStr = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CLEARDATE,CSNO)VALUES('" & MyContra & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'C','" & Replace(Narration, "'", "''") & "'," & isGoesTo.ToString & ",#" & Format(MyDate1, "MM\/dd\/yyyy") & "#," & MyContra.ToString & ")"
                 KE_ExecuteNonQuery(SqlStr, cn2)
 
-                SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & MyContra.ToString & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'Dr'," & Val(txtPartyNo.Text) & "," & Val(Dg.Rows(i).Cells(2).Value) & ",0,1)"
+                SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & MyContra.ToString & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'Dr'," & Val(txtPartyNo.Text) & "," & Val(Dg.Rows(i).Cells(2).Value) & ",0,1)"
                 KE_ExecuteNonQuery(SqlStr, cn2)
 
-                SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & MyContra.ToString & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'Cr'," & cmbAc.SelectedValue & ",0," & Val(Dg.Rows(i).Cells(4).Value) & ",2)"
+                SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & MyContra.ToString & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'Cr'," & cmbAc.SelectedValue & ",0," & Val(Dg.Rows(i).Cells(4).Value) & ",2)"
                 KE_ExecuteNonQuery(SqlStr, cn2)
-                SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & MyContra.ToString & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'Cr'," & cmbInterestAc.SelectedValue & ",0," & Val(Dg.Rows(i).Cells(3).Value) & ",2)"
+                SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & MyContra.ToString & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'Cr'," & cmbInterestAc.SelectedValue & ",0," & Val(Dg.Rows(i).Cells(3).Value) & ",2)"
                 KE_ExecuteNonQuery(SqlStr, cn2)
             Else
                 If txtInvNo.Text <> "" Then
@@ -375,12 +375,12 @@ Partial Public Class asMakeEMI
                 Else
                     Narration = "INTEREST-EMI- LOAN: " & TxtLoanAmt.Text & ",PARTY: " & txtpartyName.Text & ",NO: " & Dg.Rows(i).Cells(0).Value
                 End If
-                SqlStr = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CLEARDATE,CSNO)VALUES('" & MyContra & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'C','" & Replace(Narration, "'", "''") & "'," & isGoesTo.ToString & ",#" & Format(MyDate1, "MM/dd/yyyy") & "#," & Val(MyContra) & ")"
+                SqlStr = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CLEARDATE,CSNO)VALUES('" & MyContra & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'C','" & Replace(Narration, "'", "''") & "'," & isGoesTo.ToString & ",#" & Format(MyDate1, "MM\/dd\/yyyy") & "#," & Val(MyContra) & ")"
                 KE_ExecuteNonQuery(SqlStr, cn2)
 
-                SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & MyContra.ToString & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'Dr'," & Val(txtPartyNo.Text) & "," & Val(Dg.Rows(i).Cells(3).Value) & ",0,1)"
+                SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & MyContra.ToString & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'Dr'," & Val(txtPartyNo.Text) & "," & Val(Dg.Rows(i).Cells(3).Value) & ",0,1)"
                 KE_ExecuteNonQuery(SqlStr, cn2)
-                SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & MyContra.ToString & "',#" & Format(cdatevar, "MM/dd/yyyy") & "#,'Cr'," & cmbInterestAc.SelectedValue & ",0," & Val(Dg.Rows(i).Cells(3).Value) & ",2)"
+                SqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & MyContra.ToString & "',#" & Format(cdatevar, "MM\/dd\/yyyy") & "#,'Cr'," & cmbInterestAc.SelectedValue & ",0," & Val(Dg.Rows(i).Cells(3).Value) & ",2)"
                 KE_ExecuteNonQuery(SqlStr, cn2)
             End If
             ' The journal number is saved on the matching schedule row (MONTHNO = column 0) so the

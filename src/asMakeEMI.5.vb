@@ -520,7 +520,7 @@ errVB6:
         dt1.Dispose()
         tmpStr = ""
         tmpStr = "Insert into xxx ([Sno],[Name],[No],[CL],[Date],[Time])" _
-        & "values('" & Replace(tmpStr1, "'", "''") & "','" & Replace(TextToCheck, "'", "''") & "','" & asbType & "','" & Replace(strPrcName, "'", "''") & "','" & Format(dtcurdate, "MM/dd/yyyy") & "','" & dtctime & "')"
+        & "values('" & Replace(tmpStr1, "'", "''") & "','" & Replace(TextToCheck, "'", "''") & "','" & asbType & "','" & Replace(strPrcName, "'", "''") & "','" & Format(dtcurdate, "MM\/dd\/yyyy") & "','" & dtctime & "')"
         KE_ExecuteNonQuery(tmpStr, asCon)
 
         asNewNumber = tmpNo.ToString.Trim
@@ -578,7 +578,7 @@ errVB6:
         dt1.Dispose()
         tmpStr = ""
         tmpStr = "Insert into xxx ([Sno],[Name],[No],[CL],[Date],[Time])" _
-        & "values('" & tmpStr1 & "','EMI','" & asbType & "','" & Replace(strPrcName, "'", "''") & "','" & Format(dtcurdate, "MM/dd/yyyy") & "','" & dtctime & "')"
+        & "values('" & tmpStr1 & "','EMI','" & asbType & "','" & Replace(strPrcName, "'", "''") & "','" & Format(dtcurdate, "MM\/dd\/yyyy") & "','" & dtctime & "')"
         KE_ExecuteNonQuery(tmpStr, asCon)
 
         asNewNumberEMI = tmpNo.ToString.Trim

@@ -78,24 +78,24 @@ Public Class clsSmallUtilities
                 vcmd = "SELECT 'ORDER' AS TP,count(OrderIn.sno) as retVal  FROM (OrderIn INNER JOIN OrderIndetail ON OrderIn.sno = OrderIndetail.sno) " & _
                             " INNER JOIN product ON OrderIndetail.pno1 = product.pno1 " & _
                             " Where OrderIn." & pcodestr & " " & _
-                            " And OrderIn.[date] <= #" & Format(invDate, "MM/dd/yyyy") & "# " & _
+                            " And OrderIn.[date] <= #" & Format(invDate, "MM\/dd\/yyyy") & "# " & _
                             " And OrderIndetail.quantity > OrderIndetail.ReleaseQty"
             ElseIf tbl1.Rows(0).Item("fieldvalue1") = 2 Then
                 'PENDING PACKING
                 vcmd = "select 'PACKING' AS TP, count(Pack.Invno) as retVal  FROM (Pack INNER JOIN Packdetail ON Pack.Invno = Packdetail.Invno) " & _
                              " INNER JOIN product ON Packdetail.pno1 = product.pno1 " & _
-                             " Where Pack." & pcodestr & " And Pack.[invdate] <= #" & Format(invDate, "MM/dd/yyyy") & "# " & _
+                             " Where Pack." & pcodestr & " And Pack.[invdate] <= #" & Format(invDate, "MM\/dd\/yyyy") & "# " & _
                               " And (Packdetail.quantity+Packdetail.FreeQuantity+Packdetail.repqty) > Packdetail.ConvQty And Entrytype = true "
             ElseIf tbl1.Rows(0).Item("fieldvaluE1") = 3 Then
                 'PENDING ORDER PACKING
                 vcmd = "SELECT 'ORDER' AS TP,count(OrderIn.sno) as retVal  FROM (OrderIn INNER JOIN OrderIndetail ON OrderIn.sno = OrderIndetail.sno) " & _
                            " INNER JOIN product ON OrderIndetail.pno1 = product.pno1 " & _
                            " Where OrderIn." & pcodestr & " " & _
-                           " And OrderIn.[date] <= #" & Format(invDate, "MM/dd/yyyy") & "# " & _
+                           " And OrderIn.[date] <= #" & Format(invDate, "MM\/dd\/yyyy") & "# " & _
                            " And OrderIndetail.quantity > OrderIndetail.ReleaseQty UNION " & _
                              " select 'PACKING' AS TP, count(Pack.Invno) as retVal  FROM (Pack INNER JOIN Packdetail ON Pack.Invno = Packdetail.Invno) " & _
                              " INNER JOIN product ON Packdetail.pno1 = product.pno1 " & _
-                             " Where Pack." & pcodestr & "  And Pack.[invdate] <= #" & Format(invDate, "MM/dd/yyyy") & "# " & _
+                             " Where Pack." & pcodestr & "  And Pack.[invdate] <= #" & Format(invDate, "MM\/dd\/yyyy") & "# " & _
                               " And (Packdetail.quantity+Packdetail.FreeQuantity+Packdetail.repqty) > Packdetail.ConvQty And Entrytype = true "
             End If
             tbl1 = New DataTable
@@ -300,9 +300,9 @@ Public Class clsSmallUtilities
                 If addCondition = "" Then
                     ' The date filter starts the WHERE clause or extends it with AND, depending on
                     ' whether the salesperson filter is already there.
-                    addCondition = " WHERE a.invdate=#" + Format(Now.Date(), "MM/dd/yyyy") + "# "
+                    addCondition = " WHERE a.invdate=#" + Format(Now.Date(), "MM\/dd\/yyyy") + "# "
                 Else
-                    addCondition = addCondition + " AND a.invdate=#" + Format(Now.Date(), "MM/dd/yyyy") + "# "
+                    addCondition = addCondition + " AND a.invdate=#" + Format(Now.Date(), "MM\/dd\/yyyy") + "# "
                 End If
             End If
         Else
@@ -685,18 +685,18 @@ Public Class clsSmallUtilities
         If asShowLastNInvoice = 1 Then
             vcmd = "SELECT sum(salesreturndetail.quantity) as tot, sum(salesreturndetail.amount) as Amt " & _
                         "FROM sale INNER JOIN salesreturndetail ON sale.invno = salesreturndetail.creditno " & _
-                        " where salesreturndetail.pno1=" + asProductCode3.ToString + " and sale.pcode=" + asPartyCode3.ToString + " and salesreturndetail.[status] in ('E','F','B')  AND SALE.INVDATE>=#" + Format(asShowLastNInvoiceDate_Last6Months, "MM/dd/yyyy") + "#"
+                        " where salesreturndetail.pno1=" + asProductCode3.ToString + " and sale.pcode=" + asPartyCode3.ToString + " and salesreturndetail.[status] in ('E','F','B')  AND SALE.INVDATE>=#" + Format(asShowLastNInvoiceDate_Last6Months, "MM\/dd\/yyyy") + "#"
 
             ' selselpno counts the distinct invoices, credit notes or replace-in documents that
             ' carry this product for this party since the start date. That count divides the
             ' returned quantity to give the average.
-            selselpno = "select distinct sale.invno from sale inner join saledetail on sale.invno=saledetail.invno where sale.invdate >= #" + Format(asShowLastNInvoiceDate_Last6Months, "MM/dd/yyyy") + "# " + "And sale.pcode = " + asPartyCode3.ToString + " And saledetail.pno1 = " + asProductCode3.ToString
+            selselpno = "select distinct sale.invno from sale inner join saledetail on sale.invno=saledetail.invno where sale.invdate >= #" + Format(asShowLastNInvoiceDate_Last6Months, "MM\/dd\/yyyy") + "# " + "And sale.pcode = " + asPartyCode3.ToString + " And saledetail.pno1 = " + asProductCode3.ToString
         ElseIf asShowLastNInvoice = 2 Then
             vcmd = "SELECT sum(creditdetail.quantity) as tot, sum(creditdetail.amount) as Amt " & _
                             "FROM credit INNER JOIN creditdetail ON credit.creditno = creditdetail.creditno " & _
-                            "WHERE credit.pcode=" + asPartyCode3.ToString + " and creditdetail.pno1=" + asProductCode3.ToString + " and creditdetail.[status] in ('E','F','B') and credit.creditdate>=#" + Format(asShowLastNInvoiceDate_Last6Months, "MM/dd/yyyy") + "#"
+                            "WHERE credit.pcode=" + asPartyCode3.ToString + " and creditdetail.pno1=" + asProductCode3.ToString + " and creditdetail.[status] in ('E','F','B') and credit.creditdate>=#" + Format(asShowLastNInvoiceDate_Last6Months, "MM\/dd\/yyyy") + "#"
 
-            selselpno = "select distinct credit.creditno from credit inner join creditdetail on credit.creditno=creditdetail.creditno where credit.creditdate >= #" + Format(asShowLastNInvoiceDate_Last6Months, "MM/dd/yyyy") + "# " + "And credit.pcode = " + asPartyCode3.ToString + " And creditdetail.pno1 = " + asProductCode3.ToString
+            selselpno = "select distinct credit.creditno from credit inner join creditdetail on credit.creditno=creditdetail.creditno where credit.creditdate >= #" + Format(asShowLastNInvoiceDate_Last6Months, "MM\/dd\/yyyy") + "# " + "And credit.pcode = " + asPartyCode3.ToString + " And creditdetail.pno1 = " + asProductCode3.ToString
         ElseIf asShowLastNInvoice = 3 Then
 
             ' The outer query adds the two single-row sums from the sales-return and credit-note
@@ -704,22 +704,22 @@ Public Class clsSmallUtilities
             vcmd = "select sum(TotQty) as tot, sum(totAmt) as Amt from  (SELECT sum(salesreturndetail.quantity) as totQty, sum(salesreturndetail.amount) as totAmt " & _
                             "FROM sale INNER JOIN salesreturndetail ON sale.invno = salesreturndetail.creditno " & _
                             " where salesreturndetail.pno1=" + asProductCode3.ToString + " and sale.pcode=" + asPartyCode3.ToString + " " & _
-                            " and salesreturndetail.[status] in ('E','F','B')  AND SALE.INVDATE>=#" + Format(asShowLastNInvoiceDate_Last6Months, "MM/dd/yyyy") + "# " & _
+                            " and salesreturndetail.[status] in ('E','F','B')  AND SALE.INVDATE>=#" + Format(asShowLastNInvoiceDate_Last6Months, "MM\/dd\/yyyy") + "# " & _
                             "union " & _
                             " SELECT sum(creditdetail.quantity) as TotQty, sum(creditdetail.amount) as TotAmt " & _
                             "FROM credit INNER JOIN creditdetail ON credit.creditno = creditdetail.creditno " & _
                             "WHERE credit.pcode=" + asPartyCode3.ToString + " and creditdetail.pno1=" + asProductCode3.ToString + " " & _
-                            " and creditdetail.[status] in ('E','F','B') and credit.creditdate>=#" + Format(asShowLastNInvoiceDate_Last6Months, "MM/dd/yyyy") + "#)"
+                            " and creditdetail.[status] in ('E','F','B') and credit.creditdate>=#" + Format(asShowLastNInvoiceDate_Last6Months, "MM\/dd\/yyyy") + "#)"
 
-            selselpno = "select distinct sale.invno from sale inner join saledetail on sale.invno=saledetail.invno where sale.invdate >= #" + Format(asShowLastNInvoiceDate_Last6Months, "MM/dd/yyyy") + "# " + "And sale.pcode = " + asPartyCode3.ToString + " And saledetail.pno1 = " + asProductCode3.ToString + " union " + _
-                    " select distinct credit.creditno from credit inner join creditdetail on credit.creditno=creditdetail.creditno where credit.creditdate >= #" + Format(asShowLastNInvoiceDate_Last6Months, "MM/dd/yyyy") + "# " + "And credit.pcode = " + asPartyCode3.ToString + " And creditdetail.pno1 = " + asProductCode3.ToString
+            selselpno = "select distinct sale.invno from sale inner join saledetail on sale.invno=saledetail.invno where sale.invdate >= #" + Format(asShowLastNInvoiceDate_Last6Months, "MM\/dd\/yyyy") + "# " + "And sale.pcode = " + asPartyCode3.ToString + " And saledetail.pno1 = " + asProductCode3.ToString + " union " + _
+                    " select distinct credit.creditno from credit inner join creditdetail on credit.creditno=creditdetail.creditno where credit.creditdate >= #" + Format(asShowLastNInvoiceDate_Last6Months, "MM\/dd\/yyyy") + "# " + "And credit.pcode = " + asPartyCode3.ToString + " And creditdetail.pno1 = " + asProductCode3.ToString
 
         ElseIf asShowLastNInvoice = 4 Then
             vcmd = "SELECT sum(replaceindetail.quantity) as tot, sum(replaceindetail.amount) as Amt " & _
                             "FROM replacein INNER JOIN replaceindetail ON replacein.creditno = replaceindetail.creditno " & _
-                            "WHERE replacein.pcode=" + asPartyCode3.ToString + " and replaceindetail.pno1=" + asProductCode3.ToString + " and replaceindetail.[status] in ('E','F','B') and replacein.creditdate>=#" + Format(asShowLastNInvoiceDate_Last6Months, "MM/dd/yyyy") + "#"
+                            "WHERE replacein.pcode=" + asPartyCode3.ToString + " and replaceindetail.pno1=" + asProductCode3.ToString + " and replaceindetail.[status] in ('E','F','B') and replacein.creditdate>=#" + Format(asShowLastNInvoiceDate_Last6Months, "MM\/dd\/yyyy") + "#"
 
-            selselpno = "select distinct replacein.creditno from replacein inner join replaceindetail on replacein.creditno=replaceindetail.creditno where replacein.creditdate >= #" + Format(asShowLastNInvoiceDate_Last6Months, "MM/dd/yyyy") + "# " + "And replacein.pcode = " + asPartyCode3.ToString + " And replaceindetail.pno1 = " + asProductCode3.ToString
+            selselpno = "select distinct replacein.creditno from replacein inner join replaceindetail on replacein.creditno=replaceindetail.creditno where replacein.creditdate >= #" + Format(asShowLastNInvoiceDate_Last6Months, "MM\/dd\/yyyy") + "# " + "And replacein.pcode = " + asPartyCode3.ToString + " And replaceindetail.pno1 = " + asProductCode3.ToString
 
         End If
 

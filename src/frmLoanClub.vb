@@ -187,18 +187,18 @@ FindFailed:
         ' the screen shows dd/MM/yyyy. CSNO takes the journal number unquoted, so that number has
         ' to be numeric.
         sqlStr = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CLEARDATE,CSNO)VALUES" & _
-                     "('" & dummyJno.Text & "',#" & Format(Now, "MM/dd/yyyy") & "#,'C','" & msCrNarration & "',2,#" & Format(Now, "MM/dd/yyyy") & "#," & dummyJno.Text.ToString & ")"
+                     "('" & dummyJno.Text & "',#" & Format(Now, "MM\/dd\/yyyy") & "#,'C','" & msCrNarration & "',2,#" & Format(Now, "MM\/dd\/yyyy") & "#," & dummyJno.Text.ToString & ")"
         cmd = New OleDbCommand(sqlStr, asCon)
         cmd.ExecuteNonQuery()
         ' NOOFITEM is 2 to match these two lines, numbered 1 and 2 in MNO2. The credit goes to
         ' pcode 1 and the debit goes to the selected party, both for the same total, so the entry
         ' balances.
         sqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES" & _
-                     "('" & dummyJno.Text.ToString & "',#" & Format(Now, "MM/dd/yyyy") & "#,'Cr',1,0," & totInterestAmt & ",1)"
+                     "('" & dummyJno.Text.ToString & "',#" & Format(Now, "MM\/dd\/yyyy") & "#,'Cr',1,0," & totInterestAmt & ",1)"
         cmd = New OleDbCommand(sqlStr, asCon)
         cmd.ExecuteNonQuery()
         sqlStr = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES" & _
-                     "('" & dummyJno.Text.ToString & "',#" & Format(Now, "MM/dd/yyyy") & "#,'Dr'," & Val(txtPcode.Text) & "," & totInterestAmt & ",0,2)"
+                     "('" & dummyJno.Text.ToString & "',#" & Format(Now, "MM\/dd\/yyyy") & "#,'Dr'," & Val(txtPcode.Text) & "," & totInterestAmt & ",0,2)"
         cmd = New OleDbCommand(sqlStr, asCon)
         cmd.ExecuteNonQuery()
         For i = 0 To dg.Rows.Count - 1
@@ -220,7 +220,7 @@ FindFailed:
         ' The batch header is written only when at least one detail row went in. NoOfItems equals
         ' the count of those rows.
         If cnt > 0 Then
-            sqlStr = "insert into LoanInterestClub (srno,clubDate,NoOfItems,ClubFrom) values (" & Val(txtSrNo.Text) & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#," & cnt & "," & clubfromopac & ")"
+            sqlStr = "insert into LoanInterestClub (srno,clubDate,NoOfItems,ClubFrom) values (" & Val(txtSrNo.Text) & ",#" & Format(Now.Date, "MM\/dd\/yyyy") & "#," & cnt & "," & clubfromopac & ")"
             cmd = New OleDbCommand(sqlStr, asCon)
             cmd.ExecuteNonQuery()
             Common.WriteUserlog("Club Interest Principal Entry", txtSrNo.Text.Trim(), "ACCOUNTS", "", "", "", "", "", Nothing, 1, 0, lblConStr.Text.Trim())
@@ -252,7 +252,7 @@ FindFailed:
         Dim cnt As Integer
         For i = 0 To dg.Rows.Count - 1
             If dg.Rows(i).Cells("Column7").Value = False Then Continue For
-            sqlStr = "Insert into  LoanInterestClubDetail (srno,LoanId,CreateDate,Interest,FromPeriod,ToPeriod,FinalInterest,InterestSrNo) values (" & Val(txtSrNo.Text) & "," & Val(dg.Rows(i).Cells("Column8").Value) & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#," & Val(dg.Rows(i).Cells("Column1").Value) & ",#" & Format(CDate(dg.Rows(i).Cells("Column2").Value), "MM/dd/yyyy") & "#,#" & Format(CDate(dg.Rows(i).Cells("Column9").Value), "MM/dd/yyyy") & "#," & Val(dg.Rows(i).Cells("Column1").Value) & "," & Val(dg.Rows(i).Cells("Column10").Value) & ")"
+            sqlStr = "Insert into  LoanInterestClubDetail (srno,LoanId,CreateDate,Interest,FromPeriod,ToPeriod,FinalInterest,InterestSrNo) values (" & Val(txtSrNo.Text) & "," & Val(dg.Rows(i).Cells("Column8").Value) & ",#" & Format(Now.Date, "MM\/dd\/yyyy") & "#," & Val(dg.Rows(i).Cells("Column1").Value) & ",#" & Format(CDate(dg.Rows(i).Cells("Column2").Value), "MM\/dd\/yyyy") & "#,#" & Format(CDate(dg.Rows(i).Cells("Column9").Value), "MM\/dd\/yyyy") & "#," & Val(dg.Rows(i).Cells("Column1").Value) & "," & Val(dg.Rows(i).Cells("Column10").Value) & ")"
             sqlStr = "Insert into  LoanInterestClubDetail(srno,InterestAmt,PaidAmt,DuesAmt,JRLNo) values (" & Val(txtSrNo.Text) & "," & Val(dg.Rows(i).Cells("Column3").Value) & "," & Val(dg.Rows(i).Cells("Column6").Value) & "," & Val(dg.Rows(i).Cells("Column1").Value) & "," & Val(dg.Rows(i).Cells("Column8").Value) & ")"
             cmd = New OleDbCommand(sqlStr, asCon)
             cmd.ExecuteNonQuery()
@@ -262,7 +262,7 @@ FindFailed:
             cnt = cnt + 1
         Next
         If cnt > 0 Then
-            sqlStr = "insert into LoanInterestClub (srno,clubDate,NoOfItems) values (" & Val(txtSrNo.Text) & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#," & cnt & ")"
+            sqlStr = "insert into LoanInterestClub (srno,clubDate,NoOfItems) values (" & Val(txtSrNo.Text) & ",#" & Format(Now.Date, "MM\/dd\/yyyy") & "#," & cnt & ")"
             cmd = New OleDbCommand(sqlStr, asCon)
             cmd.ExecuteNonQuery()
         End If

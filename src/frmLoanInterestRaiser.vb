@@ -136,8 +136,8 @@ Partial Public Class frmLoanInterestRaiser
             Exit Function
         End If
         Dim MonthlyISSQL As String = "Select a.*, p.pname from LoanAllotment a left join party p on a.pcode=p.pcode  where a.LoanClosed<>1 And a.LoanStyle=2  and " & _
-                                    "LoanType=? and a.InterestDuesDate between #" & Format(fromDate, "MM/dd/yyyy") & "# and " & _
-                                    " #" & Format(toDate, "MM/dd/yyyy") & "# order by a.loandate asc"
+                                    "LoanType=? and a.InterestDuesDate between #" & Format(fromDate, "MM\/dd\/yyyy") & "# and " & _
+                                    " #" & Format(toDate, "MM\/dd\/yyyy") & "# order by a.loandate asc"
         Dim dtLoanAllotment As New DataTable
         Using daLoan As New OleDbDataAdapter(MonthlyISSQL, lblConStr.Text.Trim)
             daLoan.SelectCommand.Parameters.AddWithValue("@LoanType", If(loanType, String.Empty))
@@ -212,8 +212,8 @@ Partial Public Class frmLoanInterestRaiser
         toDate = txtToDate.Value
 
         Dim DailyISSQL As String = "Select a.*, p.pname from LoanAllotment a left join party p on a.pcode=p.pcode  where a.LoanClosed<>1 And a.LoanStyle=1 and " & _
-                                    "LoanType=? and a.InterestDuesDate between #" & Format(fromDate, "MM/dd/yyyy") & "# and " & _
-                                    " #" & Format(toDate.AddDays(1), "MM/dd/yyyy") & "# order by a.loandate asc"
+                                    "LoanType=? and a.InterestDuesDate between #" & Format(fromDate, "MM\/dd\/yyyy") & "# and " & _
+                                    " #" & Format(toDate.AddDays(1), "MM\/dd\/yyyy") & "# order by a.loandate asc"
         Dim dtLoanAllotment As New DataTable
         Using daLoan As New OleDbDataAdapter(DailyISSQL, lblConStr.Text.Trim)
             daLoan.SelectCommand.Parameters.AddWithValue("@LoanType", If(loanType, String.Empty))
@@ -416,7 +416,7 @@ ModifyFailed:
             Dim narr As String = "LOAN ID: " & r.Cells(1).Value & ", INTEREST : " & r.Cells(3).Value & ", Final Interest: " & r.Cells(6).Value & ", PERIOD FROM: " _
                         & r.Cells(4).Value & " TO: " & r.Cells(5).Value
 
-            Query = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CLEARDATE,CSNO)VALUES('" & asJournalNoNext & "',#" & Format(Now.Date, "MM/dd/yyyy") & "#,'C',?,2,#" & Format(CDate(r.Cells(5).Value), "MM/dd/yyyy") & "#," & asJournalNoNext.ToString & ")"
+            Query = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CLEARDATE,CSNO)VALUES('" & asJournalNoNext & "',#" & Format(Now.Date, "MM\/dd\/yyyy") & "#,'C',?,2,#" & Format(CDate(r.Cells(5).Value), "MM\/dd\/yyyy") & "#," & asJournalNoNext.ToString & ")"
             Using dgCmd As New OleDbCommand()
                 dgCmd.Connection = asCon
                 dgCmd.CommandText = Query
@@ -425,7 +425,7 @@ ModifyFailed:
                 dgCmd.ExecuteNonQuery()
             End Using
 
-            Query = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & asJournalNoNext.ToString & "',#" & Format(Now.Date, "MM/dd/yyyy") & "#,'Dr'," & _
+            Query = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & asJournalNoNext.ToString & "',#" & Format(Now.Date, "MM\/dd\/yyyy") & "#,'Dr'," & _
                     Val(r.Cells(2).Tag) & "," & Val(r.Cells(6).Value) & ",0,1)"
             Using dgCmd As New OleDbCommand()
                 dgCmd.Connection = asCon
@@ -433,7 +433,7 @@ ModifyFailed:
                 dgCmd.CommandType = CommandType.Text
                 dgCmd.ExecuteNonQuery()
             End Using
-            Query = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & asJournalNoNext.ToString & "',#" & Format(Now.Date, "MM/dd/yyyy") & "#,'Cr'," & _
+            Query = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)VALUES('" & asJournalNoNext.ToString & "',#" & Format(Now.Date, "MM\/dd\/yyyy") & "#,'Cr'," & _
                     Val(r.Cells("Column5").Value) & ",0," & Val(r.Cells(6).Value) & ",2)"
             Using dgCmd As New OleDbCommand()
                 dgCmd.Connection = asCon
@@ -442,7 +442,7 @@ ModifyFailed:
                 dgCmd.ExecuteNonQuery()
             End Using
 
-            Query = "INSERT INTO LOANINTERESTDETAIL (SRNO,LOANID,CREATEDATE,INTERESTAMOUNT,FINALINTEREST,JRLNo) VALUES(" & prevSR & "," & r.Cells(1).Value.ToString & ",#" & Format(Now.Date, "MM/dd/yyyy") & "#," & Val(r.Cells(3).Value.ToString) & "," & Val(r.Cells(6).Value.ToString) & "," & asJournalNoNext.ToString & ")"
+            Query = "INSERT INTO LOANINTERESTDETAIL (SRNO,LOANID,CREATEDATE,INTERESTAMOUNT,FINALINTEREST,JRLNo) VALUES(" & prevSR & "," & r.Cells(1).Value.ToString & ",#" & Format(Now.Date, "MM\/dd\/yyyy") & "#," & Val(r.Cells(3).Value.ToString) & "," & Val(r.Cells(6).Value.ToString) & "," & asJournalNoNext.ToString & ")"
             Using dgCmd As New OleDbCommand()
                 dgCmd.Connection = asCon
                 dgCmd.CommandText = Query
@@ -461,7 +461,7 @@ ModifyFailed:
         Next
 
         If i > 0 Then
-            Query = "INSERT INTO LoanInterest(srno,IntDate,FromDate,ToDate,NoOfItems) VALUES (" & prevSR & ",#" & Format(dtpDate.Value, "MM/dd/yyyy") & "#,#" & Format(txtFromDate.Value, "MM/dd/yyyy") & "#,#" & Format(txtToDate.Value, "MM/dd/yyyy") & "#," & i & ")"
+            Query = "INSERT INTO LoanInterest(srno,IntDate,FromDate,ToDate,NoOfItems) VALUES (" & prevSR & ",#" & Format(dtpDate.Value, "MM\/dd\/yyyy") & "#,#" & Format(txtFromDate.Value, "MM\/dd\/yyyy") & "#,#" & Format(txtToDate.Value, "MM\/dd\/yyyy") & "#," & i & ")"
             Using dgCmd As New OleDbCommand()
                 dgCmd.Connection = asCon
                 dgCmd.CommandText = Query

@@ -362,7 +362,7 @@ Public Class frmLoanPenalty
         JNo = CType(txtdate.Text, Integer)
         Dim NarrationForLoanInterest As String = "PENALTY ON LOAN INTEREST."
         ' The voucher is dated today, not with the penalty date entered on the form.
-        strSql = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CSNO)" & "VALUES('" & JNo & "',#" & Format(Now().Date, "MM/dd/yyyy") & "#,'" & "C" & "','" & NarrationForLoanInterest & "'," & "2" & "," & JNo.ToString() & ")"
+        strSql = "INSERT INTO JOURNAL(MNO,MDATE,MOP,NARRATION,NOOFITEM,CSNO)" & "VALUES('" & JNo & "',#" & Format(Now().Date, "MM\/dd\/yyyy") & "#,'" & "C" & "','" & NarrationForLoanInterest & "'," & "2" & "," & JNo.ToString() & ")"
 
         Using cmd1 As New OleDbCommand
             cmd1.Connection = asCon
@@ -372,7 +372,7 @@ Public Class frmLoanPenalty
         End Using
 
 
-        strSql = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)" & "VALUES('" & JNo.ToString() & "',#" & Format(Now().Date, "MM/dd/yyyy") & "#,'" & "Dr" & "'," & PCODE & "," & PenaltyAmt & "," & "0," & "1)"
+        strSql = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)" & "VALUES('" & JNo.ToString() & "',#" & Format(Now().Date, "MM\/dd\/yyyy") & "#,'" & "Dr" & "'," & PCODE & "," & PenaltyAmt & "," & "0," & "1)"
         Using cmd1 As New OleDbCommand
             cmd1.Connection = asCon
             cmd1.CommandText = strSql
@@ -380,7 +380,7 @@ Public Class frmLoanPenalty
             cmd1.ExecuteNonQuery()
         End Using
 
-        strSql = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)" & "VALUES('" & JNo.ToString() & "',#" & Format(Now().Date, "MM/dd/yyyy") & "#,'" & "Cr" & "'," & penaltyAc & "," & "0," & PenaltyAmt & "," & "2)"
+        strSql = "INSERT INTO JOURNALDETAIL(MNO,MDATE,ACCTYPE,PCODE,DRAMOUNT,CRAMOUNT,MNO2)" & "VALUES('" & JNo.ToString() & "',#" & Format(Now().Date, "MM\/dd\/yyyy") & "#,'" & "Cr" & "'," & penaltyAc & "," & "0," & PenaltyAmt & "," & "2)"
 
         Using cmd1 As New OleDbCommand
             cmd1.Connection = asCon

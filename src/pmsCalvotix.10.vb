@@ -54,7 +54,7 @@ Partial Public Class pmsCalvotix
         ' Jet/ACE date literals are read as #MM/dd/yyyy# whatever the locale, so the format must
         ' stay. Grouping includes headtext and headname, so a party with two different heads
         ' yields two column blocks. Ordering by partyPos fixes the block order.
-        da = New OleDbDataAdapter("select  Webordersaved.partycode AS pcode, party.pname,party.printname, Webordersaved.headtext, Webordersaved.headname from Webordersaved inner join party on val(Webordersaved.partycode) = val(party.pcode) where Webordersaved.fordate =#" & Format(dtppty2, "MM/dd/yyyy") & "#  group by Webordersaved.partycode,party.pname,Webordersaved.partyPos,party.printname, Webordersaved.headtext, Webordersaved.headname order by Webordersaved.partyPos", asCon)
+        da = New OleDbDataAdapter("select  Webordersaved.partycode AS pcode, party.pname,party.printname, Webordersaved.headtext, Webordersaved.headname from Webordersaved inner join party on val(Webordersaved.partycode) = val(party.pcode) where Webordersaved.fordate =#" & Format(dtppty2, "MM\/dd\/yyyy") & "#  group by Webordersaved.partycode,party.pname,Webordersaved.partyPos,party.printname, Webordersaved.headtext, Webordersaved.headname order by Webordersaved.partyPos", asCon)
 
         da.Fill(dtFday)
 
@@ -163,7 +163,7 @@ Partial Public Class pmsCalvotix
         Dim dtPP As DataTable
         dtPP = New DataTable
         ' This product list decides which grid rows exist and their order.
-        cmdStr = "SELECT DISTINCT Webordersaved.productcode as pno1, product.pname ,product.productprintname  FROM Webordersaved INNER JOIN product ON Webordersaved.productcode = product.pno1  where Webordersaved.fordate =#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# ORDER BY product.pname"
+        cmdStr = "SELECT DISTINCT Webordersaved.productcode as pno1, product.pname ,product.productprintname  FROM Webordersaved INNER JOIN product ON Webordersaved.productcode = product.pno1  where Webordersaved.fordate =#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# ORDER BY product.pname"
         da = New OleDbDataAdapter(cmdStr, asCon)
         da.Fill(dtPP)
         lblTotalProducts.Text = "Total Products: " & dtPP.Rows.Count
@@ -175,7 +175,7 @@ Partial Public Class pmsCalvotix
         ' of the column blocks built above.
         cmdStr = "SELECT distinct Webordersaved.partycode AS pcode, party.pname,party.printname " & _
                     "FROM Webordersaved INNER JOIN party ON Webordersaved.partycode = party.pcode " & _
-                    "where Webordersaved.fordate=#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# order by party.pname"
+                    "where Webordersaved.fordate=#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# order by party.pname"
         da = New OleDbDataAdapter(cmdStr, asCon)
         da.Fill(dtFday)
         da.Dispose()
@@ -232,7 +232,7 @@ Partial Public Class pmsCalvotix
         Dim dtfR As New DataTable        ' WEBORDERSAVED WISE QTY
         ' Only lines with a positive party code and quantity are loaded. The LEFT JOIN keeps lines
         ' whose party is missing, while the inner join drops lines whose product is missing.
-        cmdStr = "SELECT Webordersaved.productcode as pno1, product.pname, product.productprintname, Webordersaved.partyqty AS totQty, Webordersaved.partycode as pcode, party.pname AS PartyName, Webordersaved.sno,Webordersaved.factorycode as fcode,Webordersaved.vehiclecode as vcode,webordersaved.headtext, webordersaved.headname  FROM (Webordersaved INNER JOIN product ON Webordersaved.productcode = product.pno1)  LEFT JOIN party ON Webordersaved.partycode = party.pcode  WHERE(((Webordersaved.partycode) > 0) And (val(Webordersaved.partyqty)>0) and  ((Webordersaved.fordate) = #" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "#))  ORDER BY product.pname"
+        cmdStr = "SELECT Webordersaved.productcode as pno1, product.pname, product.productprintname, Webordersaved.partyqty AS totQty, Webordersaved.partycode as pcode, party.pname AS PartyName, Webordersaved.sno,Webordersaved.factorycode as fcode,Webordersaved.vehiclecode as vcode,webordersaved.headtext, webordersaved.headname  FROM (Webordersaved INNER JOIN product ON Webordersaved.productcode = product.pno1)  LEFT JOIN party ON Webordersaved.partycode = party.pcode  WHERE(((Webordersaved.partycode) > 0) And (val(Webordersaved.partyqty)>0) and  ((Webordersaved.fordate) = #" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "#))  ORDER BY product.pname"
 
         da = New OleDbDataAdapter(cmdStr, asCon)
         da.Fill(dtfR)

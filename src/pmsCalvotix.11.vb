@@ -147,10 +147,10 @@ Partial Public Class pmsCalvotix
         ' Jet date literals inside # are read as month/day/year, whatever the display format.
         ' Using .Date drops the time of day from the picker.
         WOrderSQl = "SELECT DISTINCT Webordersaved.productcode as pno1, product.pname ,product.productprintname  FROM Webordersaved INNER JOIN" & _
-                          " product ON Webordersaved.productcode = product.pno1  where Webordersaved.fordate =#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# ORDER BY product.pname"
+                          " product ON Webordersaved.productcode = product.pno1  where Webordersaved.fordate =#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# ORDER BY product.pname"
         orderSql = "SELECT DISTINCT product.pno1, product.pname, product.productprintname  FROM (weborder" & _
                       " INNER JOIN weborderdetail ON weborder.custordid = weborderdetail.custordid)  INNER JOIN product ON weborderdetail.pno1 = product.pno1" & _
-                      "  where weborder.fordate =#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# ORDER BY product.pname"
+                      "  where weborder.fordate =#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# ORDER BY product.pname"
         ' UNION lists a product that appears in both saved and web orders only once.
         asSql = WOrderSQl & " union " & orderSql
         asDa = New OleDb.OleDbDataAdapter(asSql, asCon)
@@ -160,8 +160,8 @@ Partial Public Class pmsCalvotix
         '--------------------------------------------------------------GET DATA FOR FILL PARIES
         dtParties.Dispose()
         dtParties = New DataTable
-        WOrderSQl = "SELECT distinct Webordersaved.partycode AS pcode, party.pname,party.printname FROM Webordersaved INNER JOIN party ON Webordersaved.partycode = party.pcode where Webordersaved.fordate=#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# order by party.pname"
-        orderSql = "SELECT distinct party.pcode, party.pname,party.printname FROM weborder INNER JOIN party ON weborder.pcode = party.pcode where weborder.fordate=#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# order by party.pname"
+        WOrderSQl = "SELECT distinct Webordersaved.partycode AS pcode, party.pname,party.printname FROM Webordersaved INNER JOIN party ON Webordersaved.partycode = party.pcode where Webordersaved.fordate=#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# order by party.pname"
+        orderSql = "SELECT distinct party.pcode, party.pname,party.printname FROM weborder INNER JOIN party ON weborder.pcode = party.pcode where weborder.fordate=#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# order by party.pname"
         asSql = WOrderSQl & " union " & orderSql
         asDa = New OleDb.OleDbDataAdapter(asSql, asCon)
         asDa.Fill(dtParties)
@@ -209,7 +209,7 @@ Partial Public Class pmsCalvotix
 
         asSql = "SELECT Webordersaved.productcode as pno1, product.pname, product.productprintname, Webordersaved.partyqty AS totQty, Webordersaved.partycode as pcode, party.pname AS PartyName, Webordersaved.sno,Webordersaved.factorycode as fcode,Webordersaved.vehiclecode as vcode" & _
                               " FROM (Webordersaved INNER JOIN product ON Webordersaved.productcode = product.pno1)  LEFT JOIN party ON Webordersaved.partycode = party.pcode " & _
-                       " WHERE(((Webordersaved.partycode) > 0) And (val(Webordersaved.partyqty)>0) and ((Webordersaved.fordate) = #" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "#)) " & _
+                       " WHERE(((Webordersaved.partycode) > 0) And (val(Webordersaved.partyqty)>0) and ((Webordersaved.fordate) = #" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "#)) " & _
                         " ORDER BY product.pname, party.pname"
         Dim dtWebordersaved As New DataTable
         asDa = New OleDb.OleDbDataAdapter(asSql, asCon)
@@ -219,7 +219,7 @@ Partial Public Class pmsCalvotix
         asSql = "SELECT product.pno1, product.pname,product.productprintname, Sum(weborderdetail.qty) AS totQty, party.pcode, party.pname AS PartyName,party.printname, weborder.sno" &
                                    " FROM ((weborder INNER JOIN weborderdetail ON weborder.custordid = weborderdetail.custordid) INNER JOIN product" &
                                    " ON weborderdetail.pno1 = product.pno1)  LEFT JOIN party ON weborder.pcode = party.pcode " &
-                                   " WHERE(((weborder.pcode) > 0) And ((weborder.fordate) = #" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "#)) " &
+                                   " WHERE(((weborder.pcode) > 0) And ((weborder.fordate) = #" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "#)) " &
                                    " GROUP BY product.pno1, product.pname, party.pcode, party.pname, weborder.sno,party.printname,product.productprintname " &
                                    " ORDER BY product.pname, party.pname"
 
@@ -231,12 +231,12 @@ Partial Public Class pmsCalvotix
         WOrderSQl = "SELECT Webordersaved.productcode as pno1, product.pname, product.productprintname,0 AS totQty, Webordersaved.partycode as pcode, party.pname AS PartyName, party.printname " & _
                                 " FROM (Webordersaved INNER JOIN product ON Webordersaved.productcode = product.pno1) " & _
                                 " LEFT JOIN party ON Webordersaved.partycode = party.pcode " & _
-                           " WHERE(((Webordersaved.partycode) > 0) And (val(Webordersaved.partyqty)>0) and ((Webordersaved.fordate) = #" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "#)) " & _
+                           " WHERE(((Webordersaved.partycode) > 0) And (val(Webordersaved.partyqty)>0) and ((Webordersaved.fordate) = #" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "#)) " & _
                             " ORDER BY product.pname, party.pname"
         orderSql = "SELECT product.pno1, product.pname,product.productprintname,0 AS totQty, party.pcode, party.pname AS PartyName,party.printname " & _
                         " FROM ((weborder INNER JOIN weborderdetail ON weborder.custordid = weborderdetail.custordid) INNER JOIN product" & _
                         " ON weborderdetail.pno1 = product.pno1)  LEFT JOIN party ON weborder.pcode = party.pcode " & _
-                        " WHERE(((weborder.pcode) > 0) And ((weborder.fordate) = #" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "#)) " & _
+                        " WHERE(((weborder.pcode) > 0) And ((weborder.fordate) = #" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "#)) " & _
                         " GROUP BY product.pno1, product.pname, party.pcode, party.pname, weborder.sno,party.printname,product.productprintname " & _
                         " ORDER BY product.pname, PartyName"
         ' UNION drops repeated rows, so each product and party pair appears once with totQty 0.
@@ -463,14 +463,14 @@ Partial Public Class pmsCalvotix
             Dim sql As String = ""
             If refresh = True Then
                 ' This part takes its date from dtPick, not from Fordate.
-                Dim orderSql As String = "SELECT distinct party.pcode, party.pname,party.printname FROM weborder INNER JOIN party ON weborder.pcode = party.pcode where weborder.fordate=#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# order by party.pname"
+                Dim orderSql As String = "SELECT distinct party.pcode, party.pname,party.printname FROM weborder INNER JOIN party ON weborder.pcode = party.pcode where weborder.fordate=#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# order by party.pname"
                 ' The join compares codes through val(), so text and numeric codes match. Example:
                 ' "007" and 7 both become 7.
-                Dim WOrderSQl As String = "select  Webordersaved.partycode AS pcode, party.pname,party.printname from Webordersaved inner join party on val(Webordersaved.partycode) = val(party.pcode) where Webordersaved.fordate =#" & Format(Fordate, "MM/dd/yyyy") & "#  group by Webordersaved.partycode,party.pname,Webordersaved.partyPos,party.printname order by party.pname"
+                Dim WOrderSQl As String = "select  Webordersaved.partycode AS pcode, party.pname,party.printname from Webordersaved inner join party on val(Webordersaved.partycode) = val(party.pcode) where Webordersaved.fordate =#" & Format(Fordate, "MM\/dd\/yyyy") & "#  group by Webordersaved.partycode,party.pname,Webordersaved.partyPos,party.printname order by party.pname"
                 sql = orderSql & " union " & WOrderSQl
             Else
                 ' Without refresh only saved orders are read, ordered by partyPos.
-                sql = "select  Webordersaved.partycode AS pcode, party.pname,party.printname from Webordersaved inner join party on val(Webordersaved.partycode) = val(party.pcode) where Webordersaved.fordate =#" & Format(Fordate, "MM/dd/yyyy") & "#  group by Webordersaved.partycode,party.pname,Webordersaved.partyPos,party.printname order by Webordersaved.partyPos"
+                sql = "select  Webordersaved.partycode AS pcode, party.pname,party.printname from Webordersaved inner join party on val(Webordersaved.partycode) = val(party.pcode) where Webordersaved.fordate =#" & Format(Fordate, "MM\/dd\/yyyy") & "#  group by Webordersaved.partycode,party.pname,Webordersaved.partyPos,party.printname order by Webordersaved.partyPos"
             End If
             Dim selCom As New OleDb.OleDbCommand
             Dim dtparty As New DataTable

@@ -31,7 +31,7 @@ Partial Public Class pmsCalvotix
             ' Access date literals between # are read as month/day/year whatever the locale, so
             ' the date is formatted MM/dd/yyyy here. When the date already has entries, the new
             ' rows reuse the getsno used in this delete. Otherwise a fresh number is taken below.
-            tcmd.CommandText = "delete * from Webordersaved where fordate = #" + Format(dtPick.Value, "MM/dd/yyyy") + "# and sno =" & getsno
+            tcmd.CommandText = "delete * from Webordersaved where fordate = #" + Format(dtPick.Value, "MM\/dd\/yyyy") + "# and sno =" & getsno
             tcmd.CommandType = CommandType.Text
 
             Try
@@ -177,7 +177,7 @@ Partial Public Class pmsCalvotix
         ' Delete the data of same date
         If jk_CheckForDate(dtPick.Value, "Webordersaved", asCon, getsno) = True Then
             tcmd.Connection = asCon
-            tcmd.CommandText = "delete * from Webordersaved where fordate = #" + Format(dtPick.Value, "MM/dd/yyyy") + "# and sno =" & getsno
+            tcmd.CommandText = "delete * from Webordersaved where fordate = #" + Format(dtPick.Value, "MM\/dd\/yyyy") + "# and sno =" & getsno
             tcmd.CommandType = CommandType.Text
 
             ' Nothing here is caught, so an error ends the save at that point. Rows already

@@ -55,7 +55,7 @@ Partial Public Class pmsCalvotix
 
         ' Access date literals between # are read month first, so MM/dd/yyyy is used here. The
         ' messages show dd/MM/yyyy.
-        slBothStr = "Select * from orderin where date=#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# and pcode in (" & slOdrStr & ")"
+        slBothStr = "Select * from orderin where date=#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# and pcode in (" & slOdrStr & ")"
         dtchk = New DataTable
         odaDateAdaper = New OleDb.OleDbDataAdapter(slBothStr, asCon)
         odaDateAdaper.Fill(dtchk)
@@ -77,7 +77,7 @@ Partial Public Class pmsCalvotix
             ' A positive total ReleaseQty means part of an existing order for that date and party
             ' has been released to a sale invoice. The overwrite is then refused before anything
             ' is deleted.
-            slBothStr = "SELECT sum(OrderIndetail.ReleaseQty) as tot FROM OrderIn INNER JOIN OrderIndetail ON OrderIn.sno = OrderIndetail.sno where orderin.date = #" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# AND ORDERIN.PCODE IN (" & slOdrStr & ")"
+            slBothStr = "SELECT sum(OrderIndetail.ReleaseQty) as tot FROM OrderIn INNER JOIN OrderIndetail ON OrderIn.sno = OrderIndetail.sno where orderin.date = #" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# AND ORDERIN.PCODE IN (" & slOdrStr & ")"
             dtchk.Clear()
             dtchk.Dispose()
             dtchk = New DataTable
@@ -104,13 +104,13 @@ Partial Public Class pmsCalvotix
                 Dim combothdel As OleDbCommand
                 combothdel = New OleDbCommand
                 'full bothsql in-condition than delete
-                slBothStr = "Delete from orderindetail where sno in (select sno from orderin where [date]=#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# AND PCODE IN (" & slOdrStr & "))"
+                slBothStr = "Delete from orderindetail where sno in (select sno from orderin where [date]=#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# AND PCODE IN (" & slOdrStr & "))"
 
                 combothdel = New OleDbCommand(slBothStr, asCon)
                 combothdel.ExecuteNonQuery()
                 combothdel.Dispose()
 
-                slBothStr = "delete from orderin where [date]=#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# AND PCODE IN (" & slOdrStr & ")"
+                slBothStr = "delete from orderin where [date]=#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# AND PCODE IN (" & slOdrStr & ")"
                 combothdel = New OleDbCommand(slBothStr, asCon)
                 combothdel.ExecuteNonQuery()
                 combothdel.Dispose()
@@ -388,7 +388,7 @@ Partial Public Class pmsCalvotix
                         slOrderNoWise2 = asGetOderNoAccordingToParty(ilPCode2, dtWBOrder)
 
                         slNarr = "ORDER IN FROM WEB ORDER FOR DATE: " & Format(dtPick.Value, "dd/MM/yyyy")
-                        slBothStr = "insert into orderin(sno,[date],pcode,calculationon,noofitem,total,gross,RoundedOff,narration,prodwisetax,footer)values(" & ilSrNo.ToString & ",#" & Format(dtOrdIn1, "MM/dd/yyyy") & "#," & ilPCode2.ToString & ",?," & ilItemCount.ToString & "," & dbTotalAmt.ToString & "," & dblLastRowFinalTotal.ToString & "," & dblLastRowDiff.ToString & ",'" & slNarr & "'," & dbTotalTax.ToString & ",?)"
+                        slBothStr = "insert into orderin(sno,[date],pcode,calculationon,noofitem,total,gross,RoundedOff,narration,prodwisetax,footer)values(" & ilSrNo.ToString & ",#" & Format(dtOrdIn1, "MM\/dd\/yyyy") & "#," & ilPCode2.ToString & ",?," & ilItemCount.ToString & "," & dbTotalAmt.ToString & "," & dblLastRowFinalTotal.ToString & "," & dblLastRowDiff.ToString & ",'" & slNarr & "'," & dbTotalTax.ToString & ",?)"
 
                         Dim comm1orderin As OleDbCommand
                         comm1orderin = New OleDbCommand

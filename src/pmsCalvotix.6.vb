@@ -20,7 +20,7 @@ Partial Public Class pmsCalvotix
         Dim strQ As String = ""
         ' The #...# date literal is read month first whatever the locale, so it uses MM/dd/yyyy,
         ' while messages show dd/MM/yyyy.
-        strQ = "Select * from orderin where date=#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "#"
+        strQ = "Select * from orderin where date=#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "#"
         Dim dt As New DataTable
         If asCon.State = ConnectionState.Closed Then
             asCon.ConnectionString = asConStr
@@ -41,7 +41,7 @@ Partial Public Class pmsCalvotix
                 deleteOldOrder = True
                 ' A positive total ReleaseQty for the date counts as invoiced; the function then
                 ' returns before anything is deleted.
-                strQ = "SELECT sum(OrderIndetail.ReleaseQty) as tot FROM OrderIn INNER JOIN OrderIndetail ON OrderIn.sno = OrderIndetail.sno where orderin.date = #" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "#"
+                strQ = "SELECT sum(OrderIndetail.ReleaseQty) as tot FROM OrderIn INNER JOIN OrderIndetail ON OrderIn.sno = OrderIndetail.sno where orderin.date = #" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "#"
                 dt.Clear()
                 dt.Dispose()
                 dt = New DataTable
@@ -66,12 +66,12 @@ Partial Public Class pmsCalvotix
                 Dim comd As New OleDbCommand
                 ' Details go first because this subquery finds their sno through OrderIn; deleting
                 ' OrderIn first would leave these rows unmatched.
-                strQ = "Delete from orderindetail where sno in (select sno from orderin where [date]=#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "#)"
+                strQ = "Delete from orderindetail where sno in (select sno from orderin where [date]=#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "#)"
                 comd = New OleDbCommand(strQ, asCon)
                 comd.ExecuteNonQuery()
                 comd.Dispose()
 
-                strQ = "delete from orderin where [date]=#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "#"
+                strQ = "delete from orderin where [date]=#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "#"
                 comd = New OleDbCommand(strQ, asCon)
                 comd.ExecuteNonQuery()
                 comd.Dispose()
@@ -242,7 +242,7 @@ Partial Public Class pmsCalvotix
                             End If
                             Dim narr1 As String = ""
                             narr1 = "ORDER IN FROM WEB ORDER FOR DATE: " & Format(dtPick.Value, "dd/MM/yyyy")
-                            strQ = "insert into orderin(sno,[date],pcode,calculationon,noofitem,total,gross,RoundedOff,narration,prodwisetax)values(" & new_sno.ToString & ",#" & Format(mydate, "MM/dd/yyyy") & "#," & mycol.ToString & ",'SaleRate'," & totItem.ToString & "," & sum_normaltotal.ToString & "," & oRound2.ToString & "," & oRound1.ToString & ",'" & narr1 & "'," & sum_instpertotal.ToString & ")"
+                            strQ = "insert into orderin(sno,[date],pcode,calculationon,noofitem,total,gross,RoundedOff,narration,prodwisetax)values(" & new_sno.ToString & ",#" & Format(mydate, "MM\/dd\/yyyy") & "#," & mycol.ToString & ",'SaleRate'," & totItem.ToString & "," & sum_normaltotal.ToString & "," & oRound2.ToString & "," & oRound1.ToString & ",'" & narr1 & "'," & sum_instpertotal.ToString & ")"
                             Dim comd1 As New OleDbCommand
                             comd1 = New OleDbCommand(strQ, asCon)
                             comd1.ExecuteNonQuery()

@@ -140,7 +140,7 @@ Partial Public Class pmsCalvotix
         Dim productTable As New DataTable
         Dim strFetchProduct = "SELECT DISTINCT Webordersaved.productcode as pno1, product.pname ,product.productprintname " &
         " FROM Webordersaved INNER JOIN product ON Webordersaved.productcode = product.pno1 " &
-        " where Webordersaved.fordate =#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "#" &
+        " where Webordersaved.fordate =#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "#" &
            " ORDER BY product.pname"
         da = New OleDbDataAdapter(strFetchProduct, asCon)
         da.Fill(productTable)
@@ -149,7 +149,7 @@ Partial Public Class pmsCalvotix
         jkPartyCodeDataTable.Dispose()
         jkPartyCodeDataTable = New DataTable
         Dim strFetchParty = "SELECT distinct Webordersaved.partycode AS pcode, party.pname,party.printname " &
-        " FROM Webordersaved INNER JOIN party ON Webordersaved.partycode = party.pcode where Webordersaved.fordate=#" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "# order by party.pname"
+        " FROM Webordersaved INNER JOIN party ON Webordersaved.partycode = party.pcode where Webordersaved.fordate=#" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "# order by party.pname"
         da = New OleDbDataAdapter(strFetchParty, asCon)
         da.Fill(jkPartyCodeDataTable)
         da.Dispose()
@@ -197,7 +197,7 @@ Partial Public Class pmsCalvotix
         Dim strFetchOrder = "SELECT Webordersaved.productcode as pno1, product.pname, product.productprintname, Webordersaved.partyqty AS totQty, Webordersaved.partycode as pcode, party.pname AS PartyName, Webordersaved.sno,Webordersaved.factorycode as fcode,Webordersaved.vehiclecode as vcode " &
             " FROM (Webordersaved INNER JOIN product ON Webordersaved.productcode = product.pno1) " &
             " LEFT JOIN party ON Webordersaved.partycode = party.pcode " &
-            " WHERE(((Webordersaved.partycode) > 0) And (val(Webordersaved.partyqty)>0) and ((Webordersaved.fordate) = #" & Format(dtPick.Value.Date, "MM/dd/yyyy") & "#)) " &
+            " WHERE(((Webordersaved.partycode) > 0) And (val(Webordersaved.partyqty)>0) and ((Webordersaved.fordate) = #" & Format(dtPick.Value.Date, "MM\/dd\/yyyy") & "#)) " &
             " ORDER BY product.pname"
         Dim orderDataTable As New DataTable
         da = New OleDbDataAdapter(strFetchOrder, asCon)

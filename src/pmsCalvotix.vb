@@ -70,7 +70,7 @@ Partial Public Class pmsCalvotix
         Try
         ' The date goes between # marks in month/day/year order, the date-literal form of this OLE
         ' DB SQL dialect, so the query text does not follow the local date format.
-        als = "Select * from weborder where fordate=#" + Format(dtPick.Value.Date, "MM/dd/yyyy") + "#"
+        als = "Select * from weborder where fordate=#" + Format(dtPick.Value.Date, "MM\/dd\/yyyy") + "#"
         dtaS = New OleDbDataAdapter(als, cnS)
         dtWBOrder.Dispose()
         dtWBOrder.Clear()
@@ -81,7 +81,7 @@ Partial Public Class pmsCalvotix
         ' Only order lines not yet taken in are loaded, meaning OrderInNo is 0 or null. The same
         ' filter is repeated in the party and product queries below.
         als = "Select weborder.pcode,weborder.fordate,weborderdetail.* from weborderdetail inner join weborder on weborderdetail.custordid=weborder.custordid " _
-            + " where weborder.fordate=#" + Format(dtPick.Value.Date, "MM/dd/yyyy") + "#" _
+            + " where weborder.fordate=#" + Format(dtPick.Value.Date, "MM\/dd\/yyyy") + "#" _
             + " and (weborder.OrderInNo=0 or weborder.orderinno is null)"
         dtaS = New OleDbDataAdapter(als, cnS)
         dtWBOrderDetail.Dispose()
@@ -100,7 +100,7 @@ Partial Public Class pmsCalvotix
         + " FROM (weborder " _
             + " INNER JOIN party ON weborder.pcode = party.pcode) " _
         + " LEFT JOIN webordercount ON WEBORDER.WebOrderCounter=webordercount.SNO " _
-        + " where weborder.fordate=#" + Format(dtPick.Value.Date, "MM/dd/yyyy") + "# " _
+        + " where weborder.fordate=#" + Format(dtPick.Value.Date, "MM\/dd\/yyyy") + "# " _
         + " and (weborder.OrderInNo=0 or weborder.orderinno is null)" _
         + " order by party.pname, WebOrder.WebOrderCounter"
         dtaS = New OleDbDataAdapter(als, cnS)
@@ -301,7 +301,7 @@ Partial Public Class pmsCalvotix
         als = "SELECT DISTINCT product.pno1, product.pname, product.productprintname " _
               + " FROM (weborder INNER JOIN weborderdetail ON weborder.custordid = weborderdetail.custordid) " _
               + " INNER JOIN product ON weborderdetail.pno1 = product.pno1 " _
-              + " where weborder.fordate =#" + Format(dtPick.Value.Date, "MM/dd/yyyy") + "#" _
+              + " where weborder.fordate =#" + Format(dtPick.Value.Date, "MM\/dd\/yyyy") + "#" _
               + " and (weborder.OrderInNo=0 or weborder.orderinno is null)" _
               + " ORDER BY product.pname"
         dtaS = New OleDbDataAdapter(als, cnS)
@@ -314,7 +314,7 @@ Partial Public Class pmsCalvotix
         als = "SELECT product.pno1, product.pname,left(product.productprintname,100) as productprintname, Sum(weborderdetail.qty) AS totQty, party.pcode, party.pname AS PartyName,party.printname, weborder.sno, WEBORDER.CUSTORDID" _
         + " FROM ((weborder INNER JOIN weborderdetail ON weborder.custordid = weborderdetail.custordid) INNER JOIN product ON weborderdetail.pno1 = product.pno1) " _
         + " LEFT JOIN party ON weborder.pcode = party.pcode " _
-        + " WHERE(((weborder.pcode) > 0) And ((weborder.fordate) = #" + Format(dtPick.Value.Date, "MM/dd/yyyy") + "#))  and (weborder.OrderInNo=0 or weborder.orderinno is null) " _
+        + " WHERE(((weborder.pcode) > 0) And ((weborder.fordate) = #" + Format(dtPick.Value.Date, "MM\/dd\/yyyy") + "#))  and (weborder.OrderInNo=0 or weborder.orderinno is null) " _
         + " GROUP BY product.pno1, product.pname, party.pcode, party.pname, weborder.sno,party.printname,left(product.productprintname,100), WEBORDER.CUSTORDID " _
         + " ORDER BY product.pname, party.pname"
         Dim dtWebOrderDetail As New DataTable

@@ -915,7 +915,7 @@ L0:
             End If
 
             If chk_j = 1 Then
-                Dim strsql3 As String = "insert into xxx (Sno,[No],[Name],[CL],[Date],[Time],loggedinuser,loggedindatetime,[windowid]) values(?,?,?,?,#" & Format(Date.Now, "MM/dd/yyyy") & "#,#" & Format(Date.Now, "hh:mm:ss tt") & "#,?,#" & Format(Now, "MM/dd/yyyy hh:mm:ss tt") & "#,?)"
+                Dim strsql3 As String = "insert into xxx (Sno,[No],[Name],[CL],[Date],[Time],loggedinuser,loggedindatetime,[windowid]) values(?,?,?,?,#" & Format(Date.Now, "MM\/dd\/yyyy") & "#,#" & Format(Date.Now, "hh:mm:ss tt") & "#,?,#" & Format(Now, "MM\/dd\/yyyy hh:mm:ss tt") & "#,?)"
 
                 JK_CmdSP = New OleDbCommand(strsql3, Common.G_OleCon)
                 AddTextParameter(JK_CmdSP, tbl_11_2 & currSno.Text)
@@ -1066,7 +1066,7 @@ L3:
 
         ' Access reads date literals between # month first, hence MM/dd/yyyy whatever the
         ' machine's culture.
-        strsql_1 = "update " & tbl_11.ToLower & "invnolist set usingstatus=1,invdate=#" & Format(Now, "MM/dd/yyyy") & "#,[windowid]=?,CL=?  where invno=?"
+        strsql_1 = "update " & tbl_11.ToLower & "invnolist set usingstatus=1,invdate=#" & Format(Now, "MM\/dd\/yyyy") & "#,[windowid]=?,CL=?  where invno=?"
 
         Try
             Try
@@ -1381,7 +1381,7 @@ ck_invno_in_use:
 
                 reader.Close()
                 CmdSP.Dispose()
-                uname = "insert into xxx (Sno,[No],[Name],[CL],[Date],[Time],loggedinuser,loggedindatetime,[windowid]) values(?,?,?,?,#" & Format(Date.Now, "MM/dd/yyyy") & "#,#" & Format(Date.Now, "hh:mm:ss tt") & "#,?,#" & Format(Now, "MM/dd/yyyy hh:mm:ss tt") & "#,?)"
+                uname = "insert into xxx (Sno,[No],[Name],[CL],[Date],[Time],loggedinuser,loggedindatetime,[windowid]) values(?,?,?,?,#" & Format(Date.Now, "MM\/dd\/yyyy") & "#,#" & Format(Date.Now, "hh:mm:ss tt") & "#,?,#" & Format(Now, "MM\/dd\/yyyy hh:mm:ss tt") & "#,?)"
                 CmdSP = New OleDbCommand(uname, Common.G_OleCon)
                 AddTextParameter(CmdSP, tbl_jk)
                 AddTextParameter(CmdSP, R_Col)
@@ -1608,7 +1608,7 @@ ck_invno_in_use:
 
                 tran_i_0.Commit()
 
-                CMS = "insert into xxx (Sno,[No],[Name],[CL],[Date],[Time],loggedinuser,loggedindatetime,[windowid]) values(?,?,?,?,#" & Format(Date.Now, "MM/dd/yyyy") & "#,#" & Format(Date.Now, "hh:mm:ss tt") & "#,?,#" & Format(Now, "MM/dd/yyyy hh:mm:ss tt") & "#,?)"
+                CMS = "insert into xxx (Sno,[No],[Name],[CL],[Date],[Time],loggedinuser,loggedindatetime,[windowid]) values(?,?,?,?,#" & Format(Date.Now, "MM\/dd\/yyyy") & "#,#" & Format(Date.Now, "hh:mm:ss tt") & "#,?,#" & Format(Now, "MM\/dd\/yyyy hh:mm:ss tt") & "#,?)"
 
                 cmdSP_i = New OleDbCommand(CMS, Common.G_OleCon)
                 ' The lock key is P_Uname followed by the series and csno, e.g. "sales", "A" and

@@ -695,12 +695,12 @@ Public Class xmlUtility
             ' Jet reads #...# literals month first, which is why the date is formatted MM/dd/yyyy
             ' before being spliced into the SQL.
             SqlStr2 = "Select a.invno,a.invdate,sum(b.quantity) AS TOT from (pack a inner join packdetail b on a.invno=b.invno) " & _
-                        " where a.invdate>=#" & Format(asLastSaleDate1, "MM/dd/yyyy") & "# and a.pcode=? and b.pno1=?" & _
+                        " where a.invdate>=#" & Format(asLastSaleDate1, "MM\/dd\/yyyy") & "# and a.pcode=? and b.pno1=?" & _
                         " group by a.invno,a.invdate  " & _
                         " order by val(a.invno),a.invdate asc"
         Else
             SqlStr2 = "Select a.SNO AS invno,a.SDATE AS invdate,sum(b.qtybilled) AS TOT from (CHALLAN a inner join CHALLANdetail b on a.SNO=b.SNO) " & _
-                        " where a.sdate>=#" & Format(asLastSaleDate1, "MM/dd/yyyy") & "# and a.pcode=? and b.pno1=?" & _
+                        " where a.sdate>=#" & Format(asLastSaleDate1, "MM\/dd\/yyyy") & "# and a.pcode=? and b.pno1=?" & _
                         " group by a.sno,a.sdate  " & _
                         " order by val(a.sno),a.sdate asc"
         End If
@@ -911,12 +911,12 @@ Public Class xmlUtility
         Dim SqlStr2 As String = ""
         If tp = 0 Then
             SqlStr2 = "Select a.invno,a.invdate,sum(b.quantity) AS TOT, a.lrno, a.lrdate from (pack a inner join packdetail b on a.invno=b.invno) " & _
-                        " where a.invdate>=#" & Format(asLastSaleDate1, "MM/dd/yyyy") & "# and a.pcode=? and b.pno1=?" & _
+                        " where a.invdate>=#" & Format(asLastSaleDate1, "MM\/dd\/yyyy") & "# and a.pcode=? and b.pno1=?" & _
                         " and a.transport=? group by a.invno,a.invdate, a.lrno, a.lrdate  " & _
                         " order by val(a.invno),a.invdate asc"
         Else
             SqlStr2 = "Select a.SNO AS invno,a.SDATE AS invdate,sum(b.qtybilled) AS TOT, a.lrno, a.lrdate from (CHALLAN a inner join CHALLANdetail b on a.SNO=b.SNO) " & _
-                        " where a.sdate>=#" & Format(asLastSaleDate1, "MM/dd/yyyy") & "# and a.pcode=? and b.pno1=?" & _
+                        " where a.sdate>=#" & Format(asLastSaleDate1, "MM\/dd\/yyyy") & "# and a.pcode=? and b.pno1=?" & _
                         " and a.transport=? group by a.sno,a.sdate, a.lrno, a.lrdate  " & _
                         " order by val(a.sno),a.sdate asc"
         End If
