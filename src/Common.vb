@@ -1789,6 +1789,7 @@ L0:
             If jkonamt > 0 Then DisPercent = DisPercent - ((DisPercent * jkonamt) / 100) 'except gross test
 
             AmtRs = 0.0
+            kotper = 0.0
 
             VAT = 0.0
 

@@ -186,6 +186,10 @@ Public Class OrderToSaleTests
             Common.ADOStrcnn = db.ConStr
             Common.tblTaxDetails = Nothing
             Assert.Equal({"R 12", "M 15", "I 14.29", "T 50.4", "Q 24", "F 15"}, {"R", "M", "I", "T", "Q", "F"}.Select(Function(p) p & " " & Math.Round(CDbl(Common.TaxCal_NET(20, 25, 12, 3, 0, p, 0, 0, 0, 0)), 2)).ToArray())
+            ' A surcharge row (TaxSur 3) posted to its own account adds nothing to that account,
+            ' not the tax of the row before it.
+            db.Exec("INSERT INTO taxplan (taxname, orderby, taxsur, afterbefore, taxonrate, taxonfree, calculateon, percent, taxinqty, account) VALUES ('S', 1, 1, 0, 1, 0, 2, 10, 0, 21), ('S', 2, 3, 0, 1, 0, 2, 5, 0, 22)")
+            Assert.Equal({24.0, 0.0}, {21, 22}.Select(Function(a) CDbl(Common.TaxCal_NET(20, 25, 12, 3, 0, "S", 0, a, 0, 0))).ToArray())
         End Using
     End Sub
 End Class
