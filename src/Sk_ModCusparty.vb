@@ -206,7 +206,7 @@ Module Sk_ModCusparty
             Else
                 ' Grids 1 and 2 side by side become full height, and grids 1 and 3 stacked become
                 ' full width. When grids 1, 2 and 3 are all shown, the second block runs last and
-                ' sets grid 1's final size.
+                ' keeps grids 1 and 3 in the left column beside the full-height grid 2.
                 If Val(vRowCount) <= 3 And P_AutoResize > 0 Then
 
                     If Val(P_SelType1) > 0 And Val(P_SelType2) > 0 Then
@@ -217,9 +217,9 @@ Module Sk_ModCusparty
                     End If
 
                     If Val(P_SelType1) > 0 And Val(P_SelType3) > 0 Then
-                        .MSHFlexGrid1.Size = New System.Drawing.Size(533, 193)
+                        .MSHFlexGrid1.Size = New System.Drawing.Size(IIf(Val(P_SelType2) > 0, 265, 533), 193)
                         .MSHFlexGrid1.Location = New System.Drawing.Point(5, 26)
-                        .MSHFlexGrid3.Size = New System.Drawing.Size(533, 117)
+                        .MSHFlexGrid3.Size = New System.Drawing.Size(IIf(Val(P_SelType2) > 0, 265, 533), 117)
                         .MSHFlexGrid3.Location = New System.Drawing.Point(5, 222)
                     End If
                 End If

@@ -109,6 +109,21 @@ Public Class HelpersTests
                             Return True
                         End Function)
                 Assert.Equal("0,1,0 ALL BRANCHES True", restored)
+                ' Three grids with auto-resize: grid 2 takes the right column at full height, and
+                ' grids 1 and 3 stay left of it.
+                Dim bounds As Rectangle() = Nothing
+                Using New Dialogs(DialogResult.OK, Function(f)
+                                                       Dim p = TryCast(f, pmsCommonNet4.Criteria.SK_FrmCusparty)
+                                                       If p Is Nothing Then Return False
+                                                       bounds = {p.MSHFlexGrid1.Bounds, p.MSHFlexGrid2.Bounds, p.MSHFlexGrid3.Bounds}
+                                                       p.BtnOk.PerformClick()
+                                                       Return True
+                                                   End Function)
+                    Dim q As String = "Select pname, pcode from party order by pcode", c = PmsLoanV4Global.G_con
+                    Sk_ModCusparty.Sk_LoadCusparty(q, 0, "PARTY,PCODE", "3000,800", "1,1", 1, c, P_AutoResize:=1, P_RSql2:=q, P_Header2:="PARTY,PCODE", P_ColWidth2:="3000,800", P_Align2:="1,1", P_SelType2:=1, P_Cnn2:=c,
+                                                   P_RSql3:=q, P_Header3:="PARTY,PCODE", P_ColWidth3:="3000,800", P_Align3:="1,1", P_SelType3:=1, P_Cnn3:=c)
+                End Using
+                Assert.Equal({False, False, 313}, {bounds(0).IntersectsWith(bounds(1)), bounds(2).IntersectsWith(bounds(1)), bounds(1).Height})
             End Using
         End Using
     End Sub
