@@ -1264,6 +1264,8 @@ Public Class clsSmallUtilities
             da1.Fill(tbl1)
             e.Result = tbl1
             ccon.Close()
+        Else
+            ccon.Close()
         End If
         asConnectionString12 = Nothing
         asPcode2 = Nothing
