@@ -1077,11 +1077,9 @@ Public Class clsSmallUtilities
             da1 = New OleDb.OleDbDataAdapter(vcmd, ocon)
             da1.Fill(tbl1)
 
-            If ocon.State = ConnectionState.Open Then
-                ocon.Close()
-            End If
             e.Result = tbl1
-        Else
+        End If
+        If ocon.State = ConnectionState.Open Then
             ocon.Close()
         End If
         vcmd = Nothing
@@ -1263,10 +1261,8 @@ Public Class clsSmallUtilities
             da1 = New OleDb.OleDbDataAdapter(vcmd, ccon)
             da1.Fill(tbl1)
             e.Result = tbl1
-            ccon.Close()
-        Else
-            ccon.Close()
         End If
+        ccon.Close()
         asConnectionString12 = Nothing
         asPcode2 = Nothing
         asInvtypeCr = Nothing
